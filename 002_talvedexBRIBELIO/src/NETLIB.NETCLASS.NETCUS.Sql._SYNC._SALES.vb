@@ -1,0 +1,15 @@
+Imports NETLIB.NETCLASS.ErrorHandling
+Imports NETLIB.NETCLASS.NETRC
+
+Partial Public Class NETCUS
+    Partial Public Class Sql
+        Partial Public Class _SYNC
+            Partial Public Class _SALES
+
+            End Class
+
+        End Class
+
+    End Class
+
+End Class
