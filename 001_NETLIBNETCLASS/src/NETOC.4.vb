@@ -3,8 +3,6 @@ Imports System.Windows.Forms.Application
 Imports System.Data.Common
 Imports System.Data.DataTable
 Imports MySql.Data.MySqlClient
-Imports DPFP
-Imports DPFP.Verification
 Imports System.Drawing.Imaging
 Imports System.Security
 Imports System.Windows.Forms.DataGridViewCell

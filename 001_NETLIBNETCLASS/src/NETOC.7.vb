@@ -293,7 +293,7 @@ Partial Public Class NETOC
                                         ROW_INDEX += 1
                                         Continue Do
                                     ElseIf VAR_DATE_IS_VALID(FIELD_VALUE, False) = True Then
-                                        DATA_GRID_ROW.Value = VAR_TO_STRING(VAR_DATE_VAL(FIELD_VALUE, DateTime.MinValue), 9, 0, " ")
+                                        DATA_GRID_ROW.Value = _DATETIME.VAR_TO_STRING(VAR_DATE_VAL(FIELD_VALUE, DateTime.MinValue), 9, 0, " ")
                                         ROW_INDEX += 1
                                         Continue Do
                                     Else
@@ -346,7 +346,7 @@ Partial Public Class NETOC
                         ElseIf UCase(CACHE_DATAGRIDVIEW_VALUE_COLUMNS_DATATYPE(CACHE_INDEX)) = "DATETIME" Then
                             ' Dates leave as text built by VAR_TO_STRING, with DateTime.MinValue
                             ' standing in for an unreadable value.
-                            DATA_GRID_ROW = VAR_TO_STRING(VAR_DATE_VAL(DATA_GRID_ROW, DateTime.MinValue), 9, 0, " ")
+                            DATA_GRID_ROW = _DATETIME.VAR_TO_STRING(VAR_DATE_VAL(DATA_GRID_ROW, DateTime.MinValue), 9, 0, " ")
                         ElseIf CTL_DATATYPE_BOOLEAN(CACHE_DATAGRIDVIEW_VALUE_COLUMNS_DATATYPE(CACHE_INDEX)) = True Then
                             ' With custom values, a cell equal to True exports item 0 and anything
                             ' else exports item 1. Without them the cell value is exported as it

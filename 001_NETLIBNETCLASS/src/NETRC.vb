@@ -32,7 +32,7 @@ Partial Public Class NETRC
                     ' branch.
                     If IS_CONTAINS AndAlso Toolkit.VariableChecks.VAR_TYPE(MO(KEY)) = "System.String[]" Then
 
-                        Return Toolkit.StringHelper.VAR_ARRAY_TO_STR(MO(KEY), Toolkit.StringHelper._CONST.separator, True)
+                        Return Toolkit.StringHelper.VAR_ARRAY_TO_STR(MO(KEY), Toolkit.StringHelper._CONST.FLAG_SEPARATOR, True)
 
                     ElseIf IS_CONTAINS AndAlso Toolkit.VariableChecks.VAR_ISSET(MO(KEY)) Then
 

@@ -7,8 +7,6 @@ Imports System.IO
 Imports NETLIB.NETCLASS.NETRC
 Imports System.Runtime.CompilerServices
 Imports System.Linq.Expressions
-Imports CrystalDecisions.Shared
-Imports CrystalDecisions.CrystalReports.Engine
 Imports Microsoft.Win32
 Imports System.ComponentModel
 Partial Public Class Toolkit

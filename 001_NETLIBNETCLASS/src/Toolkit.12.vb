@@ -1,16 +1,11 @@
 Imports System.Data.SqlClient
-Imports DPFP
 Imports System.Xml.Serialization
 Imports MySql.Data
 Imports MySql.Data.MySqlClient
 Imports System.Security.Permissions
 Imports System.Net.Mail
-Imports TwainDotNet
-Imports TwainDotNet.TwainNative
-Imports TwainDotNet.WinFroms
 Imports System.Security.Cryptography
 Imports Microsoft.Win32
-Imports System.Data.SQLite
 Imports System.Runtime.InteropServices
 
 Partial Public Class Toolkit

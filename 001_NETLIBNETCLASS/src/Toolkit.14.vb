@@ -2,7 +2,6 @@ Imports System.IO.Compression
 Imports System.Management
 Imports System.Security.Cryptography
 
-Imports NETLIB.NETCLASS._OBJCONVERT
 
 Imports System.IO.IsolatedStorage
 

@@ -1,6 +1,5 @@
 Partial Public Class Toolkit
     Partial Public Class _DATETIME
-        Public Const DATE_INTERVAL_MILLISECOND As Integer = 10
         ''' <summary>
         ''' Will return predefined text value of DATE TIME variable
         ''' </summary>
