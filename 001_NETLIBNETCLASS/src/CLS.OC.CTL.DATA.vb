@@ -665,7 +665,7 @@ CTL_SET_FOCUS_END:
             ' END_ROW_INDEX must be at least START_ROW_INDEX. The Integer.MaxValue default
             ' means up to the last row, and any end past RowCount just stops the copy there.
             VAR_VALIDATE_RANGE(END_ROW_INDEX, NameOf(END_ROW_INDEX), START_ROW_INDEX, Integer.MaxValue)
-            If Not _ARRAY.VAR_EMPTY(Of String)(CUSTOM_BOOLEAN_VALUE) AndAlso Not CUSTOM_BOOLEAN_VALUE.Length = 2 Then VAR_ARGUMENT_EXCEPTION_INVALID_LENGTH(NameOf(CUSTOM_BOOLEAN_VALUE), 2, 2)
+            If Not _ARRAY.VAR_EMPTY(Of String)(CUSTOM_BOOLEAN_VALUE) AndAlso Not CUSTOM_BOOLEAN_VALUE.Length = 2 Then Throw VAR_RAISERROR(New ArgumentException(VAR_ARGUMENT_EXCEPTION_INVALID_LENGTH(NameOf(CUSTOM_BOOLEAN_VALUE), 2, 2)))
 
             Try
 

@@ -375,7 +375,7 @@ Partial Public Class NETOC
                     '//FILL VALUE
                     CNT_FNC = 0
                     Do While MATCHING_NAME.Count > CNT_FNC
-                        If IsDBNull(MATCHING_NAME(CNT_FNC)) Then
+                        If IsDBNull(DATA_TABLE_READER(MATCHING_NAME(CNT_FNC))) Then
                             FNC_VALUE = ""
                         ElseIf DATA_TABLE_READER(MATCHING_NAME(CNT_FNC)).GetType Is GetType(Byte()) Then
                             FNC_VALUE = Convert.ToBase64String(CType(DATA_TABLE_READER(MATCHING_NAME(CNT_FNC)), Byte()))

@@ -142,7 +142,7 @@ Partial Public Class NETOC
                 ' Bitmap throws InvalidCastException when a resize is needed and the image is
                 ' not a Bitmap.
                 If IMAGE_WIDTH > 0 AndAlso IMAGE_TO_DRAW.Width <> IMAGE_WIDTH Then IMAGE_TO_DRAW = Toolkit._IMAGE.VAR_RESIZE(CType(IMAGE_TO_DRAW, Bitmap), IMAGE_WIDTH, -1, -1, -1, True)
-                If IMAGE_HEIGHT > 0 AndAlso IMAGE_TO_DRAW.Height <> IMAGE_HEIGHT Then IMAGE_TO_DRAW = Toolkit._IMAGE.VAR_RESIZE(CType(IMAGE_TO_DRAW, Bitmap), IMAGE_HEIGHT, -1, -1, -1, True)
+                If IMAGE_HEIGHT > 0 AndAlso IMAGE_TO_DRAW.Height <> IMAGE_HEIGHT Then IMAGE_TO_DRAW = Toolkit._IMAGE.VAR_RESIZE(CType(IMAGE_TO_DRAW, Bitmap), -1, IMAGE_HEIGHT, -1, -1, True)
 
                 ' The whole drawing surface is cleared before the image is drawn, so anything
                 ' painted earlier in this event is lost.

@@ -368,7 +368,8 @@ Partial Public Class NETOC
                     dgv_dtp.ReadOnly = DGV_COLUMN.ReadOnly
                     dgv_dtp.Visible = DGV_COLUMN.Visible
                     dgv_dtp.DefaultCellStyle = DGV_COLUMN.DefaultCellStyle
-                    dgv_dtp.DefaultHeaderCellType = DGV_COLUMN.DefaultHeaderCellType
+                    ' Mono reports the base DataGridViewHeaderCell here and refuses it back, so only another type is copied.
+                    If DGV_COLUMN.DefaultHeaderCellType IsNot GetType(DataGridViewHeaderCell) Then dgv_dtp.DefaultHeaderCellType = DGV_COLUMN.DefaultHeaderCellType
                     dgv_dtp.ToolTipText = DGV_COLUMN.ToolTipText
                     dgv_dtp.MinimumWidth = DGV_COLUMN.MinimumWidth
                     dgv_dtp.Width = DGV_COLUMN.Width
@@ -670,6 +671,7 @@ Partial Public Class NETOC
 
                         ' DECREMENT: INDEX POS VIA MOVE NUM
                         MOVE_INDEX -= 1
+                        If MOVE_INDEX >= 1 Then NEW_INDEX += If(DIRECTION_NEXT, 1, -1)
 
                     Loop
 
@@ -807,6 +809,7 @@ Partial Public Class NETOC
 
                         ' DECREMENT: INDEX POS VIA MOVE NUM
                         MOVE_INDEX -= 1
+                        If MOVE_INDEX >= 1 Then NEW_INDEX += If(DIRECTION_NEXT, 1, -1)
 
                     Loop
 

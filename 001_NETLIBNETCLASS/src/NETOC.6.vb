@@ -162,11 +162,11 @@ Partial Public Class NETOC
                     ' RowCount includes the new-row placeholder, so it also gets a header
                     ' number.
                     While _ROW_COUNTER < DGV_CONTROL.RowCount
-                        ' A hidden row is not counted, but it still gets a header equal to the
-                        ' number shown on the row before it. For visible, hidden, visible the
-                        ' headers read 1, 1, 2, and a hidden first row shows 0.
-                        If DGV_CONTROL.Rows(_ROW_COUNTER).Visible Then _ROW_COUNT = _ROW_COUNT + 1
-                        DGV_CONTROL.Rows(_ROW_COUNTER).HeaderCell.Value = _ROW_COUNT
+                        ' With EXCLUDE_HIDDEN_ROWS a hidden row is not counted, but it still gets
+                        ' a header equal to the number shown on the row before it. For visible,
+                        ' hidden, visible the headers read 1, 1, 2, and a hidden first row shows 0.
+                        If EXCLUDE_HIDDEN_ROWS = False OrElse DGV_CONTROL.Rows(_ROW_COUNTER).Visible Then _ROW_COUNT = _ROW_COUNT + 1
+                        DGV_CONTROL.Rows(_ROW_COUNTER).HeaderCell.Value = CStr(_ROW_COUNT) ' Mono's row header takes text only
                         _ROW_COUNTER = _ROW_COUNTER + 1
                     End While
                 Catch ex As Exception
@@ -542,8 +542,8 @@ Partial Public Class NETOC
                             Else
                                 'Continuity for index adjustment and do otherwise
                                 'Return dependent datarow value whether last column validation invisible or - *.AllowUserToAddRows
-                                If (DO_OTHERWISE_ON_FALSE AndAlso DGV_CONTROL.AllowUserToAddRows = False) _
-                                        OrElse DGV_CONTROL.RowCount - 1 <> ROWCOUNT Then
+                                If DO_OTHERWISE_ON_FALSE AndAlso (DGV_CONTROL.AllowUserToAddRows = False _
+                                        OrElse DGV_CONTROL.RowCount - 1 <> ROWCOUNT) Then
 
                                     'Obtain given parameter
                                     If IS_VISIBLE = True Then
@@ -604,8 +604,8 @@ Partial Public Class NETOC
                         Else
                             'Continuity for index adjustment and do otherwise
                             'Return dependent datarow value whether last column validation invisible or - *.AllowUserToAddRows
-                            If (DO_OTHERWISE_ON_FALSE AndAlso DGV_CONTROL.AllowUserToAddRows = False) _
-                                    OrElse DGV_CONTROL.RowCount - 1 <> ROWCOUNT Then
+                            If DO_OTHERWISE_ON_FALSE AndAlso (DGV_CONTROL.AllowUserToAddRows = False _
+                                    OrElse DGV_CONTROL.RowCount - 1 <> ROWCOUNT) Then
 
                                 'Obtain given parameter
                                 If IS_VISIBLE = True Then
@@ -678,8 +678,8 @@ Partial Public Class NETOC
                         Else
                             'Continuity for index adjustment and do otherwise
                             'Return dependent datarow value whether last column validation invisible or - *.AllowUserToAddRows
-                            If (LIFT_READ_ONLY_ON_FALSE AndAlso DGV_CONTROL.AllowUserToAddRows = False) _
-                                    OrElse DGV_CONTROL.RowCount - 1 <> ROWCOUNT Then
+                            If LIFT_READ_ONLY_ON_FALSE AndAlso (DGV_CONTROL.AllowUserToAddRows = False _
+                                    OrElse DGV_CONTROL.RowCount - 1 <> ROWCOUNT) Then
 
                                 DGV_CONTROL.Rows(ROWCOUNT).ReadOnly = False
                             End If

@@ -399,7 +399,7 @@ Partial Public Class NETOC
             Private Function CTL_GET_CACHE_INDEX(ByVal COLUMN_INDEX As Integer) As Integer
                 '------------------------------------------------------------------------------------------------------
                 VAR_VALIDATE_DISPOSED(CACHE_DATAGRIDVIEW_CONTROL, "CACHE_DATAGRIDVIEW_CONTROL")
-                VAR_VALIDATE_RANGE(COLUMN_INDEX, "COLUMN_INDEX", 0, CACHE_DATAGRIDVIEW_VALUE_COLUMNS.Count)
+                VAR_VALIDATE_RANGE(COLUMN_INDEX, "COLUMN_INDEX", 0, CACHE_DATAGRIDVIEW_CONTROL.ColumnCount - 1)
                 '------------------------------------------------------------------------------------------------------
                 Try
                     Dim COL_INDEX As Integer = 0

@@ -336,9 +336,9 @@ Partial Public Class NETOC
                                 ' only when AUTO_FILL_NULLS is set. Otherwise it is left out of
                                 ' the command.
                                 If (AUTO_FILL_NULLS AndAlso _LOCAL_CTL.Count <= _PARAM_CTR) Then
-                                    If Not Toolkit.VariableChecks.VAR_ISSET(_DT_READER("LENGTH")) OrElse NVALI(_DT_READER("LENGTH"), "") <= 0 Then _LOCAL_PARAMETER_LENGTH = -1
-                                    If Not Toolkit.VariableChecks.VAR_ISSET(_DT_READER("PRECISION")) OrElse NVALI(_DT_READER("PRECISION"), "") <= 0 Then _LOCAL_PARAMETER_PRECISION = -1
-                                    If Not Toolkit.VariableChecks.VAR_ISSET(_DT_READER("SCALE")) OrElse NVALI(_DT_READER("SCALE"), "") <= 0 Then _LOCAL_PARAMETER_SCALE = -1
+                                    _LOCAL_PARAMETER_LENGTH = If(Not Toolkit.VariableChecks.VAR_ISSET(_DT_READER("LENGTH")) OrElse NVALI(_DT_READER("LENGTH"), "") <= 0, -1, NVALI(_DT_READER("LENGTH"), ""))
+                                    _LOCAL_PARAMETER_PRECISION = If(Not Toolkit.VariableChecks.VAR_ISSET(_DT_READER("PRECISION")) OrElse NVALI(_DT_READER("PRECISION"), "") <= 0, -1, NVALI(_DT_READER("PRECISION"), ""))
+                                    _LOCAL_PARAMETER_SCALE = If(Not Toolkit.VariableChecks.VAR_ISSET(_DT_READER("SCALE")) OrElse NVALI(_DT_READER("SCALE"), "") <= 0, -1, NVALI(_DT_READER("SCALE"), ""))
 
                                     If TypeOf SQL_COMMAND Is SqlCommand Then
                                         NETRC.SqlHelpers._PARAM.REF_ADD_NULL_FLAG(TryCast(SQL_COMMAND, SqlCommand).Parameters, _DT_READER("PARAMETER"), NETRC.SqlHelpers._PARAM.REF_DB_TYPE_FROM_STR(_DT_READER("DBTYPE")), ParameterDirection.Input, _LOCAL_PARAMETER_LENGTH, _LOCAL_PARAMETER_PRECISION, _LOCAL_PARAMETER_SCALE, True)

@@ -30,7 +30,7 @@ Partial Public Class NETOC
                                 DGV_CONTROL.Rows(DGV_ROWS_INDEX).ReadOnly = True
                             End If
                         Else
-                            If (LIFT_READ_ONLY_ON_FALSE AndAlso Not DGV_CONTROL.AllowUserToAddRows) OrElse DGV_CONTROL.RowCount - 1 <> DGV_ROWS_INDEX Then
+                            If LIFT_READ_ONLY_ON_FALSE AndAlso (Not DGV_CONTROL.AllowUserToAddRows OrElse DGV_CONTROL.RowCount - 1 <> DGV_ROWS_INDEX) Then
                                 DGV_CONTROL.Rows(DGV_ROWS_INDEX).ReadOnly = False
                             End If
 
@@ -73,14 +73,14 @@ Partial Public Class NETOC
                     With VALIDATE_COLUMN_ARRAY(0).DataGridView
                         Dim COLUMN_ARRAY_INDEX As Long = 0
                         While COLUMN_ARRAY_INDEX < VALIDATE_COLUMN_ARRAY.Count
-                            If EXCEPTED_ROW_INDEX Is Nothing Then
+                            If EXCEPTED_ROW_INDEX Is Nothing OrElse Not EXCEPTED_ROW_INDEX.Contains(ROW_INDEX) Then
                                 If VALIDATE_COLUMN_ARRAY(COLUMN_ARRAY_INDEX) IsNot Nothing Then
                                     ' A numeric target is compared through VAR_NUMBER_VALUE on
                                     ' both sides. Any other target is compared with the raw cell
                                     ' value.
                                     If IS_EQUALS_TO_ARRAY IsNot Nothing AndAlso Len(IS_EQUALS_TO_ARRAY(COLUMN_ARRAY_INDEX)) > 0 AndAlso Toolkit.NumberHelper.VAR_IS_NUMERIC(IS_EQUALS_TO_ARRAY(COLUMN_ARRAY_INDEX)) AndAlso Toolkit.NumberHelper.VAR_NUMBER_VALUE(.Item(VALIDATE_COLUMN_ARRAY(COLUMN_ARRAY_INDEX).Index, ROW_INDEX).Value, "") <> Toolkit.NumberHelper.VAR_NUMBER_VALUE(IS_EQUALS_TO_ARRAY(COLUMN_ARRAY_INDEX), "") Then
                                         Return False
-                                    ElseIf IS_EQUALS_TO_ARRAY IsNot Nothing AndAlso Not Toolkit.NumberHelper.VAR_IS_NUMERIC(IS_EQUALS_TO_ARRAY(COLUMN_ARRAY_INDEX)) AndAlso .Item(VALIDATE_COLUMN_ARRAY(COLUMN_ARRAY_INDEX).Index, ROW_INDEX).Value <> IS_EQUALS_TO_ARRAY(COLUMN_ARRAY_INDEX) Then
+                                    ElseIf IS_EQUALS_TO_ARRAY IsNot Nothing AndAlso Len(IS_EQUALS_TO_ARRAY(COLUMN_ARRAY_INDEX)) > 0 AndAlso Not Toolkit.NumberHelper.VAR_IS_NUMERIC(IS_EQUALS_TO_ARRAY(COLUMN_ARRAY_INDEX)) AndAlso .Item(VALIDATE_COLUMN_ARRAY(COLUMN_ARRAY_INDEX).Index, ROW_INDEX).Value <> IS_EQUALS_TO_ARRAY(COLUMN_ARRAY_INDEX) Then
                                         Return False
                                     End If
                                 End If

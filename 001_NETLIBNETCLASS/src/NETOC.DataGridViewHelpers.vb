@@ -141,7 +141,7 @@ Partial Public Class NETOC
                                     QUERY_DICTIONARY_VAL = "[UNKNOWN]"
                                 End If
                             ElseIf UCase(QUERY_FIELD(CTL_DEFAULT_INDEX)) = "ROW_UNIQUE_ID" Then
-                                QUERY_VALUE = NETOC.DataGridViewHelpers._COLUMNS.CTL_UNIQUE_ID(DGV_CONTROL.Columns(CTL_DEFAULT_INDEX))
+                                QUERY_VALUE = NETOC.DataGridViewHelpers._COLUMNS.CTL_UNIQUE_ID(DGV_COLUMN(CTL_DEFAULT_INDEX))
                             Else
                                 ' Row number is offset plus running count; with offset 12 and
                                 ' count 1 the cell receives "13".
@@ -182,7 +182,7 @@ Partial Public Class NETOC
                                 QUERY_DICTIONARY_VAL = "[UNKNOWN]"
                             End If
                         ElseIf UCase(QUERY_FIELD(CTL_DEFAULT_INDEX)) = "ROW_UNIQUE_ID" Then
-                            QUERY_VALUE = NETOC.DataGridViewHelpers._COLUMNS.CTL_UNIQUE_ID(DGV_CONTROL.Columns(CTL_DEFAULT_INDEX))
+                            QUERY_VALUE = NETOC.DataGridViewHelpers._COLUMNS.CTL_UNIQUE_ID(DGV_COLUMN(CTL_DEFAULT_INDEX))
                         Else
                             QUERY_VALUE = QUERY_COUNT_INITIAL_ROW_INCREMENTAL_VALUE + QUERY_COUNT
                         End If
@@ -204,7 +204,7 @@ Partial Public Class NETOC
                 ' that left fewer rows. Otherwise a grid that had focus gets focus back with no
                 ' particular row.
                 If KEEP_CURSOR = True AndAlso CTL_FOCUS_INDEX >= 0 AndAlso DGV_CONTROL.RowCount > CTL_FOCUS_INDEX Then
-                    Call CTL_SET_FOCUS(DGV_CONTROL, CTL_FOCUS_INDEX, -1, True)
+                    Call CTL_SET_FOCUS(DGV_CONTROL, -1, CTL_FOCUS_INDEX, True)
                 ElseIf CTL_FOCUS = True Then
                     Call CTL_SET_FOCUS(DGV_CONTROL, -1, -1, True)
                 End If
@@ -268,7 +268,7 @@ Partial Public Class NETOC
                 ' anything else becomes false.
                 If NETOC.DataGridViewHelpers._TYPE.CTL_IS_CHECKBOX(DGV_COLUMN) Then
                     If CUSTOM_BOOLEAN_VALUE Is Nothing OrElse CUSTOM_BOOLEAN_VALUE.Count <> 2 Then
-                        If CDbl(FETCHED_VALUE) = 1 OrElse UCase(FETCHED_VALUE) = "TRUE" Then
+                        If Val(FETCHED_VALUE) = 1 OrElse UCase(FETCHED_VALUE) = "TRUE" Then
                             DGV_CONTROL.Item(DGV_COLUMN.Index, ROW_INDEX).Value = "true"
                         Else
                             DGV_CONTROL.Item(DGV_COLUMN.Index, ROW_INDEX).Value = "false"

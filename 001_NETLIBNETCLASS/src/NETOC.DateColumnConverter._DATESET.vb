@@ -56,7 +56,7 @@ Partial Public Class NETOC
                     ' early on a disabled combo, so selection changes raised during the rebuild
                     ' change no dates.
                     COMBOBOX_CONTROL.Enabled = False
-                    COMBOBOX_CONTROL.Items.Clear()
+                    NETOC.ComboBoxHelper.CTL_CLEAR(COMBOBOX_CONTROL)
 
                     NETOC.ComboBoxHelper.CTL_ADD(COMBOBOX_CONTROL, FLAG_TODAY.ToString, "Today", True, False, False)
                     NETOC.ComboBoxHelper.CTL_ADD(COMBOBOX_CONTROL, FLAG_YESTERDAY.ToString, "Yesterday", True, True, False)

@@ -10,7 +10,7 @@ Partial Public Class NETOC
       Try
         If e.KeyCode = Keys.Tab AndAlso Not Toolkit.StringHelper.VAR_IS_BLANK(CONTROL.SelectedText, False) Then
           Dim ORIGINAL_TEXT As String = CONTROL.SelectedText
-          Dim SPLIT() As String = ORIGINAL_TEXT.Split(vbNewLine)
+          Dim SPLIT() As String = ORIGINAL_TEXT.Split({vbNewLine}, StringSplitOptions.None)
 
           Dim FIX_SELECTION_START As Integer = CONTROL.SelectionStart
           Dim FIX_NEW_TEXT As String = ""
@@ -24,7 +24,7 @@ Partial Public Class NETOC
           Dim COUNTER As Integer = 0
           If Toolkit._ARRAY.VAR_EMPTY(SPLIT) Then SPLIT = {CONTROL.SelectedText}
           Do While SPLIT.Count > COUNTER
-            Call Toolkit.StringHelper.VAR_REPLACE(SPLIT(COUNTER), vbNewLine, "") 'Remove all New Line Character
+            SPLIT(COUNTER) = Toolkit.StringHelper.VAR_REPLACE(SPLIT(COUNTER), vbNewLine, "") 'Remove all New Line Character
             If Toolkit.StringHelper.VAR_IS_BLANK(FIX_NEW_TEXT) Then
               FIX_NEW_TEXT &= vbTab & SPLIT(COUNTER)
             Else

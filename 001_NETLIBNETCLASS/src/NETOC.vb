@@ -84,7 +84,7 @@ Partial Public Class NETOC
             ' APPLY VARIABLE VALIDATION
             Toolkit.ArgumentValidator.VAR_VALIDATE_NULL(DGV_ROW_VAR, "DGV_ROW_VAR")
             Toolkit.ArgumentValidator.VAR_VALIDATE_RANGE(BLINK_SPEED, "BLINK_SPEED", 1, 100)
-            Toolkit.ArgumentValidator.VAR_VALIDATE_RANGE(BLINK_SPEED, "BLINK_COUNT", 1, 100)
+            Toolkit.ArgumentValidator.VAR_VALIDATE_RANGE(BLINK_COUNT, "BLINK_COUNT", 1, 100)
 
             ' REPLACE THE COLOR IN CASE ITS NOT SUPPLIED
             BLINK_COLOR = Toolkit.VariableChecks.VAR_REPLACE_NULL(BLINK_COLOR, Color.White)
@@ -117,7 +117,7 @@ Partial Public Class NETOC
 
         ''' <summary>
         ''' One tick of the row fore-colour blink. It uses the same state machine as the control
-        ''' back-colour tick and ends by restoring the row's ForeColor.
+        ''' back-colour tick and ends by restoring the row's ForeColor and calling CALLBACK_ADDRESS.
         ''' </summary>
         Private Shared Sub CTL_BLINK_PRCESSING_DGV_ROW(ByVal BLINK_MAP_ARRAY As Toolkit._ARRAY.MAPPED_ARRAY)
             Toolkit.ArgumentValidator.VAR_VALIDATE_NULL(BLINK_MAP_ARRAY, "BLINK_MAP_ARRAY")
@@ -152,6 +152,12 @@ Partial Public Class NETOC
                 If (CURRENT_BLINK_COUNT >= BLINK_COUNT AndAlso GRADIENT_DIRECTION = "DESC" AndAlso GRADIENT_PERCENTAGE <= 0) Then
                     ' RESTORE THE BASE COLOR AND END THE BLINK
                     DGV_ROW_VAR.DefaultCellStyle.ForeColor = BASE_COLOR
+
+                    ' GENERATE CALLBACK IF SPECIFIED
+                    Dim CALLBACK_ADDRESS As Action(Of Toolkit._ARRAY.MAPPED_ARRAY) = BLINK_MAP_ARRAY.VAR_READ("CALLBACK_ADDRESS")
+                    If (Toolkit.VariableChecks.VAR_ISSET(CALLBACK_ADDRESS)) Then
+                        CALLBACK_ADDRESS(BLINK_MAP_ARRAY.VAR_READ("FORWARD_MAP_ARRAY"))
+                    End If
                     Exit Sub
                 End If
 
@@ -224,7 +230,7 @@ Partial Public Class NETOC
                 BLINK_MAP_ARRAY.VAR_ADD("GRADIENT_PERCENTAGE", 0)
                 BLINK_MAP_ARRAY.VAR_ADD("GRADIENT_DIRECTION", "ASC")
                 BLINK_MAP_ARRAY.VAR_ADD("CURRENT_BLINK_COUNT", 0)
-                NETRC._THREAD.REF_POST_DELAYED(New Action(Of Toolkit._ARRAY.MAPPED_ARRAY)(AddressOf CTL_BLINK_FORECOLOR_PRCESSING), BLINK_MAP_ARRAY, 64, Nothing)
+                NETRC._THREAD.REF_POST_DELAYED(New Action(Of Toolkit._ARRAY.MAPPED_ARRAY)(AddressOf CTL_BLINK_BACKCOLOR_PRCESSING), BLINK_MAP_ARRAY, 64, Nothing)
             Catch ex As Exception
                 Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                 Throw ex
@@ -314,7 +320,7 @@ Partial Public Class NETOC
                 BLINK_MAP_ARRAY.VAR_SET("CURRENT_BLINK_COUNT", CURRENT_BLINK_COUNT)
 
                 ' PERFORM THE UI THREADING REFOKE TO THE NEW ADDRESS WITH NEW INFOPARAMETER
-                NETRC._THREAD.REF_POST_DELAYED(New Action(Of Toolkit._ARRAY.MAPPED_ARRAY)(AddressOf CTL_BLINK_FORECOLOR_PRCESSING), BLINK_MAP_ARRAY, 64, Nothing)
+                NETRC._THREAD.REF_POST_DELAYED(New Action(Of Toolkit._ARRAY.MAPPED_ARRAY)(AddressOf CTL_BLINK_BACKCOLOR_PRCESSING), BLINK_MAP_ARRAY, 64, Nothing)
             Catch ex As Exception
                 Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                 Throw ex

@@ -63,7 +63,7 @@ Partial Public Class NETRC
 
                 Try
                     ' ADD INPUT TO PARAMETER
-                    If AUTO_TRIM = True AndAlso PARAM_TYPE <> MySqlDbType.VarBinary AndAlso Toolkit.VariableChecks.VAR_IS_DATETIME(PARAM_VALUE) = False Then PARAM_VALUE = Toolkit.StringHelper.VAR_FIX(CStr(PARAM_VALUE), Nothing, -1L, -1L, "0", False)
+                    If AUTO_TRIM = True AndAlso PARAM_VALUE IsNot Nothing AndAlso PARAM_TYPE <> MySqlDbType.VarBinary AndAlso Toolkit.VariableChecks.VAR_IS_DATETIME(PARAM_VALUE) = False Then PARAM_VALUE = Toolkit.StringHelper.VAR_FIX(CStr(PARAM_VALUE), Nothing, -1L, -1L, "0", False)
                     ' NOTHING IS STORED AS DBNULL WITHOUT ANY TYPE CONVERSION.
                     If PARAM_VALUE Is Nothing Then
                         ' ADD A NULL VALUE IF NULL
@@ -97,14 +97,12 @@ Partial Public Class NETRC
                              Then
                                 SQL_PARAMETER.Add(PARAM_NAME, PARAM_TYPE).Value = VbConversions.NVALI(PARAM_VALUE, "")
                             ElseIf PARAM_TYPE = MySqlDbType.Byte _
-                             Or PARAM_TYPE = MySqlDbType.Byte Then
+                             Or PARAM_TYPE = MySqlDbType.UByte Then
                                 SQL_PARAMETER.Add(PARAM_NAME, PARAM_TYPE).Value = VbConversions.NVALB(PARAM_VALUE, "")
-                            ElseIf PARAM_TYPE = MySqlDbType.Byte _
-                             Or PARAM_TYPE = MySqlDbType.Byte Then
+                            ElseIf PARAM_TYPE = MySqlDbType.Bit Then
                                 SQL_PARAMETER.Add(PARAM_NAME, PARAM_TYPE).Value = Toolkit.NumberHelper.VAR_TO_BOOLEAN(PARAM_VALUE)
                             Else
-                                ' BIT, INT16, INT24, UBYTE, UINT16, UINT24, FLOAT AND DECIMAL ALL
-                                ' END UP HERE.
+                                ' INT16, INT24, UINT16, UINT24, FLOAT AND DECIMAL ALL END UP HERE.
                                 SQL_PARAMETER.Add(PARAM_NAME, PARAM_TYPE).Value = Toolkit.NumberHelper.VAR_NUMBER_VALUE(PARAM_VALUE, "")
                             End If
 
@@ -280,7 +278,7 @@ Partial Public Class NETRC
                 ' THE NAME AND VALUE ARRAYS MUST BE THE SAME LENGTH. THE TYPE ARRAY MAY BE LONGER
                 ' BUT NOT SHORTER. 3 NAMES, 4 TYPES AND 3 VALUES PASSES, AND THE 4TH TYPE IS NEVER
                 ' READ.
-                If PARAM_NAME_LIST.Count < PARAM_TYPE_LIST.Count Or PARAM_NAME_LIST.Count <> PARAM_VALUE_LIST.Count Then Throw VAR_RAISERROR(Of ArgumentException)(New ArgumentException(VAR_ARGUMENT_EXCEPTION_COUNT_DOES_NOT_MATCH("PARAM_NAME_LIST : " & PARAM_NAME_LIST.Count & " / PARAM_TYPE_LIST : " & PARAM_TYPE_LIST.Count & " / PARAM_VALUE_LIST : " & PARAM_VALUE_LIST.Count)))
+                If PARAM_NAME_LIST.Count > PARAM_TYPE_LIST.Count Or PARAM_NAME_LIST.Count <> PARAM_VALUE_LIST.Count Then Throw VAR_RAISERROR(Of ArgumentException)(New ArgumentException(VAR_ARGUMENT_EXCEPTION_COUNT_DOES_NOT_MATCH("PARAM_NAME_LIST : " & PARAM_NAME_LIST.Count & " / PARAM_TYPE_LIST : " & PARAM_TYPE_LIST.Count & " / PARAM_VALUE_LIST : " & PARAM_VALUE_LIST.Count)))
 
                 Try
                     Dim NAME As String = ""
@@ -288,9 +286,8 @@ Partial Public Class NETRC
                     Dim VALUE As String = ""
                     For a As Integer = 0 To PARAM_NAME_LIST.Length - 1
                         NAME = PARAM_NAME_LIST(a)
-                        ' THE SQLDBTYPE IS CONVERTED TO MYSQLDBTYPE BY ITS NUMERIC VALUE, NOT BY
-                        ' ITS NAME.
-                        TYPE = PARAM_TYPE_LIST(a)
+                        ' THE SQLDBTYPE IS CONVERTED TO MYSQLDBTYPE BY ITS NAME.
+                        TYPE = REF_DB_TYPE_FROM_STR(PARAM_TYPE_LIST(a).ToString)
 
                         VALUE = PARAM_VALUE_LIST(a)
                         ' EVERY ITEM IS ADDED AS INPUT WITH REF_ADD'S DEFAULTS, INCLUDING

@@ -282,7 +282,7 @@ Partial Public Class NETRC
                 Try
 
                     Dim eans_Error As String() = New String() {}
-                    Dim eans_Params As String() = MySql2._PARAM.REF_TO_STR_ARRAY(SQL_COMMAND.Parameters)
+                    Dim eans_Params As String() = MySql2._PARAM.REF_TO_STR_ARRAY(SQL_COMMAND.Parameters, NAME_ONLY:=True)
                     Dim dblIndex As Long = 0
 
                     Using dtbTarget As DataSet = MySql2.MySqlStoredProcedures.REF_PARAMETERS(PROCEDURE_NAME, SQL_COMMAND.Connection, SQL_COMMAND.Transaction)

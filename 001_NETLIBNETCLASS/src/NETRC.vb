@@ -540,15 +540,15 @@ Partial Public Class NETRC
             End Function
 
             ''' <summary>
-            ''' Passes the cached text to the Integer overload below, which maps one code to its
-            ''' description.
+            ''' Converts the cached text to a number as the other getters do ("null" gives 0) and
+            ''' passes it to the Integer overload below, which maps one code to its description.
             ''' </summary>
             Public Shared Function REF_POWER_MANAGEMENT_CAPABILITIES_TO_STRING() As String
 
                 Try
 
                     'return
-                    Return REF_POWER_MANAGEMENT_CAPABILITIES_TO_STRING(REF_POWER_MANAGEMENT_CAPABILITIES)
+                    Return REF_POWER_MANAGEMENT_CAPABILITIES_TO_STRING(VbConversions.NVALI(REF_POWER_MANAGEMENT_CAPABILITIES, ""))
 
                 Catch ex As Exception
 

@@ -204,7 +204,7 @@ Partial Public Class Toolkit
         ''' ERR_DATA may be an Exception or a String; any other type is logged with an empty
         ''' message. A popup appears only for ERROR_LEVEL 100 or more, outside background mode.
         ''' </summary>
-        Public Shared Sub VAR_REPORT_ERROR(ByVal ERR_DATA As Object, ByVal ERROR_LEVEL As Integer, Optional DO_NOT_BREAK_LINE As Boolean = False)
+        Public Shared Sub VAR_REPORT_ERROR(ByVal ERR_DATA As Object, Optional ByVal ERROR_LEVEL As Integer = 0, Optional DO_NOT_BREAK_LINE As Boolean = False)
 
             'REPORT ERROR REPORTED FROM CATCHES
             Dim ERR As Exception = Nothing
@@ -361,11 +361,10 @@ Partial Public Class Toolkit
 
                 'REMOVE MINIMUM CHARACTERS
                 STRING_VAL = STRING_VAL.TrimStart("$"c)
-                ' TrimStart removes only leading characters, in this order. "$$5" gives "5",
-                ' but "P$5" gives "$5" because "$" was already handled.
-                STRING_VAL = STRING_VAL.TrimStart("\"c)
-                STRING_VAL = STRING_VAL.TrimStart("P"c)
-                STRING_VAL = STRING_VAL.TrimStart("P"c)
+                ' TrimStart removes only leading characters, in this order: "$$5" gives "5".
+                ' Then the yen sign (U+00A5) and the peso sign (U+20B1); a letter "P" stays.
+                STRING_VAL = STRING_VAL.TrimStart(ChrW(&HA5))
+                STRING_VAL = STRING_VAL.TrimStart(ChrW(&H20B1))
 
                 Return STRING_VAL
             Catch ex As Exception

@@ -160,7 +160,7 @@ Partial Public Class Toolkit
 
                 Do While STRING_START >= Len(START_STRING)
                     If Mid(STRING_SET, STRING_START, Len(START_STRING)) = START_STRING Then
-                        _RETURN = Mid(STRING_SET, STRING_START + Len(START_STRING), STRING_END - STRING_START - 1)
+                        _RETURN = Mid(STRING_SET, STRING_START + Len(START_STRING), STRING_END - STRING_START - Len(START_STRING) + 1)
                         Exit Do
                     End If
 

@@ -84,7 +84,7 @@ Partial Public Class Toolkit
                                    Optional ALLOW_SPECIAL_CHAR As Boolean = True,
                                    Optional REMOVE_CONFUSING_CHARACTERS As Boolean = False) As String
             If Not ALLOW_UCASE And Not ALLOW_LCASE And Not ALLOW_NUMBER Then
-                _ERROR.VAR_RAISERROR(New ArgumentException("Nothing to generate. Should enable at least one of the options."))
+                Throw _ERROR.VAR_RAISERROR(New ArgumentException("Nothing to generate. Should enable at least one of the options."))
             End If
             Try
                 Dim VAR_STRING As String = "", VAR_BATCH As String = ""
@@ -141,7 +141,7 @@ Partial Public Class Toolkit
                                    Optional ALLOW_NUMBER As Boolean = True,
                                    Optional REMOVE_CONFUSING_CHARACTERS As Boolean = False) As String
             If Not ALLOW_UCASE And Not ALLOW_LCASE And Not ALLOW_NUMBER Then
-                _ERROR.VAR_RAISERROR(New ArgumentException("Nothing to generate. Should enable at least one of the options."))
+                Throw _ERROR.VAR_RAISERROR(New ArgumentException("Nothing to generate. Should enable at least one of the options."))
             End If
             Try
                 Dim VAR_STRING As String = "", VAR_BATCH As String = ""
@@ -296,17 +296,17 @@ Partial Public Class Toolkit
                         'set current_numeric to empty string.
                         NUMERIC_FOUND = True : CURRENT_NUMERIC = ""
                     Else
-                        'if numeric is found and the next letter is a number,
-                        If NUMERIC_FOUND AndAlso NumberHelper.VAR_IS_NUMERIC(VAR_MID(ESCAPED_STRING, i + 1, 1)) Then
+                        'if numeric is found and the next letter is a hex digit (at most four),
+                        If NUMERIC_FOUND AndAlso Len(CURRENT_NUMERIC) < 4 AndAlso VAR_IS_HEX(UCase(VAR_MID(ESCAPED_STRING, i + 1, 1))) Then
                             'append the letter to current_numeric.
                             CURRENT_NUMERIC &= VAR_MID(ESCAPED_STRING, i + 1, 1)
                         End If
-                        'but if numeric is found and the next letter is not a number, or current position is the end of the string,
-                        If (NUMERIC_FOUND AndAlso Not NumberHelper.VAR_IS_NUMERIC(VAR_MID(ESCAPED_STRING, i + 1, 1))) OrElse (NUMERIC_FOUND AndAlso Len(ESCAPED_STRING) <= i + 1) Then
-                            'replace the \u and numeric code with the "&#x{numeric code};" format.
-                            ESCAPED_STRING = Replace(ESCAPED_STRING, "\u" & CURRENT_NUMERIC, "&#x" & CURRENT_NUMERIC & ";")
-                            'add 2 to i then set numeric found to false.
-                            i += 2 : NUMERIC_FOUND = False
+                        'but if numeric is found and four digits are read or the next letter is not a hex digit, or current position is the end of the string,
+                        If (NUMERIC_FOUND AndAlso (Len(CURRENT_NUMERIC) = 4 OrElse Not VAR_IS_HEX(UCase(VAR_MID(ESCAPED_STRING, i + 1, 1))))) OrElse (NUMERIC_FOUND AndAlso Len(ESCAPED_STRING) <= i + 1) Then
+                            'replace the \u and hex code with the character it codes (a \u with no digits is dropped).
+                            ESCAPED_STRING = Replace(ESCAPED_STRING, "\u" & CURRENT_NUMERIC, If(Len(CURRENT_NUMERIC) > 0, ChrW(Convert.ToInt32(CURRENT_NUMERIC, 16)), ""))
+                            'the string got shorter, so search again from the start then set numeric found to false.
+                            i = 0 : NUMERIC_FOUND = False
                         Else
                             'increment the position i.
                             i += 1

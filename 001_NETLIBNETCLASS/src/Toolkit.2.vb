@@ -588,10 +588,11 @@ Partial Public Class Toolkit
                 If GENERICS_MAPPED_ARRAY Is Nothing Then Return 1
 
                 Dim R_TEMP As MAPPED_ARRAY = TryCast(GENERICS_MAPPED_ARRAY, MAPPED_ARRAY)
-                If R_TEMP Is Nothing = False Then Return Me.CompareTo(R_TEMP)
+                ' Maps sort by their names.
+                If R_TEMP Is Nothing = False Then Return Me.VAR_NAME().CompareTo(R_TEMP.VAR_NAME())
                 ' An argument that is not a MAPPED_ARRAY is rejected with an
                 ' ArgumentException.
-                Throw New ArgumentException("Object is not a Temperature")
+                Throw New ArgumentException("Object is not a MAPPED_ARRAY")
             End Function
 
             Public Sub New(ByVal MAPPED_ARRAY_NAME As String,

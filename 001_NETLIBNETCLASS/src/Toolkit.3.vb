@@ -164,7 +164,7 @@ Partial Public Class Toolkit
                     If UCase(PARAMETER_KEY) = "ARRAY_TYPE" Then Throw New Exception(Toolkit._ERROR.VAR_ARGUMENT_RESERVED_KEYWORD("PARAMETER_KEY", "ARRAY_TYPE", False))
 
                     'CHECK INDEX
-                    If PARAMETER_KEY < 0 OrElse PARAMETER_KEY >= BINDED_MAPPED_ARRAY.Length Then
+                    If PARAMETER_KEY < 0 OrElse PARAMETER_KEY >= BINDED_MAPPED_ARRAY.GetLength(0) Then
                         Throw New Exception(Toolkit._ERROR.VAR_ARGUMENT_EXCEPTION_ITEM_NOT_FOUND("PARAMETER_KEY_INDEX", "PARAMETER_KEY[" & PARAMETER_KEY & "][0]", False))
                     End If
 
@@ -222,7 +222,7 @@ Partial Public Class Toolkit
                 ' made by VAR_CREATE_KEY.
                 Try
                     'CHECK INDEX
-                    If PARAMETER_KEY_INDEX < 0 OrElse PARAMETER_KEY_INDEX >= BINDED_MAPPED_ARRAY.Length Then
+                    If PARAMETER_KEY_INDEX < 0 OrElse PARAMETER_KEY_INDEX >= BINDED_MAPPED_ARRAY.GetLength(0) Then
                         Throw New Exception(Toolkit._ERROR.VAR_ARGUMENT_EXCEPTION_ITEM_NOT_FOUND("PARAMETER_KEY_INDEX", "PARAMETER_KEY[" & PARAMETER_KEY_INDEX & "][0]", False))
                     End If
 
@@ -251,7 +251,7 @@ Partial Public Class Toolkit
                     KEY_INDEX = Me.VAR_INDEX(PARAMETER_KEY)
                     ' A missing key raises item-not-found instead of returning Nothing. This
                     ' keeps a missing key apart from a key created without a value.
-                    If KEY_INDEX < 0 OrElse KEY_INDEX >= BINDED_MAPPED_ARRAY.Length Then
+                    If KEY_INDEX < 0 OrElse KEY_INDEX >= BINDED_MAPPED_ARRAY.GetLength(0) Then
                         Throw New Exception(Toolkit._ERROR.VAR_ARGUMENT_EXCEPTION_ITEM_NOT_FOUND(PARAMETER_KEY, "PARAMETER_KEY[" + PARAMETER_KEY + "][0]", False))
                     End If
 
@@ -323,7 +323,7 @@ Partial Public Class Toolkit
                 Try
                     'SET NULL IN [KEY_INDEX][0] AND [KEY_INDEX][1]
                     KEY_INDEX = Me.VAR_INDEX(PARAMETER_KEY)
-                    If KEY_INDEX < 0 OrElse KEY_INDEX >= BINDED_MAPPED_ARRAY.Length Then
+                    If KEY_INDEX < 0 OrElse KEY_INDEX >= BINDED_MAPPED_ARRAY.GetLength(0) Then
                         Throw New Exception(Toolkit._ERROR.VAR_ARGUMENT_EXCEPTION_ITEM_NOT_FOUND(PARAMETER_KEY, "PARAMETER_KEY[X][0]", False))
                     End If
 
@@ -339,7 +339,7 @@ Partial Public Class Toolkit
             ''' <summary>
             ''' Free key from mapped array at given index
             ''' </summary>
-            ''' <param name="MAP_INDEX">1 - 250</param>
+            ''' <param name="MAP_INDEX">1 to the last row</param>
             ''' <returns>Back reference from param</returns>
             Public Function VAR_REMOVE(ByVal MAP_INDEX As [Int64]) As [Object](,)
                 'POINTER VALIDATION
@@ -348,9 +348,9 @@ Partial Public Class Toolkit
                 End If
 
                 'VALIDATION
-                Toolkit.ArgumentValidator.VAR_VALIDATE_RANGE(MAP_INDEX, "MAP_INDEX", 1, 250)
+                Toolkit.ArgumentValidator.VAR_VALIDATE_RANGE(MAP_INDEX, "MAP_INDEX", 1, BINDED_MAPPED_ARRAY.GetLength(0) - 1)
 
-                ' MAP_INDEX has already passed the 1 to 250 range check above, so row 0 cannot
+                ' MAP_INDEX has already passed the range check above, so row 0 cannot
                 ' be cleared through this overload.
                 Try
                     'FREE KEY FROM GIVEN INDEX

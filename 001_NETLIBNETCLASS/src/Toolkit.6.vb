@@ -327,8 +327,8 @@ Partial Public Class Toolkit
                 ' THROW BELOW.
                 Dim oReturnBitmap As Object = New Bitmap(IMAGE_WIDTH, IMAGE_HEIGHT, SOURCE_BITMAP.PixelFormat)
                 ' THE SOURCE DPI IS COPIED, SO THE RESULT KEEPS THE SAME DOTS PER INCH AS THE
-                ' ORIGINAL.
-                oReturnBitmap.SetResolution(SOURCE_BITMAP.HorizontalResolution, SOURCE_BITMAP.VerticalResolution)
+                ' ORIGINAL. MONO GIVES A BITMAP MADE IN CODE NO DPI, WHICH SETRESOLUTION REFUSES.
+                If SOURCE_BITMAP.HorizontalResolution > 0 Then oReturnBitmap.SetResolution(SOURCE_BITMAP.HorizontalResolution, SOURCE_BITMAP.VerticalResolution)
 
                 ' CREATE PIXEL FORMAT.
                 Dim oGraphics As Graphics = Graphics.FromImage(oReturnBitmap)

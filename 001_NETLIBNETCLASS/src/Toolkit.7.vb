@@ -16,11 +16,11 @@ Partial Public Class Toolkit
             Try
                 ' When no format is given, the default is JPEG, so the quality setting applies.
                 If VariableChecks.VAR_ISSET(IMAGE_FORMAT) = False Then IMAGE_FORMAT = ImageFormat.Jpeg
-                ' Forward slashes are normalised, and a trailing backslash is guaranteed, so
-                ' FILE_PATH and FILE_NAME can simply be concatenated.
-                FILE_PATH = Replace(FILE_PATH, "/", "\")
-                If Right(FILE_PATH, 1) <> "\" Then FILE_PATH = FILE_PATH & "\"
-                If IMAGE_FORMAT Is ImageFormat.Jpeg Then
+                ' Separators are normalised to the system's ("\" on Windows), and a trailing one
+                ' is guaranteed, so FILE_PATH and FILE_NAME can simply be concatenated.
+                FILE_PATH = Replace(FILE_PATH, IO.Path.AltDirectorySeparatorChar, IO.Path.DirectorySeparatorChar)
+                If Right(FILE_PATH, 1) <> IO.Path.DirectorySeparatorChar Then FILE_PATH = FILE_PATH & IO.Path.DirectorySeparatorChar
+                If IMAGE_FORMAT.Equals(ImageFormat.Jpeg) Then
                     Dim JPEG_ENCODER As ImageCodecInfo = GetEncoder(ImageFormat.Jpeg)
                     Dim JPEG_ENC_INSTANCE As System.Drawing.Imaging.Encoder = System.Drawing.Imaging.Encoder.Quality
                     Dim JPEG_ENC_PARAMETERS As EncoderParameters = New EncoderParameters(1)
@@ -44,7 +44,7 @@ Partial Public Class Toolkit
             End Try
         End Sub
         Private Shared Function GetEncoder(ByVal IMG_FORMAT As ImageFormat) As ImageCodecInfo
-            Dim CODECS As ImageCodecInfo() = ImageCodecInfo.GetImageDecoders()
+            Dim CODECS As ImageCodecInfo() = ImageCodecInfo.GetImageEncoders()
             Dim CODEC As ImageCodecInfo
             For Each CODEC In CODECS
                 If CODEC.FormatID = IMG_FORMAT.Guid Then Return CODEC

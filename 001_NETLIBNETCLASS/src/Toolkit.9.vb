@@ -266,9 +266,6 @@ Partial Public Class Toolkit
 		''' </summary>
 		Public Shared Function VAR_DATE_VAL(ByVal DATE_TIME As Object, Optional ByVal SET_DATE_IF_FAILED As DateTime = Nothing) As DateTime
 			Try
-				' An omitted fallback is DateTime.MinValue, so MinValue can never be the fallback;
-				' it always becomes the current time.
-				If SET_DATE_IF_FAILED = Nothing Then SET_DATE_IF_FAILED = Now
 				Dim DATE_VALUE As DateTime = CDate("1000-01-01 00:00:00.000000")
 
 				If TypeOf (DATE_TIME) Is DateTime Then

@@ -274,16 +274,6 @@ Partial Public Class Toolkit
 
                 Do While VAR_INDEX < STRING_ARRAY.Length
                     If Len(STRING_ARRAY(VAR_INDEX)) = 0 Then
-                        If STRING_ARRAY(VAR_INDEX) = "" Then
-                            MsgBox("[" & STRING_ARRAY(VAR_INDEX) & "]")
-                        ElseIf STRING_ARRAY(VAR_INDEX) = String.Empty Then
-                            MsgBox("String.Empty Found")
-                        ElseIf Not String.IsNullOrEmpty(STRING_ARRAY(VAR_INDEX)) Then
-                            MsgBox("String.IsNullOrEmpty Found")
-                        Else
-                            MsgBox("Unidentified")
-                        End If
-
                         ' Len is 0 for Nothing as well as "", so null entries are replaced
                         ' with "" too. The array is changed in place and the same reference
                         ' returned.
@@ -538,7 +528,6 @@ Partial Public Class Toolkit
                         If UCase(TryCast(VAR_ARRAY(VAR_INDEX), String)) = UCase(TryCast(SEARCH_VALUE, String)) Then
                             Return VAR_INDEX
                         Else
-                            MsgBox(UCase(TryCast(VAR_ARRAY(VAR_INDEX), String)) & vbCrLf & UCase(TryCast(SEARCH_VALUE, String)))
                             VAR_INDEX += 1
                         End If
                     Loop

@@ -152,7 +152,7 @@ Partial Public Class Toolkit
                 ElseIf TIME_FORMAT_TYPE = 255 Then
                     VAR_TIME_FORMAT_VALUE = ""
                 Else
-                    ArgumentValidator.VAR_UNSUPPORTED_TYPE(DATE_FORMAT_TYPE, "DATE_FORMAT_TYPE")
+                    ArgumentValidator.VAR_UNSUPPORTED_TYPE(TIME_FORMAT_TYPE, "TIME_FORMAT_TYPE")
                 End If
                 'Return Section
                 If Not VariableChecks.VAR_ISSET(DATE_TIME) Then Return ""

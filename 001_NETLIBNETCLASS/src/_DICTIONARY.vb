@@ -97,10 +97,10 @@ Partial Public Class Toolkit
                 If Len(STRING_VALUE) <= 0 OrElse Left(STRING_VALUE, 1) <> "[" OrElse Right(STRING_VALUE, 1) <> "]" Then Return Nothing
                 If StringHelper.VAR_COUNT(STRING_VALUE, ", ") <> 1 Then Return Nothing
                 Dim VAR_PARTIAL_STRING As String = ""
-                VAR_PARTIAL_STRING = StringHelper.VAR_FIX(STRING_VALUE, {"[]"}, -1, -1, "0", False)
+                VAR_PARTIAL_STRING = StringHelper.VAR_FIX(STRING_VALUE, {"[", "]"}, -1, -1, "0", False)
                 Dim VAR_KEY_PAIR_ITEM() As String = Split(VAR_PARTIAL_STRING, ", ")
                 While VAR_KEY_PAIR_ITEM.Length > 2
-                    _ARRAY.VAR_POP(VAR_KEY_PAIR_ITEM, 1)
+                    VAR_KEY_PAIR_ITEM = _ARRAY.VAR_POP(VAR_KEY_PAIR_ITEM, 1)
                 End While
                 Return VAR_KEY_PAIR_ITEM
             Catch ex As Exception

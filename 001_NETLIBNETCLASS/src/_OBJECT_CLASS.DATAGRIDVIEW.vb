@@ -107,14 +107,16 @@ Partial Public Class DataGridViewHelpers
             Try
                 ' The array has one row per item. With no items it has zero rows, not Nothing, and
                 ' only the first two columns are filled.
-                Dim A_Return(DGV_ComboBoxColumn.Items.Count - 1, 2) As String
+                ' A bound column lists its items through DataSource; its Items stay empty under Mono.
+                Dim CMB_ITEMS As IList = If(TypeOf DGV_ComboBoxColumn.DataSource Is IList, DGV_ComboBoxColumn.DataSource, DGV_ComboBoxColumn.Items)
+                Dim A_Return(CMB_ITEMS.Count - 1, 2) As String
                 Dim CMB_KEY As String = ""
-                For iLoopIndex As Integer = 0 To DGV_ComboBoxColumn.Items.Count - 1
+                For iLoopIndex As Integer = 0 To CMB_ITEMS.Count - 1
                     ' The item's position is the key unless VAR_GET_KEY returns a non-empty key
                     ' for it.
                     A_Return(iLoopIndex, 0) = iLoopIndex
-                    A_Return(iLoopIndex, 1) = DGV_ComboBoxColumn.Items(iLoopIndex).ToString()
-                    CMB_KEY = Toolkit._DICTIONARY.VAR_GET_KEY(DGV_ComboBoxColumn.Items(iLoopIndex))
+                    A_Return(iLoopIndex, 1) = CMB_ITEMS(iLoopIndex).ToString()
+                    CMB_KEY = Toolkit._DICTIONARY.VAR_GET_KEY(CMB_ITEMS(iLoopIndex))
                     If Len(CMB_KEY) > 0 Then
                         A_Return(iLoopIndex, 0) = CMB_KEY
                         ' Replace removes every occurrence of the key followed by ", ", not just
@@ -575,7 +577,7 @@ Partial Public Class DataGridViewHelpers
                                 ' number, the add makes Count 4, and the new row at index 3 gets
                                 ' header 3.
                                 If VbConversions.NVALI(.Rows.Item(.Rows.Count - 2).HeaderCell.Value, "") > 0 Then
-                                    .Rows.Item(.Rows.Count - 1).HeaderCell.Value = .Rows.Count - 1
+                                    .Rows.Item(.Rows.Count - 1).HeaderCell.Value = CStr(.Rows.Count - 1)
                                 End If
                             End If
 

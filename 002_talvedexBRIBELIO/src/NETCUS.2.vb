@@ -7,16 +7,10 @@ Imports NETLIB.NETCLASS.NETRC
 Imports NETLIB.NETCLASS.NETRC.HttpParams
 Imports NETLIB.NETCLASS.NETRC.RecordCrypto
 Imports NETLIB.NETCLASS.NETRC.AppConfig
-Imports NETLIB.NETCLASS.NETRC.CAT_SCHEMA
 Imports NETLIB.NETCLASS.NETSET
-Imports NETLIB.NETCLASS.ErrorHandling
-Imports NETLIB.NETCLASS.ErrorHandling._ARRAY
-Imports NETLIB.NETCLASS.ErrorHandling._DATE
-Imports NETLIB.NETCLASS.ErrorHandling._GENERIC
-Imports NETLIB.NETCLASS.ErrorHandling._LIST
-Imports NETLIB.NETCLASS.ErrorHandling.ChangeLog
-Imports NETLIB.NETCLASS.ErrorHandling._OBJECT
-Imports NETLIB.NETCLASS.ErrorHandling._STRING
+Imports NETLIB.NETCLASS.Toolkit
+Imports NETLIB.NETCLASS.Toolkit._ARRAY
+Imports NETLIB.NETCLASS.Toolkit.Logger
 
 Partial Public Class NETCUS
     Partial Public Class HttpSync
@@ -58,8 +52,7 @@ Partial Public Class NETCUS
                     End Sub
                     ' This Try only covers building the filter and starting the request. Errors
                     ' raised in the response callback, which is an Async Sub, do not come back
-                    ' here, so a failed response is retried through the Else branch inside the
-                    ' callback.
+                    ' here, so a failed response is retried through the callback's own Catch.
                     Try
                         '---
                         FILTER = REF_ADD_PARAMETER(FILTER, "PARAM_CAT_PRODUCT_ID", CStr(-9223372036854700000L), True)
@@ -148,71 +141,55 @@ Partial Public Class NETCUS
                         Async Sub(HTTP_RESPONSE As String,
                                   HTTP_ERR As Exception,
                                   HTTP_MAP_ARRAY As MAPPED_ARRAY)
-                            ' One connection serves every transaction for this response. It is
-                            ' closed on every path out of the callback, including the early Return
-                            ' and the retry branch.
-                            Using CON_MAIN As SqlConnection = CUS_SQL_CONNECTION_SYNC()
-                                '----
-                                If HTTP_ERR Is Nothing Then
-                                    '
-                                    '########DISABLE CONTROL ON PARENT
-                                    CUS_CONTROL(PARENT_FORM, False)
-                                    '
-                                    PROGRESS_HANDLER(EntityName, "Saving Records", Now)
-                                    ' Each pass opens its own transaction. The Await lets the save
-                                    ' and commit finish before the next BeginTransaction, since a
-                                    ' SqlConnection holds only one open transaction at a time. If
-                                    ' CUS_SAVE throws, Commit is skipped and disposing the
-                                    ' transaction rolls it back, while passes already committed
-                                    ' stay saved. The exception then leaves this Async Sub rather
-                                    ' than reaching the Catch below.
-                                    For IMPORT_COUNTER As Integer = 0 To IMPORT_ARRAY.Count - 1
-                                        'NEW TRANSACTION
-                                        Using TRA_MAIN As SqlTransaction = CON_MAIN.BeginTransaction()
-                                            'ASYNC CONVERSION FOR THREADS
-                                            Await Task.Run(Sub()
-                                                               '---SQL CHECK UPDATE OR INSERT[BEGIN]
-                                                               Sql.Import._BASE_PRODUCT.CUS_SAVE(Records, CON_MAIN, TRA_MAIN)
-                                                               '---SQL CHECK UPDATE OR INSERT[END]
-                                                               PAGE_INDEX += 1
-                                                               'COMMIT NEW TRANSACTION
-                                                               TRA_MAIN.Commit()
-                                                           End Sub)
+                            ' Set only after the page is saved and committed; it decides whether
+                            ' the caller is told to fetch the next page.
+                            Dim ACTION_STATE As Boolean = False
+                            Try
+                                ' A transport error goes to the Catch below, which retries the page.
+                                If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
+                                If HTTP_MAP_ARRAY IsNot Nothing Then
+                                    CALLBACK_HANDLER(Nothing)
+                                    ' A page with no records is the last one: nothing is saved.
+                                    If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then
+                                        Records = New String() {HTTP_RESPONSE}
+                                        Using CON_MAIN As SqlConnection = CUS_SQL_CONNECTION_SYNC()
+                                            '########DISABLE CONTROL ON PARENT
+                                            CUS_CONTROL(PARENT_FORM, False)
+                                            PROGRESS_HANDLER(EntityName, "Saving Records", Now)
+                                            ' One transaction per page, so a page is saved whole or
+                                            ' not at all.
+                                            Using TRA_MAIN As SqlTransaction = CON_MAIN.BeginTransaction()
+                                                Try
+                                                    'ASYNC CONVERSION FOR THREADS
+                                                    Await Task.Run(Sub()
+                                                                       '---SQL CHECK UPDATE OR INSERT[BEGIN]
+                                                                       Sql.Import._BASE_PRODUCT.CUS_SAVE(Records, CON_MAIN, TRA_MAIN)
+                                                                       '---SQL CHECK UPDATE OR INSERT[END]
+                                                                       PAGE_INDEX += 1
+                                                                       'COMMIT NEW TRANSACTION
+                                                                       TRA_MAIN.Commit()
+                                                                   End Sub)
+                                                    ACTION_STATE = True
+                                                    PROGRESS_HANDLER(EntityName, "Record saved.", Now)
+                                                Catch ex As Exception
+                                                    ' A failed save or commit is rolled back and
+                                                    ' reported; it is not retried.
+                                                    TRA_MAIN.Rollback()
+                                                    VAR_REPORT_ERROR(ex, 0, False)
+                                                    PROGRESS_HANDLER(EntityName, ex.Message, Now)
+                                                End Try
+                                            End Using
+                                            '########ENABLE CONTROL ON PARENT
+                                            CUS_CONTROL(PARENT_FORM, True)
                                         End Using
-                                        '---SQL CHECK UPDATE OR INSERT[END]
-                                        '
-                                    Next
-                                    '
-                                    CALLBACK_COUNTER += 1
-                                    ' PAGE_INDEX must advance before the recursive call below,
-                                    ' because that call builds its PARAM_SKIP from it.
-                                    PAGE_INDEX += 1
-                                    ' Only equality is tested, so the counter must be reset to 0
-                                    ' here each time it reaches MAXIMUM_POST_COUNTER(). When it
-                                    ' has not reached it, no further page is requested and the
-                                    ' parent form is enabled again.
-                                    If CALLBACK_COUNTER = MAXIMUM_POST_COUNTER() Then
-                                        'RESET
-                                        CALLBACK_COUNTER = 0
-                                        'FETCH MORE RECORDS
-                                        CALLBACK_HANDLER(Nothing)
-                                        'RELOAD LIST
-                                        CUS_IMPORT(CALLBACK_HANDLER, PROGRESS_HANDLER, PARENT_FORM, PAGE_INDEX, RETRY_COUNT)
-                                        ' Returning here skips re-enabling the parent form, so its
-                                        ' controls stay disabled while the next page is fetched.
-                                        ' The Using still closes this connection.
-                                        Return
                                     End If
-                                    '########ENABLE CONTROL ON PARENT
-                                    CUS_CONTROL(PARENT_FORM, True)
-                                    '
-                                Else
-                                    '
-                                    RetryAction()
-                                    '
                                 End If
-                                '----
-                            End Using
+                            Catch ex As Exception
+                                VAR_REPORT_ERROR(ex, 0, False)
+                                PROGRESS_HANDLER(EntityName, ex.Message, Now)
+                                RetryAction()
+                            End Try
+                            If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
                         End Sub, PARENT_FORM, 20000L)
                         '---
                     Catch ex As Exception
@@ -264,8 +241,7 @@ Partial Public Class NETCUS
                         '---
                     End Sub
                     ' As with products, this Try covers only building the filter and starting the
-                    ' request. A failed response is retried through the Else branch in the
-                    ' callback.
+                    ' request. A failed response is retried through the callback's own Catch.
                     Try
                         '---
                         FILTER = REF_ADD_PARAMETER(FILTER, "PARAM_CAT_UOM_ID", CStr(-9223372036854700000L), True)
@@ -291,63 +267,55 @@ Partial Public Class NETCUS
                         Async Sub(HTTP_RESPONSE As String,
                                   HTTP_ERR As Exception,
                                   HTTP_MAP_ARRAY As MAPPED_ARRAY)
-                            ' The connection is closed on every path out of the callback,
-                            ' including the early Return and the retry branch.
-                            Using CON_MAIN As SqlConnection = CUS_SQL_CONNECTION_SYNC()
-                                '----
-                                If HTTP_ERR Is Nothing Then
-                                    '
-                                    '########DISABLE CONTROL ON PARENT
-                                    CUS_CONTROL(PARENT_FORM, False)
-                                    '
-                                    PROGRESS_HANDLER(EntityName, "Saving Records", Now)
-                                    ' As with products, each pass runs in its own transaction and
-                                    ' is awaited before the next one begins. A failed save rolls
-                                    ' back only its own pass, and its exception does not reach the
-                                    ' Catch below.
-                                    For IMPORT_COUNTER As Integer = 0 To IMPORT_ARRAY.Count - 1
-                                        'NEW TRANSACTION
-                                        Using TRA_MAIN As SqlTransaction = CON_MAIN.BeginTransaction()
-                                            'ASYNC CONVERSION FOR THREADS
-                                            Await Task.Run(Sub()
-                                                               '---SQL CHECK UPDATE OR INSERT[BEGIN]
-                                                               Sql.Import._BASE_UoM.CUS_SAVE(Records, CON_MAIN, TRA_MAIN)
-                                                               '---SQL CHECK UPDATE OR INSERT[END]
-                                                               PAGE_INDEX += 1
-                                                               'COMMIT NEW TRANSACTION
-                                                               TRA_MAIN.Commit()
-                                                           End Sub)
+                            ' Set only after the page is saved and committed; it decides whether
+                            ' the caller is told to fetch the next page.
+                            Dim ACTION_STATE As Boolean = False
+                            Try
+                                ' A transport error goes to the Catch below, which retries the page.
+                                If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
+                                If HTTP_MAP_ARRAY IsNot Nothing Then
+                                    CALLBACK_HANDLER(Nothing)
+                                    ' A page with no records is the last one: nothing is saved.
+                                    If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then
+                                        Records = New String() {HTTP_RESPONSE}
+                                        Using CON_MAIN As SqlConnection = CUS_SQL_CONNECTION_SYNC()
+                                            '########DISABLE CONTROL ON PARENT
+                                            CUS_CONTROL(PARENT_FORM, False)
+                                            PROGRESS_HANDLER(EntityName, "Saving Records", Now)
+                                            ' One transaction per page, so a page is saved whole or
+                                            ' not at all.
+                                            Using TRA_MAIN As SqlTransaction = CON_MAIN.BeginTransaction()
+                                                Try
+                                                    'ASYNC CONVERSION FOR THREADS
+                                                    Await Task.Run(Sub()
+                                                                       '---SQL CHECK UPDATE OR INSERT[BEGIN]
+                                                                       Sql.Import._BASE_UoM.CUS_SAVE(Records, CON_MAIN, TRA_MAIN)
+                                                                       '---SQL CHECK UPDATE OR INSERT[END]
+                                                                       PAGE_INDEX += 1
+                                                                       'COMMIT NEW TRANSACTION
+                                                                       TRA_MAIN.Commit()
+                                                                   End Sub)
+                                                    ACTION_STATE = True
+                                                    PROGRESS_HANDLER(EntityName, "Record saved.", Now)
+                                                Catch ex As Exception
+                                                    ' A failed save or commit is rolled back and
+                                                    ' reported; it is not retried.
+                                                    TRA_MAIN.Rollback()
+                                                    VAR_REPORT_ERROR(ex, 0, False)
+                                                    PROGRESS_HANDLER(EntityName, ex.Message, Now)
+                                                End Try
+                                            End Using
+                                            '########ENABLE CONTROL ON PARENT
+                                            CUS_CONTROL(PARENT_FORM, True)
                                         End Using
-                                        '
-                                    Next
-                                    '
-                                    CALLBACK_COUNTER += 1
-                                    ' This must advance before the recursive call, which builds
-                                    ' PARAM_SKIP from it.
-                                    PAGE_INDEX += 1
-                                    ' Only equality is tested, so the reset to 0 below must happen
-                                    ' each time the limit is reached.
-                                    If CALLBACK_COUNTER = MAXIMUM_POST_COUNTER() Then
-                                        'RESET
-                                        CALLBACK_COUNTER = 0
-                                        'FETCH MORE RECORDS
-                                        CALLBACK_HANDLER(Nothing)
-                                        'RELOAD LIST
-                                        CUS_IMPORT(CALLBACK_HANDLER, PROGRESS_HANDLER, PARENT_FORM, PAGE_INDEX, RETRY_COUNT)
-                                        ' Returning here skips re-enabling the parent form while
-                                        ' the next page is fetched.
-                                        Return
                                     End If
-                                    '########ENABLE CONTROL ON PARENT
-                                    CUS_CONTROL(PARENT_FORM, True)
-                                    '
-                                Else
-                                    '
-                                    RetryAction()
-                                    '
                                 End If
-                                '----
-                            End Using
+                            Catch ex As Exception
+                                VAR_REPORT_ERROR(ex, 0, False)
+                                PROGRESS_HANDLER(EntityName, ex.Message, Now)
+                                RetryAction()
+                            End Try
+                            If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
                         End Sub, PARENT_FORM, 20000L)
                         '---
                     Catch ex As Exception

@@ -7,9 +7,9 @@ Imports NETLIB.NETCLASS.NETRC
 Imports NETLIB.NETCLASS.NETRC.HttpParams
 Imports NETLIB.NETCLASS.NETRC.RecordCrypto
 Imports NETLIB.NETCLASS.NETRC.AppConfig
-Imports NETLIB.NETCLASS.ErrorHandling
-Imports NETLIB.NETCLASS.ErrorHandling._ARRAY
-Imports NETLIB.NETCLASS.ErrorHandling.ChangeLog
+Imports NETLIB.NETCLASS.Toolkit
+Imports NETLIB.NETCLASS.Toolkit._ARRAY
+Imports NETLIB.NETCLASS.Toolkit.Logger
 
 Partial Public Class NETCUS
     Partial Public Class HttpSync
@@ -72,6 +72,17 @@ Partial Public Class NETCUS
                         '------------------------------------------------------------------------------------------------------------------------------------------------
                         CUS_SEND_REQUEST(CUS_REQUEST_URI, CUS_NONCE_URI, CUS_RECORDS,
                                          Async Sub(HTTP_RESPONSE As String, HTTP_ERR As Exception, HTTP_MAP_ARRAY As MAPPED_ARRAY)
+                                             ' A transport error retries the same page. A reply is handed on, and its records,
+                                             ' when it has any, are saved below; a page with no records ends the import.
+                                             If HTTP_ERR IsNot Nothing Then
+                                                 VAR_REPORT_ERROR(HTTP_ERR, 0, False)
+                                                 PROGRESS_HANDLER(RC_TITLE, HTTP_ERR.Message, Now)
+                                                 CUS_RETRY_PROCEDURE()
+                                                 Return
+                                             End If
+                                             If HTTP_MAP_ARRAY Is Nothing Then Return
+                                             If Not CALLBACK_HANDLER Is Nothing Then CALLBACK_HANDLER(Nothing)
+                                             If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then RC_RECORDS = New String() {HTTP_RESPONSE}
                                              '------------------------------------------------------------------------------------------------------------------------------------------------
                                              Using MRC_CONNECTION As New SqlClient.SqlConnection(GET_CONNECTION_STRING(PARENT_FORM, CALLBACK_HANDLER))
                                                  Try
@@ -93,8 +104,10 @@ Partial Public Class NETCUS
                                                                  MRC_SQL_TRANSACTION.Commit()
                                                              End Sub
                                                          })
-                                                         ' Only one page is handled per response, and the
-                                                         ' next page is not requested from here.
+                                                         PROGRESS_HANDLER(RC_TITLE, "Record saved.", Now)
+                                                         If Not CALLBACK_HANDLER Is Nothing Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
+                                                         ' Only one page is handled per response; the caller
+                                                         ' asks for the next one on "CALL-IT-AGAIN!".
                                                          Exit Do
                                                      Loop
                                                      MRC_CONNECTION.Close()
@@ -176,6 +189,17 @@ Partial Public Class NETCUS
                         '------------------------------------------------------------------------------------------------------------------------------------------------
                         CUS_SEND_REQUEST(CUS_REQUEST_URI, CUS_NONCE_URI, CUS_RECORDS,
                                          Async Sub(HTTP_RESPONSE As String, HTTP_ERR As Exception, HTTP_MAP_ARRAY As MAPPED_ARRAY)
+                                             ' A transport error retries the same page. A reply is handed on, and its records,
+                                             ' when it has any, are saved below; a page with no records ends the import.
+                                             If HTTP_ERR IsNot Nothing Then
+                                                 VAR_REPORT_ERROR(HTTP_ERR, 0, False)
+                                                 PROGRESS_HANDLER(RC_TITLE, HTTP_ERR.Message, Now)
+                                                 CUS_RETRY_PROCEDURE()
+                                                 Return
+                                             End If
+                                             If HTTP_MAP_ARRAY Is Nothing Then Return
+                                             If Not CALLBACK_HANDLER Is Nothing Then CALLBACK_HANDLER(Nothing)
+                                             If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then RC_RECORDS = New String() {HTTP_RESPONSE}
                                              '------------------------------------------------------------------------------------------------------------------------------------------------
                                              Using MRC_CONNECTION As New SqlClient.SqlConnection(GET_CONNECTION_STRING(PARENT_FORM, CALLBACK_HANDLER))
                                                  Try
@@ -192,6 +216,8 @@ Partial Public Class NETCUS
                                                                  MRC_SQL_TRANSACTION.Commit()
                                                              End Sub
                                                          })
+                                                         PROGRESS_HANDLER(RC_TITLE, "Record saved.", Now)
+                                                         If Not CALLBACK_HANDLER Is Nothing Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
                                                          Exit Do
                                                      Loop
                                                      MRC_CONNECTION.Close()
@@ -262,6 +288,17 @@ Partial Public Class NETCUS
                         '------------------------------------------------------------------------------------------------------------------------------------------------
                         CUS_SEND_REQUEST(CUS_REQUEST_URI, CUS_NONCE_URI, CUS_RECORDS,
                                          Async Sub(HTTP_RESPONSE As String, HTTP_ERR As Exception, HTTP_MAP_ARRAY As MAPPED_ARRAY)
+                                             ' A transport error retries the same page. A reply is handed on, and its records,
+                                             ' when it has any, are saved below; a page with no records ends the import.
+                                             If HTTP_ERR IsNot Nothing Then
+                                                 VAR_REPORT_ERROR(HTTP_ERR, 0, False)
+                                                 PROGRESS_HANDLER(RC_TITLE, HTTP_ERR.Message, Now)
+                                                 CUS_RETRY_PROCEDURE()
+                                                 Return
+                                             End If
+                                             If HTTP_MAP_ARRAY Is Nothing Then Return
+                                             If Not CALLBACK_HANDLER Is Nothing Then CALLBACK_HANDLER(Nothing)
+                                             If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then RC_RECORDS = New String() {HTTP_RESPONSE}
                                              '------------------------------------------------------------------------------------------------------------------------------------------------
                                              Using MRC_CONNECTION As New SqlClient.SqlConnection(GET_CONNECTION_STRING(PARENT_FORM, CALLBACK_HANDLER))
                                                  Try
@@ -279,6 +316,8 @@ Partial Public Class NETCUS
                                                                  MRC_SQL_TRANSACTION.Commit()
                                                              End Sub
                                                          })
+                                                         PROGRESS_HANDLER(RC_TITLE, "Record saved.", Now)
+                                                         If Not CALLBACK_HANDLER Is Nothing Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
                                                          Exit Do
                                                      Loop
                                                      MRC_CONNECTION.Close()

@@ -5,8 +5,8 @@ Imports NETLIB.NETCLASS.NETRC.HttpParams
 Imports NETLIB.NETCLASS.NETRC._THREAD
 Imports NETLIB.NETCLASS.NETRC._DATASET
 Imports NETLIB.NETCLASS.NETSET
-Imports NETLIB.NETCLASS.ErrorHandling._ARRAY
-Imports NETLIB.NETCLASS.ErrorHandling.ChangeLog
+Imports NETLIB.NETCLASS.Toolkit._ARRAY
+Imports NETLIB.NETCLASS.Toolkit.Logger
 
 Partial Public Class NETCUS
 
@@ -89,7 +89,44 @@ Partial Public Class NETCUS
                                    Async Sub(HTTP_RESPONSE As String,
                                        HTTP_ERR As Exception,
                                        HTTP_MAP_ARRAY As MAPPED_ARRAY)
-
+                                       ' The flow of the user import (NETCUS.HTTP.vb): a transport error
+                                       ' retries the same page, a reply is handed on with Nothing, a page
+                                       ' with records is saved in one transaction and then
+                                       ' "CALL-IT-AGAIN!" asks for the next page; an empty page ends.
+                                       Dim ACTION_STATE As Boolean = False
+                                       Try
+                                           If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
+                                           If HTTP_MAP_ARRAY IsNot Nothing Then
+                                               CALLBACK_HANDLER(Nothing)
+                                               If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then
+                                                   RESPONSE_DATA = New String() {HTTP_RESPONSE}
+                                                   Using LOCAL_SQL As New SqlClient.SqlConnection(NETLIB.NETCLASS.NETRC.AppConfig._SQL_CONNECTION_STRING)
+                                                       Await LOCAL_SQL.OpenAsync()
+                                                       Using MODULE_TRANSACTION As SqlClient.SqlTransaction = LOCAL_SQL.BeginTransaction
+                                                           Try
+                                                               Await Task.Run(Sub()
+                                                                                  Sql.Import._INV_UOM_CONVERSION.CUS_SAVE(RESPONSE_DATA, LOCAL_SQL, MODULE_TRANSACTION)
+                                                                                  MODULE_TRANSACTION.Commit()
+                                                                              End Sub)
+                                                               ACTION_STATE = True
+                                                               PROGRESS_HANDLER(PROGRESS_LABEL, "Record saved.", Now)
+                                                           Catch ex As Exception
+                                                               ' A failed save or commit is rolled back and
+                                                               ' reported, not retried.
+                                                               MODULE_TRANSACTION.Rollback()
+                                                               VAR_REPORT_ERROR(ex, 0, False)
+                                                               PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
+                                                           End Try
+                                                       End Using
+                                                   End Using
+                                               End If
+                                           End If
+                                       Catch ex As Exception
+                                           VAR_REPORT_ERROR(ex, 0, False)
+                                           PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
+                                           FAILURE_RETRY_HANDLER()
+                                       End Try
+                                       If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
                                    End Sub,
                                    PARENT_FORM, 20000)
 
@@ -215,6 +252,25 @@ Partial Public Class NETCUS
                             End Using
                         End If
 
+                        CUS_SEND_REQUEST(HTTP_URL, "", HTTP_REQUEST,
+                                   Sub(HTTP_RESPONSE As String,
+                                       HTTP_ERR As Exception,
+                                       HTTP_MAP_ARRAY As MAPPED_ARRAY)
+                                       Try
+                                           ' A transport error or an answer without IS_SUCCESS TRUE
+                                           ' leaves the rows pending and retries the whole upload.
+                                           If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
+                                           If HTTP_MAP_ARRAY Is Nothing OrElse HTTP_MAP_ARRAY.VAR_READ_AS_STRING("IS_SUCCESS") <> "TRUE" Then Throw New Exception(HTTP_RESPONSE)
+                                           SUCCESS_OPERATION_HANDLER()
+                                           PROGRESS_HANDLER(PROGRESS_LABEL, "Records synchronized.", Now)
+                                           CALLBACK_HANDLER(Nothing)
+                                       Catch ex As Exception
+                                           VAR_REPORT_ERROR(ex, 0, False)
+                                           PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
+                                           FAILURE_RETRY_HANDLER()
+                                       End Try
+                                   End Sub,
+                                   PARENT_FORM, 20000)
 
                     Catch ex As Exception
                         VAR_REPORT_ERROR(ex, 0, False)
@@ -241,7 +297,6 @@ Partial Public Class NETCUS
                     Dim PROGRESS_LABEL As String = "Category Product"
                     Dim COUNT As Integer = 0
                     Dim SELECTED_RECORDS As DataSet = Nothing
-                    Dim SYNCHRONIZED_DATE As DateTime
 
                     Dim FAILURE_RETRY_HANDLER As Action =
                         Sub()
@@ -255,13 +310,23 @@ Partial Public Class NETCUS
                                                                              RETRY_COUNT),
                                                       PROGRESS_HANDLER)
                         End Sub
-                    ' This marks product records as synchronized using SYNCHRONIZED_DATE.
+                    Dim STATE As New ProductSyncState With {.ErrorCallback = CALLBACK_HANDLER, .ProgressCallback = PROGRESS_HANDLER,
+                                                            .ParentForm = PARENT_FORM, .Endpoint = PROGRESS_LABEL, .RetryCount = RETRY_COUNT}
+                    ' This marks each product row that was read as synchronized, with its own id
+                    ' and dates.
                     Dim SUCCESS_OPERATION_HANDLER As Action =
                         Sub()
-                            Sql._SYNC._PRODUCT.CUS_SYNCHRONIZED(SYNCHRONIZED_DATE, Nothing, Nothing)
+                            STATE.SyncProductRecords()
                         End Sub
-
-
+                    Try
+                        STATE.CompletionHandler = SUCCESS_OPERATION_HANDLER
+                        STATE.BuildProductParams()
+                        CUS_SEND_REQUEST(HTTP_URL, "", STATE.ParamString, AddressOf STATE.HandleResponse, PARENT_FORM, 20000)
+                    Catch ex As Exception
+                        VAR_REPORT_ERROR(ex, 0, False)
+                        PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
+                        FAILURE_RETRY_HANDLER()
+                    End Try
                 End Sub
 
             End Class

@@ -1,5 +1,5 @@
 Imports NETLIB.NETCLASS.NETRC
-Imports NETLIB.NETCLASS.ErrorHandling
+Imports NETLIB.NETCLASS.Toolkit
 
 Partial Public Class NETCUS
     Partial Public Class HttpSync
@@ -42,7 +42,7 @@ Partial Public Class NETCUS
                                 While CR.Read
                                     ' The ID is logged before the check, so skipped rows are
                                     ' logged too.
-                                    Call ChangeLog.VAR_COMMENTS("CAT_PRODUCT_ID", CR.Item("CAT_PRODUCT_ID"))
+                                    Call Logger.VAR_COMMENTS("CAT_PRODUCT_ID", CR.Item("CAT_PRODUCT_ID"))
                                     ' Rows with a product ID of zero or less add no
                                     ' parameters, but the counter below still counts them.
                                     If CR.Item("CAT_PRODUCT_ID") > 0 Then
@@ -84,9 +84,19 @@ Partial Public Class NETCUS
                     End Sub
 
                     Public Async Sub HandleResponse(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As _ARRAY.MAPPED_ARRAY)
-                        ' Every response, success or not, goes through the failure-and-retry
-                        ' check, and its result replaces RetryCount.
-                        Me.RetryCount = CInt(HttpSync._SYNC.CUS_FAILURE_AND_RETRY(HTTP_RESPONSE, Me.RetryCount, Me.ParentForm, AddressOf Resynchronize, Me.ProgressCallback))
+                        ' Only an answer with IS_SUCCESS TRUE marks the rows. A transport error or
+                        ' any other answer goes through the failure-and-retry check.
+                        Try
+                            If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
+                            If HTTP_MAP_ARRAY Is Nothing OrElse HTTP_MAP_ARRAY.VAR_READ_AS_STRING("IS_SUCCESS") <> "TRUE" Then Throw New Exception(HTTP_RESPONSE)
+                            Me.CompletionHandler()
+                            Me.ProgressCallback(Me.Endpoint, "Records synchronized.", Now)
+                            Me.ErrorCallback(Nothing)
+                        Catch ex As Exception
+                            Logger.VAR_REPORT_ERROR(ex, 0, False)
+                            Me.ProgressCallback(Me.Endpoint, ex.Message, Now)
+                            Me.RetryOnFailure()
+                        End Try
                     End Sub
 
                     ''' <summary>
@@ -145,7 +155,7 @@ Partial Public Class NETCUS
                     End Sub
 
                     Public Sub BuildReturnParams()
-                        Me.Dataset = Sql._SYNC._SALES.CUS_SYNCHRONIZER(Nothing, Nothing)
+                        Me.Dataset = Sql._SYNC._RETURN.CUS_SYNCHRONIZER(Nothing, Nothing)
 
                         If Not _DATASET.REF_EMPTY(Me.Dataset) Then
                             Using CR As DataTableReader = Me.Dataset.CreateDataReader
@@ -183,15 +193,43 @@ Partial Public Class NETCUS
                     End Sub
 
                     Public Async Sub HandleResponse(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As _ARRAY.MAPPED_ARRAY)
-                        ' Every response goes through the failure-and-retry check, and its
-                        ' result replaces RetryCount.
-                        Me.RetryCount = CInt(HttpSync._SYNC.CUS_FAILURE_AND_RETRY(HTTP_RESPONSE, Me.RetryCount, Me.ParentForm, AddressOf Resynchronize, Me.ProgressCallback))
+                        ' Only an answer with IS_SUCCESS TRUE marks the rows. A transport error or
+                        ' any other answer goes through the failure-and-retry check.
+                        Try
+                            If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
+                            If HTTP_MAP_ARRAY Is Nothing OrElse HTTP_MAP_ARRAY.VAR_READ_AS_STRING("IS_SUCCESS") <> "TRUE" Then Throw New Exception(HTTP_RESPONSE)
+                            Me.CompletionHandler()
+                            Me.ProgressCallback(Me.Endpoint, "Records synchronized.", Now)
+                            Me.ErrorCallback(Nothing)
+                        Catch ex As Exception
+                            Logger.VAR_REPORT_ERROR(ex, 0, False)
+                            Me.ProgressCallback(Me.Endpoint, ex.Message, Now)
+                            Me.RetryOnFailure()
+                        End Try
                     End Sub
 
                 End Class
 
                 Public Shared Async Sub CUS_SYNCHRONIZER(ByVal CALLBACK_HANDLER As Action(Of Exception), ByVal PROGRESS_HANDLER As Action(Of String, String, Date), ByVal PARENT_FORM As Windows.Forms.Form, ByVal RETRY_COUNT As Integer)
-
+                    Dim STATE As New PushState With {.ErrorCallback = CALLBACK_HANDLER, .ProgressCallback = PROGRESS_HANDLER,
+                                                     .ParentForm = PARENT_FORM, .Endpoint = "Sales Return", .RetryCount = RETRY_COUNT}
+                    ' Each row that was read is marked synchronized by its own dates, as the sales
+                    ' upload does.
+                    STATE.CompletionHandler = Sub()
+                                                  Using CR As DataTableReader = STATE.Dataset.CreateDataReader
+                                                      While CR.Read
+                                                          Sql._SYNC._RETURN.CUS_SYNCHRONIZED(CR.Item("REC_TRANS_DATE"), CR.Item("REC_TRANS_LAST_UPDATE"), Nothing, Nothing)
+                                                      End While
+                                                  End Using
+                                              End Sub
+                    Try
+                        STATE.BuildReturnParams()
+                        NETCC._HTTP_BRIDGE.CUS_SEND_REQUEST(NETSET.SERVER_URL & "/Category/return/sync", "", STATE.ParamString, AddressOf STATE.HandleResponse, PARENT_FORM, 20000)
+                    Catch ex As Exception
+                        Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        PROGRESS_HANDLER(STATE.Endpoint, ex.Message, Now)
+                        STATE.RetryOnFailure()
+                    End Try
                 End Sub
             End Class
         End Class

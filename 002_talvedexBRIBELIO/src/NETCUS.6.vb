@@ -3,9 +3,9 @@ Partial Public Class NETCUS
         Partial Public Class _SYNC
             Partial Public Class _SHIFT
                 ''' <summary>
-                ''' Per-run state for one shift upload: the request parameters built from pending
-                ''' shift rows, the retry count, and the cut-off date later used to mark cash
-                ''' breakdowns as synchronized.
+                ''' Per-run state for one shift upload: the request body built from pending shift
+                ''' rows (Endpoint, not an address), the progress label (Endpoint2), the retry count,
+                ''' and the cut-off date later used to mark the shifts as synchronized.
                 ''' </summary>
                 Friend Class ShiftRunState
                     Public RecordCount As Integer
@@ -95,8 +95,8 @@ Partial Public Class NETCUS
                     ''' the default Date value, and that is what gets passed as the
                     ''' synchronized-up-to date.
                     ''' </summary>
-                    Public Sub NotifyCashBreakDown()
-                        NETCUS.Sql._SYNC._CASH_BREAK_DOWN.CUS_SYNCHRONIZED(LastModified, Nothing, Nothing)
+                    Public Sub NotifyShiftSynchronized()
+                        NETCUS.Sql._SYNC._SHIFT.CUS_SYNCHRONIZED(LastModified, Nothing, Nothing)
                     End Sub
                 End Class
             End Class

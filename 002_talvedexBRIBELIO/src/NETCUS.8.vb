@@ -1,6 +1,6 @@
 Imports System.Data.SqlClient
 Imports NETLIB.NETCLASS.NETRC
-Imports NETLIB.NETCLASS.ErrorHandling
+Imports NETLIB.NETCLASS.Toolkit
 Partial Public Class NETCUS
     Partial Public Class Sql
         Partial Public Class Import
@@ -34,7 +34,7 @@ Partial Public Class NETCUS
                         For i As Integer = 0 To _REC_URIGHTS_ID.Length - 1 Step 1
                             ' A new command is built for each row so that parameters from the
                             ' previous row never pile up in the collection.
-                            Using _SQL_COMMAND As SqlClient.SqlCommand = SqlExecutor._COMMAND.REF_SET_CONNECTION("",
+                            Using _SQL_COMMAND As SqlClient.SqlCommand = SqlHelpers._COMMAND.REF_SET_CONNECTION("",
                                                                                              SQL_CONNECTION,
                                                                                              SQL_TRANSACTION,
                                                                                              Nothing)
@@ -45,19 +45,19 @@ Partial Public Class NETCUS
 
                                 ' REF_ADD returns the collection, and that return value is kept
                                 ' for the next call.
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_URIGHTS_ID", SqlDbType.Int, _REC_URIGHTS_ID(i), ParameterDirection.Input, -1, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_URIGHTS_REC_UROLE_ID", SqlDbType.Int, _REC_URIGHTS_REC_UROLE_ID(i), ParameterDirection.Input, -1, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_URIGHTS_CAT_MODULE_ID", SqlDbType.Int, _REC_URIGHTS_CAT_MODULE_ID(i), ParameterDirection.Input, -1, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_URIGHTS_ALLOW_EDIT", SqlDbType.TinyInt, _REC_URIGHTS_ALLOW_EDIT(i), ParameterDirection.Input, -1, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_URIGHTS_ALLOW_VIEW", SqlDbType.TinyInt, _REC_URIGHTS_ALLOW_VIEW(i), ParameterDirection.Input, -1, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_URIGHTS_ID", SqlDbType.Int, _REC_URIGHTS_ID(i), ParameterDirection.Input, -1, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_URIGHTS_REC_UROLE_ID", SqlDbType.Int, _REC_URIGHTS_REC_UROLE_ID(i), ParameterDirection.Input, -1, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_URIGHTS_CAT_MODULE_ID", SqlDbType.Int, _REC_URIGHTS_CAT_MODULE_ID(i), ParameterDirection.Input, -1, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_URIGHTS_ALLOW_EDIT", SqlDbType.TinyInt, _REC_URIGHTS_ALLOW_EDIT(i), ParameterDirection.Input, -1, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_URIGHTS_ALLOW_VIEW", SqlDbType.TinyInt, _REC_URIGHTS_ALLOW_VIEW(i), ParameterDirection.Input, -1, -1, -1, True)
 
-                                SqlExecutor.REF_EXECUTE_NON_QUERY(_SQL_COMMAND, Nothing, 0, True, False, False)
+                                SqlHelpers.REF_EXECUTE_NON_QUERY(_SQL_COMMAND, Nothing, 0, True, False, False)
                             End Using
                         Next
                     Catch ex As Exception
                         ' The error is logged and then rethrown so the caller can roll back the
                         ' transaction it passed in.
-                        ChangeLog.VAR_REPORT_ERROR(ex, 10, False)
+                        Logger.VAR_REPORT_ERROR(ex, 10, False)
                         Throw ex
                     End Try
                 End Sub
@@ -85,7 +85,7 @@ Partial Public Class NETCUS
                         ' An empty ID array means no procedure call, and the method returns
                         ' without error.
                         For i As Integer = 0 To _REC_UROLE_ID.Length - 1 Step 1
-                            Using _SQL_COMMAND As SqlClient.SqlCommand = SqlExecutor._COMMAND.REF_SET_CONNECTION("",
+                            Using _SQL_COMMAND As SqlClient.SqlCommand = SqlHelpers._COMMAND.REF_SET_CONNECTION("",
                                                                                              SQL_CONNECTION,
                                                                                              SQL_TRANSACTION,
                                                                                              Nothing)
@@ -94,14 +94,14 @@ Partial Public Class NETCUS
                                 _SQL_COMMAND.CommandType = CommandType.StoredProcedure
                                 _SQL_COMMAND.CommandText = "IMP_BASE_UserRole_SAVE"
 
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_UROLE_ID", SqlDbType.Int, _REC_UROLE_ID(i), ParameterDirection.Input, -1, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_UROLE_DESCRIPTION", SqlDbType.NVarChar, _REC_UROLE_DESCRIPTION(i), ParameterDirection.Input, 50, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_UROLE_ID", SqlDbType.Int, _REC_UROLE_ID(i), ParameterDirection.Input, -1, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_UROLE_DESCRIPTION", SqlDbType.NVarChar, _REC_UROLE_DESCRIPTION(i), ParameterDirection.Input, 50, -1, -1, True)
 
-                                SqlExecutor.REF_EXECUTE_NON_QUERY(_SQL_COMMAND, Nothing, 0, True, False, False)
+                                SqlHelpers.REF_EXECUTE_NON_QUERY(_SQL_COMMAND, Nothing, 0, True, False, False)
                             End Using
                         Next
                     Catch ex As Exception
-                        ChangeLog.VAR_REPORT_ERROR(ex, 10, False)
+                        Logger.VAR_REPORT_ERROR(ex, 10, False)
                         Throw ex
                     End Try
                 End Sub
@@ -137,7 +137,7 @@ Partial Public Class NETCUS
                         ' The ID array alone drives the loop. Extra entries in the other arrays
                         ' are ignored, and missing ones raise an exception.
                         For i As Integer = 0 To _CAT_VENDOR_ID.Length - 1 Step 1
-                            Using _SQL_COMMAND As SqlClient.SqlCommand = SqlExecutor._COMMAND.REF_SET_CONNECTION("",
+                            Using _SQL_COMMAND As SqlClient.SqlCommand = SqlHelpers._COMMAND.REF_SET_CONNECTION("",
                                                                                              SQL_CONNECTION,
                                                                                              SQL_TRANSACTION,
                                                                                              Nothing)
@@ -146,22 +146,22 @@ Partial Public Class NETCUS
                                 _SQL_COMMAND.CommandType = CommandType.StoredProcedure
                                 _SQL_COMMAND.CommandText = "IMP_BASE_Vendor_SAVE"
 
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_ID", SqlDbType.Int, _CAT_VENDOR_ID(i), ParameterDirection.Input, -1, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_CODE", SqlDbType.NVarChar, _CAT_VENDOR_CODE(i), ParameterDirection.Input, 50, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_DESCRIPTION", SqlDbType.NVarChar, _CAT_VENDOR_DESCRIPTION(i), ParameterDirection.Input, 500, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_ADDRESS", SqlDbType.NVarChar, _CAT_VENDOR_ADDRESS(i), ParameterDirection.Input, 50, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_WEBSITE", SqlDbType.NVarChar, _CAT_VENDOR_WEBSITE(i), ParameterDirection.Input, 250, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_MOBILE", SqlDbType.NVarChar, _CAT_VENDOR_MOBILE(i), ParameterDirection.Input, 50, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_PHONE", SqlDbType.NVarChar, _CAT_VENDOR_PHONE(i), ParameterDirection.Input, 50, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_EMAIL", SqlDbType.NVarChar, _CAT_VENDOR_EMAIL(i), ParameterDirection.Input, 50, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_IS_ACTIVE", SqlDbType.TinyInt, _CAT_VENDOR_IS_ACTIVE(i), ParameterDirection.Input, -1, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_TIN", SqlDbType.NVarChar, _CAT_VENDOR_TIN(i), ParameterDirection.Input, 50, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_ID", SqlDbType.Int, _CAT_VENDOR_ID(i), ParameterDirection.Input, -1, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_CODE", SqlDbType.NVarChar, _CAT_VENDOR_CODE(i), ParameterDirection.Input, 50, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_DESCRIPTION", SqlDbType.NVarChar, _CAT_VENDOR_DESCRIPTION(i), ParameterDirection.Input, 500, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_ADDRESS", SqlDbType.NVarChar, _CAT_VENDOR_ADDRESS(i), ParameterDirection.Input, 50, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_WEBSITE", SqlDbType.NVarChar, _CAT_VENDOR_WEBSITE(i), ParameterDirection.Input, 250, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_MOBILE", SqlDbType.NVarChar, _CAT_VENDOR_MOBILE(i), ParameterDirection.Input, 50, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_PHONE", SqlDbType.NVarChar, _CAT_VENDOR_PHONE(i), ParameterDirection.Input, 50, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_EMAIL", SqlDbType.NVarChar, _CAT_VENDOR_EMAIL(i), ParameterDirection.Input, 50, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_IS_ACTIVE", SqlDbType.TinyInt, _CAT_VENDOR_IS_ACTIVE(i), ParameterDirection.Input, -1, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_CAT_VENDOR_TIN", SqlDbType.NVarChar, _CAT_VENDOR_TIN(i), ParameterDirection.Input, 50, -1, -1, True)
 
-                                SqlExecutor.REF_EXECUTE_NON_QUERY(_SQL_COMMAND, Nothing, 0, True, False, False)
+                                SqlHelpers.REF_EXECUTE_NON_QUERY(_SQL_COMMAND, Nothing, 0, True, False, False)
                             End Using
                         Next
                     Catch ex As Exception
-                        ChangeLog.VAR_REPORT_ERROR(ex, 10, False)
+                        Logger.VAR_REPORT_ERROR(ex, 10, False)
                         Throw ex
                     End Try
                 End Sub
@@ -178,12 +178,12 @@ Partial Public Class NETCUS
                 ''' </summary>
                 Public Shared Sub CUS_TRUNCATE()
                     Try
-                        Using _SQL_CONNECTION As SqlClient.SqlConnection = SqlExecutor._CONNECTION.REF_CONNECT("", 0, False, False, False, False)
+                        Using _SQL_CONNECTION As SqlClient.SqlConnection = SqlHelpers._CONNECTION.REF_CONNECT("", 0, False, False, False, False)
                             ' BeginTransaction on this connection makes the procedure's changes
                             ' all-or-nothing.
                             Using _SQL_TRANSACTION As SqlClient.SqlTransaction = _SQL_CONNECTION.BeginTransaction
                                 Try
-                                    Using _SQL_COMMAND As SqlClient.SqlCommand = SqlExecutor._COMMAND.REF_SET_CONNECTION("",
+                                    Using _SQL_COMMAND As SqlClient.SqlCommand = SqlHelpers._COMMAND.REF_SET_CONNECTION("",
                                                                                                      _SQL_CONNECTION,
                                                                                                      _SQL_TRANSACTION,
                                                                                                      Nothing)
@@ -192,7 +192,7 @@ Partial Public Class NETCUS
                                         _SQL_COMMAND.CommandType = CommandType.StoredProcedure
                                         _SQL_COMMAND.CommandText = "IMP_IMPORT_RESET"
 
-                                        SqlExecutor.REF_EXECUTE_NON_QUERY(_SQL_COMMAND, Nothing, 0, True, False, False)
+                                        SqlHelpers.REF_EXECUTE_NON_QUERY(_SQL_COMMAND, Nothing, 0, True, False, False)
                                     End Using
                                     ' Commit sits inside the inner Try, so a failing execute skips
                                     ' it and goes to the rollback.
@@ -207,7 +207,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' This outer handler receives failures from opening the connection or
                         ' beginning the transaction.
-                        ChangeLog.VAR_REPORT_ERROR(ex, 10, False)
+                        Logger.VAR_REPORT_ERROR(ex, 10, False)
                         Throw ex
                     End Try
                 End Sub
@@ -216,10 +216,10 @@ Partial Public Class NETCUS
                 ''' </summary>
                 Public Shared Sub CUS_REPLACE(ByVal REPLACE_MODE As Integer)
                     Try
-                        Using _SQL_CONNECTION As SqlClient.SqlConnection = SqlExecutor._CONNECTION.REF_CONNECT("", 0, False, False, False, False)
+                        Using _SQL_CONNECTION As SqlClient.SqlConnection = SqlHelpers._CONNECTION.REF_CONNECT("", 0, False, False, False, False)
                             Using _SQL_TRANSACTION As SqlClient.SqlTransaction = _SQL_CONNECTION.BeginTransaction
                                 Try
-                                    Using _SQL_COMMAND As SqlClient.SqlCommand = SqlExecutor._COMMAND.REF_SET_CONNECTION("",
+                                    Using _SQL_COMMAND As SqlClient.SqlCommand = SqlHelpers._COMMAND.REF_SET_CONNECTION("",
                                                                                                      _SQL_CONNECTION,
                                                                                                      _SQL_TRANSACTION,
                                                                                                      Nothing)
@@ -236,7 +236,7 @@ Partial Public Class NETCUS
                                             _SQL_COMMAND.CommandText = "IMP_IMPORT_REPLACE_03"
                                         End If
 
-                                        SqlExecutor.REF_EXECUTE_NON_QUERY(_SQL_COMMAND, Nothing, 0, True, False, False)
+                                        SqlHelpers.REF_EXECUTE_NON_QUERY(_SQL_COMMAND, Nothing, 0, True, False, False)
                                     End Using
                                     ' The commit runs only after the chosen procedure completes
                                     ' without an exception.
@@ -247,7 +247,7 @@ Partial Public Class NETCUS
                             End Using
                         End Using
                     Catch ex As Exception
-                        ChangeLog.VAR_REPORT_ERROR(ex, 10, False)
+                        Logger.VAR_REPORT_ERROR(ex, 10, False)
                         Throw ex
                     End Try
                 End Sub
@@ -282,7 +282,7 @@ Partial Public Class NETCUS
                         ' All eight arrays are indexed by i, and each must have at least as many
                         ' entries as the ID array.
                         For i As Integer = 0 To _REC_NEWSTOCK_ID.Length - 1 Step 1
-                            Using _SQL_COMMAND As SqlClient.SqlCommand = SqlExecutor._COMMAND.REF_SET_CONNECTION("",
+                            Using _SQL_COMMAND As SqlClient.SqlCommand = SqlHelpers._COMMAND.REF_SET_CONNECTION("",
                                                                                              SQL_CONNECTION,
                                                                                              SQL_TRANSACTION,
                                                                                              Nothing)
@@ -291,20 +291,20 @@ Partial Public Class NETCUS
                                 _SQL_COMMAND.CommandType = CommandType.StoredProcedure
                                 _SQL_COMMAND.CommandText = "IMP_INV_NewStock_SAVE"
 
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_ID", SqlDbType.Int, _REC_NEWSTOCK_ID(i), ParameterDirection.Input, -1, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_CODE", SqlDbType.NVarChar, _REC_NEWSTOCK_CODE(i), ParameterDirection.Input, 50, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_DATE", SqlDbType.DateTime, _REC_NEWSTOCK_DATE(i), ParameterDirection.Input, -1, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_TOTAL", SqlDbType.Decimal, _REC_NEWSTOCK_TOTAL(i), ParameterDirection.Input, -1, 18, 2, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_STATUSID", SqlDbType.Int, _REC_NEWSTOCK_STATUSID(i), ParameterDirection.Input, -1, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_REMARKS", SqlDbType.NVarChar, _REC_NEWSTOCK_REMARKS(i), ParameterDirection.Input, 4000, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_CAT_VENDOR_ID", SqlDbType.NVarChar, _REC_NEWSTOCK_CAT_VENDOR_ID(i), ParameterDirection.Input, 250, -1, -1, True)
-                                _SQL_PARAMETER = SqlExecutor._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_TAG", SqlDbType.NVarChar, _REC_NEWSTOCK_TAG(i), ParameterDirection.Input, 250, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_ID", SqlDbType.Int, _REC_NEWSTOCK_ID(i), ParameterDirection.Input, -1, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_CODE", SqlDbType.NVarChar, _REC_NEWSTOCK_CODE(i), ParameterDirection.Input, 50, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_DATE", SqlDbType.DateTime, _REC_NEWSTOCK_DATE(i), ParameterDirection.Input, -1, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_TOTAL", SqlDbType.Decimal, _REC_NEWSTOCK_TOTAL(i), ParameterDirection.Input, -1, 18, 2, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_STATUSID", SqlDbType.Int, _REC_NEWSTOCK_STATUSID(i), ParameterDirection.Input, -1, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_REMARKS", SqlDbType.NVarChar, _REC_NEWSTOCK_REMARKS(i), ParameterDirection.Input, 4000, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_CAT_VENDOR_ID", SqlDbType.NVarChar, _REC_NEWSTOCK_CAT_VENDOR_ID(i), ParameterDirection.Input, 250, -1, -1, True)
+                                _SQL_PARAMETER = SqlHelpers._PARAM.REF_ADD(_SQL_PARAMETER, "PARAM_REC_NEWSTOCK_TAG", SqlDbType.NVarChar, _REC_NEWSTOCK_TAG(i), ParameterDirection.Input, 250, -1, -1, True)
 
-                                SqlExecutor.REF_EXECUTE_NON_QUERY(_SQL_COMMAND, Nothing, 0, True, False, False)
+                                SqlHelpers.REF_EXECUTE_NON_QUERY(_SQL_COMMAND, Nothing, 0, True, False, False)
                             End Using
                         Next
                     Catch ex As Exception
-                        ChangeLog.VAR_REPORT_ERROR(ex, 10, False)
+                        Logger.VAR_REPORT_ERROR(ex, 10, False)
                         Throw ex
                     End Try
                 End Sub

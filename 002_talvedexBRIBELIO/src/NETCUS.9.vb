@@ -1,10 +1,10 @@
 Option Strict Off
 
-Imports NETLIB.NETCLASS.ErrorHandling._ERROR
-Imports NETLIB.NETCLASS.ErrorHandling.ChangeLog
-Imports NETLIB.NETCLASS.NETRC.SqlExecutor
-Imports NETLIB.NETCLASS.NETRC.SqlExecutor._COMMAND
-Imports NETLIB.NETCLASS.NETRC.SqlExecutor._PARAM
+Imports NETLIB.NETCLASS.Toolkit._ERROR
+Imports NETLIB.NETCLASS.Toolkit.Logger
+Imports NETLIB.NETCLASS.NETRC.SqlHelpers
+Imports NETLIB.NETCLASS.NETRC.SqlHelpers._COMMAND
+Imports NETLIB.NETCLASS.NETRC.SqlHelpers._PARAM
 
 Partial Public Class NETCUS
     Partial Public Class Sql

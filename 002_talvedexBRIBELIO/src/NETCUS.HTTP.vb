@@ -72,7 +72,7 @@ Partial Public Class NETCUS
                         NETCC._HTTP_BRIDGE.CUS_SEND_REQUEST(REQUEST_URL, NONCE_URL, PARAM_BUILDER,
                         Async Sub(ByVal HTTP_RESPONSE As String,
                                   ByVal HTTP_ERR As Exception,
-                                  ByVal HTTP_MAP_ARRAY As ErrorHandling._ARRAY.MAPPED_ARRAY) '[EVENTS]
+                                  ByVal HTTP_MAP_ARRAY As Toolkit._ARRAY.MAPPED_ARRAY) '[EVENTS]
                             ' Set to True only after the save and commit finish. It decides
                             ' whether the caller is told to fetch the next page.
                             Dim ACTION_STATE As Boolean = False
@@ -123,7 +123,7 @@ Partial Public Class NETCUS
                                                         ' the next-page signal.
                                                         MODULE_TRANSACTION.Rollback()
                                                         '
-                                                        ErrorHandling.ChangeLog.VAR_REPORT_ERROR(ex, 0, False)
+                                                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                                                         PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                                                         ACTION_STATE = False
                                                     End Try
@@ -135,7 +135,7 @@ Partial Public Class NETCUS
                             Catch ex As Exception
                                 ' Catches transport errors and any failure outside the transaction
                                 ' block. Logs it, shows it, then retries through FAILED_ACTION.
-                                ErrorHandling.ChangeLog.VAR_REPORT_ERROR(ex, 0, False)
+                                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                                 PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                                 FAILED_ACTION.Invoke()
                             End Try
@@ -148,7 +148,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' Reached only if something fails before or while handing off the request.
                         ' It retries the same page.
-                        ErrorHandling.ChangeLog.VAR_REPORT_ERROR(ex, 0, False)
+                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                         PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                         FAILED_ACTION.Invoke()
                     End Try
@@ -200,7 +200,7 @@ Partial Public Class NETCUS
                         NETCC._HTTP_BRIDGE.CUS_SEND_REQUEST(REQUEST_URL, NONCE_URL, PARAM_BUILDER,
                         Async Sub(ByVal HTTP_RESPONSE As String,
                                   ByVal HTTP_ERR As Exception,
-                                  ByVal HTTP_MAP_ARRAY As ErrorHandling._ARRAY.MAPPED_ARRAY) '[EVENTS]
+                                  ByVal HTTP_MAP_ARRAY As Toolkit._ARRAY.MAPPED_ARRAY) '[EVENTS]
                             Dim ACTION_STATE As Boolean = False
                             Try
                                 If HTTP_ERR IsNot Nothing Then
@@ -234,7 +234,7 @@ Partial Public Class NETCUS
                                                         ' retry and no next-page signal.
                                                         MODULE_TRANSACTION.Rollback()
                                                         '
-                                                        ErrorHandling.ChangeLog.VAR_REPORT_ERROR(ex, 0, False)
+                                                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                                                         PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                                                         ACTION_STATE = False
                                                     End Try
@@ -244,7 +244,7 @@ Partial Public Class NETCUS
                                     End If
                                 End If
                             Catch ex As Exception
-                                ErrorHandling.ChangeLog.VAR_REPORT_ERROR(ex, 0, False)
+                                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                                 PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                                 ' Transport or other failures outside the transaction retry the
                                 ' same page.
@@ -256,7 +256,7 @@ Partial Public Class NETCUS
                             End If
                         End Sub, PARENT_FORM, 20000)
                     Catch ex As Exception
-                        ErrorHandling.ChangeLog.VAR_REPORT_ERROR(ex, 0, False)
+                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                         PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                         FAILED_ACTION.Invoke()
                     End Try
@@ -304,7 +304,7 @@ Partial Public Class NETCUS
                         NETCC._HTTP_BRIDGE.CUS_SEND_REQUEST(REQUEST_URL, NONCE_URL, PARAM_BUILDER,
                         Async Sub(ByVal HTTP_RESPONSE As String,
                                   ByVal HTTP_ERR As Exception,
-                                  ByVal HTTP_MAP_ARRAY As ErrorHandling._ARRAY.MAPPED_ARRAY) '[EVENTS]
+                                  ByVal HTTP_MAP_ARRAY As Toolkit._ARRAY.MAPPED_ARRAY) '[EVENTS]
                             Dim ACTION_STATE As Boolean = False
                             Try
                                 If HTTP_ERR IsNot Nothing Then
@@ -337,7 +337,7 @@ Partial Public Class NETCUS
                                                         ' retry and no next-page signal.
                                                         MODULE_TRANSACTION.Rollback()
                                                         '
-                                                        ErrorHandling.ChangeLog.VAR_REPORT_ERROR(ex, 0, False)
+                                                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                                                         PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                                                         ACTION_STATE = False
                                                     End Try
@@ -347,7 +347,7 @@ Partial Public Class NETCUS
                                     End If
                                 End If
                             Catch ex As Exception
-                                ErrorHandling.ChangeLog.VAR_REPORT_ERROR(ex, 0, False)
+                                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                                 PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                                 ' Failures outside the transaction retry the same page.
                                 FAILED_ACTION.Invoke()
@@ -358,7 +358,7 @@ Partial Public Class NETCUS
                             End If
                         End Sub, PARENT_FORM, 20000)
                     Catch ex As Exception
-                        ErrorHandling.ChangeLog.VAR_REPORT_ERROR(ex, 0, False)
+                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                         PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                         FAILED_ACTION.Invoke()
                     End Try

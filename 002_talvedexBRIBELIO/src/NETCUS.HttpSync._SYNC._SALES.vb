@@ -12,7 +12,7 @@ Partial Public Class NETCUS
                                                          , ByVal PROGRESS_HANDLER As Action(Of String, String, DateTime) _
                                                          , ByVal PARENT_FORM As Form _
                                                          , ByVal RETRY_COUNT As Integer)
-                    Dim HTTP_RESPONSE_BEFORE As String = Nothing
+                    Dim PROGRESS_LABEL As String = "Sales"
                     ' Each pass over the dataset adds one per row: three rows give 3 after
                     ' building the parameters and 6 once they are also marked synchronized.
                     Dim HTTP_RESULT_DATA As Integer = 0
@@ -27,7 +27,7 @@ Partial Public Class NETCUS
                                                          ' The count returned by CUS_FAILURE_AND_RETRY
                                                          ' replaces RETRY_COUNT, and the re-entry reuses the
                                                          ' same handlers and parent form.
-                                                         RETRY_COUNT = CInt(NETCUS.HttpSync._SYNC.CUS_FAILURE_AND_RETRY(HTTP_RESPONSE_BEFORE, RETRY_COUNT, PARENT_FORM, Sub() CUS_SYNCHRONIZER(CALLBACK_HANDLER, PROGRESS_HANDLER, PARENT_FORM, RETRY_COUNT), PROGRESS_HANDLER))
+                                                         RETRY_COUNT = CInt(NETCUS.HttpSync._SYNC.CUS_FAILURE_AND_RETRY(PROGRESS_LABEL, RETRY_COUNT, PARENT_FORM, Sub() CUS_SYNCHRONIZER(CALLBACK_HANDLER, PROGRESS_HANDLER, PARENT_FORM, RETRY_COUNT), PROGRESS_HANDLER))
                                                      End Sub
                         ''----------------------------------------------------------------------------------------
                         Dim RECEIPT_SYNC As Action = Sub()
@@ -79,8 +79,13 @@ Partial Public Class NETCUS
                                                      End Sub
                         ''----------------------------------------------------------------------------------------
                         ''----------------------------------------------------------------------------------------
-                        Dim WHILE_FINISH As Action(Of String, Exception, NETLIB.NETCLASS.ErrorHandling._ARRAY.MAPPED_ARRAY) = Async Sub(HTTP_RESPONSE As String, HTTP_ERR As Exception, HTTP_MAP_ARRAY As NETLIB.NETCLASS.ErrorHandling._ARRAY.MAPPED_ARRAY)
+                        Dim WHILE_FINISH As Action(Of String, Exception, NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY) = Async Sub(HTTP_RESPONSE As String, HTTP_ERR As Exception, HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY)
                                                                                                                                    ''SYNCHRONIZED ALL DOCUMENTS SUCCEED.
+                                                                                                                                   ' Only an answer with IS_SUCCESS TRUE marks the rows; anything else leaves them
+                                                                                                                                   ' pending and retries.
+                                                                                                                                   Try
+                                                                                                                                       If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
+                                                                                                                                       If HTTP_MAP_ARRAY Is Nothing OrElse HTTP_MAP_ARRAY.VAR_READ_AS_STRING("IS_SUCCESS") <> "TRUE" Then Throw New Exception(HTTP_RESPONSE)
                                                                                                                                    Await Task.Run(Sub()
                                                                                                                                                       ' A new reader restarts from the first row of the
                                                                                                                                                       ' same dataset, so no second query runs between
@@ -96,9 +101,17 @@ Partial Public Class NETCUS
                                                                                                                                                           End While
                                                                                                                                                       End Using
                                                                                                                                                   End Sub)
+                                                                                                                                       PROGRESS_HANDLER(PROGRESS_LABEL, "Records synchronized.", Now)
+                                                                                                                                       CALLBACK_HANDLER(Nothing)
+                                                                                                                                   Catch ex As Exception
+                                                                                                                                       NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                                                                                                                                       PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
+                                                                                                                                       RETRY_ACTION()
+                                                                                                                                   End Try
                                                                                                                                End Sub
                         ''----------------------------------------------------------------------------------------
                         Await Task.Run(RECEIPT_SYNC)
+                        NETCLASS.NETCC._HTTP_BRIDGE.CUS_SEND_REQUEST(NETCLASS.NETSET.SERVER_URL & "/Category/sales/sync", "", SB_COMBINED_RESPONSE, WHILE_FINISH, PARENT_FORM, 20000)
                         ''----------------------------------------------------------------------------------------
                     Catch ex As Exception
                         ' After the Await the method resumes on the caller's context, so when

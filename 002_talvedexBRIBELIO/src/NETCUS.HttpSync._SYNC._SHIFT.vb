@@ -11,6 +11,31 @@ Partial Public Class NETCUS
                                               , ByVal PROGRESS_HANDLER As Action(Of String, String, DateTime) _
                                               , ByVal PARENT_FORM As Form _
                                               , ByVal RETRY_COUNT As Integer)
+                    Dim STATE As New ShiftRunState With {.CallbackHandler = CALLBACK_HANDLER, .OnComplete = PROGRESS_HANDLER,
+                                                         .OwnerForm = PARENT_FORM, .Endpoint2 = "Shift", .AttemptCount = RETRY_COUNT}
+                    Try
+                        STATE.BuildRequestParameters()
+                        NETLIB.NETCLASS.NETCC._HTTP_BRIDGE.CUS_SEND_REQUEST(NETLIB.NETCLASS.NETSET.SERVER_URL & "/Category/shift/sync", "", STATE.Endpoint,
+                            Sub(HTTP_RESPONSE As String, HTTP_ERR As Exception, HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY)
+                                ' Only an answer with IS_SUCCESS TRUE marks the shifts; anything else
+                                ' leaves them pending and retries.
+                                Try
+                                    If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
+                                    If HTTP_MAP_ARRAY Is Nothing OrElse HTTP_MAP_ARRAY.VAR_READ_AS_STRING("IS_SUCCESS") <> "TRUE" Then Throw New Exception(HTTP_RESPONSE)
+                                    STATE.NotifyShiftSynchronized()
+                                    PROGRESS_HANDLER(STATE.Endpoint2, "Records synchronized.", Now)
+                                    CALLBACK_HANDLER(Nothing)
+                                Catch ex As Exception
+                                    NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                                    PROGRESS_HANDLER(STATE.Endpoint2, ex.Message, Now)
+                                    STATE.RetryFailedSync()
+                                End Try
+                            End Sub, PARENT_FORM, 20000)
+                    Catch ex As Exception
+                        NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        PROGRESS_HANDLER(STATE.Endpoint2, ex.Message, Now)
+                        STATE.RetryFailedSync()
+                    End Try
                 End Sub
 
             End Class

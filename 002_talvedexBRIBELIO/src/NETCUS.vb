@@ -38,7 +38,7 @@ Partial Public Class NETCUS
 #Region "_BASE_CATEGORY"
             ''' <summary>
             ''' Fetches one page of product categories, sorted by ID in ascending order, and retries
-            ''' the same page when building or sending the request throws.
+            ''' the same page when building or sending the request throws or the transport fails.
             ''' </summary>
             Public Class _BASE_CATEGORY
 
@@ -72,7 +72,7 @@ Partial Public Class NETCUS
                                                      End Sub
 
                     ' Only exceptions thrown while the query is built or the send is started reach
-                    ' this Catch; the response callback runs outside this Try.
+                    ' this Catch; the response callback runs outside this Try and has its own.
                     Try
                         HTTP_QUERY = NETLIB.NETCLASS.NETRC.HttpParams.REF_ADD_PARAMETER(HTTP_QUERY, "PARAM_CAT_PRODCAT_ID", -9223372036854700000, True)
                         HTTP_QUERY = NETLIB.NETCLASS.NETRC.HttpParams.REF_ADD_PARAMETER(HTTP_QUERY, "PARAM_CAT_PRODCAT_DESCRIPTION", "#RAISE_FLAG:NULL;", True)
@@ -97,13 +97,48 @@ Partial Public Class NETCUS
                                                                             HTTP_QUERY, _
     Async Sub(HTTP_RESPONSE As String, _
     HTTP_ERR As Exception, _
-    HTTP_MAP_ARRAY As NETLIB.NETCLASS.ErrorHandling._ARRAY.MAPPED_ARRAY)
-
+    HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY)
+        ' The flow of the user import (NETCUS.HTTP.vb): a transport error retries the same page,
+        ' a reply is handed on with Nothing, a page with records is saved in one transaction and
+        ' then "CALL-IT-AGAIN!" asks for the next page, and a page with no records ends.
+        Dim ACTION_STATE As Boolean = False
+        Try
+            If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
+            If HTTP_MAP_ARRAY IsNot Nothing Then
+                CALLBACK_HANDLER(Nothing)
+                If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then
+                    PARAMETERS_LIST = New String() {HTTP_RESPONSE}
+                    Using LOCAL_SQL As New SqlClient.SqlConnection(NETLIB.NETCLASS.NETRC.AppConfig._SQL_CONNECTION_STRING)
+                        Await LOCAL_SQL.OpenAsync()
+                        Using MODULE_TRANSACTION As SqlClient.SqlTransaction = LOCAL_SQL.BeginTransaction
+                            Try
+                                Await Task.Run(Sub()
+                                                   NETCUS.Sql.Import._BASE_CATEGORY.CUS_SAVE(PARAMETERS_LIST, LOCAL_SQL, MODULE_TRANSACTION)
+                                                   MODULE_TRANSACTION.Commit()
+                                               End Sub)
+                                ACTION_STATE = True
+                                PROGRESS_HANDLER(PROGRESS_FUNCTION, "Record saved.", Now())
+                            Catch ex As Exception
+                                ' A failed save or commit is rolled back and reported, not retried.
+                                MODULE_TRANSACTION.Rollback()
+                                NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                                PROGRESS_HANDLER(PROGRESS_FUNCTION, ex.Message, Now())
+                            End Try
+                        End Using
+                    End Using
+                End If
+            End If
+        Catch ex As Exception
+            NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+            PROGRESS_HANDLER(PROGRESS_FUNCTION, ex.Message, Now())
+            RETRY_OP_HANDLER()
+        End Try
+        If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
                                                                             End Sub, PARENT_FORM, 20000L)
                     Catch ex As Exception
                         ' The error is logged and shown in the progress output before the retry is
                         ' scheduled, so each failed attempt leaves its own entries.
-                        NETLIB.NETCLASS.ErrorHandling.ChangeLog.VAR_REPORT_ERROR(ex, 0, False)
+                        NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                         PROGRESS_HANDLER(PROGRESS_FUNCTION, ex.Message, Now())
                         RETRY_OP_HANDLER()
                     End Try
@@ -167,11 +202,46 @@ Partial Public Class NETCUS
                                                                             HTTP_QUERY, _
     Async Sub(HTTP_RESPONSE As String, _
     HTTP_ERR As Exception, _
-    HTTP_MAP_ARRAY As NETLIB.NETCLASS.ErrorHandling._ARRAY.MAPPED_ARRAY)
-
+    HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY)
+        ' The flow of the user import (NETCUS.HTTP.vb): a transport error retries the same page,
+        ' a reply is handed on with Nothing, a page with records is saved in one transaction and
+        ' then "CALL-IT-AGAIN!" asks for the next page, and a page with no records ends.
+        Dim ACTION_STATE As Boolean = False
+        Try
+            If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
+            If HTTP_MAP_ARRAY IsNot Nothing Then
+                CALLBACK_HANDLER(Nothing)
+                If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then
+                    PARAMETERS_LIST = New String() {HTTP_RESPONSE}
+                    Using LOCAL_SQL As New SqlClient.SqlConnection(NETLIB.NETCLASS.NETRC.AppConfig._SQL_CONNECTION_STRING)
+                        Await LOCAL_SQL.OpenAsync()
+                        Using MODULE_TRANSACTION As SqlClient.SqlTransaction = LOCAL_SQL.BeginTransaction
+                            Try
+                                Await Task.Run(Sub()
+                                                   NETCUS.Sql.Import._BASE_PRICING_SCHEME.CUS_SAVE(PARAMETERS_LIST, LOCAL_SQL, MODULE_TRANSACTION)
+                                                   MODULE_TRANSACTION.Commit()
+                                               End Sub)
+                                ACTION_STATE = True
+                                PROGRESS_HANDLER(PROGRESS_FUNCTION, "Record saved.", Now())
+                            Catch ex As Exception
+                                ' A failed save or commit is rolled back and reported, not retried.
+                                MODULE_TRANSACTION.Rollback()
+                                NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                                PROGRESS_HANDLER(PROGRESS_FUNCTION, ex.Message, Now())
+                            End Try
+                        End Using
+                    End Using
+                End If
+            End If
+        Catch ex As Exception
+            NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+            PROGRESS_HANDLER(PROGRESS_FUNCTION, ex.Message, Now())
+            RETRY_OP_HANDLER()
+        End Try
+        If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
                                                                             End Sub, PARENT_FORM, 20000L)
                     Catch ex As Exception
-                        NETLIB.NETCLASS.ErrorHandling.ChangeLog.VAR_REPORT_ERROR(ex, 0, False)
+                        NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
                         PROGRESS_HANDLER(PROGRESS_FUNCTION, ex.Message, Now())
                         RETRY_OP_HANDLER()
                     End Try

@@ -1,18 +1,17 @@
 Imports System.Data.SqlClient
 Imports NETLIB.NETCLASS
-Imports NETLIB.NETCLASS.C
-Imports NETLIB.NETCLASS.ErrorHandling._VAR
-Imports NETLIB.NETCLASS.ErrorHandling.ChangeLog
-Imports NETLIB.NETCLASS.ErrorHandling._STR
-Imports NETLIB.NETCLASS.ErrorHandling._ERROR
-Imports NETLIB.NETCLASS.ErrorHandling._ARRAY
+Imports NETLIB.NETCLASS.Toolkit.VariableChecks
+Imports NETLIB.NETCLASS.Toolkit.Logger
+Imports NETLIB.NETCLASS.Toolkit.StringHelper
+Imports NETLIB.NETCLASS.Toolkit._ERROR
+Imports NETLIB.NETCLASS.Toolkit._ARRAY
 Imports NETLIB.NETCLASS.NETRC.RecordCrypto
 Imports NETLIB.NETCLASS.NETRC.AppConfig
 Imports NETLIB.NETCLASS.NETRC.HttpParams
 Imports NETLIB.NETCLASS.NETRC._JSON
-Imports NETLIB.NETCLASS.NETRC.SqlExecutor
-Imports NETLIB.NETCLASS.NETRC.SqlExecutor._COMMAND
-Imports NETLIB.NETCLASS.NETRC.SqlExecutor._PARAM
+Imports NETLIB.NETCLASS.NETRC.SqlHelpers
+Imports NETLIB.NETCLASS.NETRC.SqlHelpers._COMMAND
+Imports NETLIB.NETCLASS.NETRC.SqlHelpers._PARAM
 Imports NETLIB.NETCLASS.NETRC._DATASET._READER
 Imports NETLIB.NETCLASS.NETCC._HTTP_BRIDGE
 
@@ -94,7 +93,7 @@ Partial Public Class NETCUS
                                                                   '
                                                                   ' extract data
                                                                   '
-                                                                  TAG_DATA_RES = VAR_TAG_BETWEEN(HTTP_RESPONSE, "[**::", "::**]")
+                                                                  TAG_DATA_RES = VAR_TEXT_BETWEEN(HTTP_RESPONSE, "[**::", "::**]")
                                                                   If (VAR_IS_BLANK(TAG_DATA_RES) = False) Then
                                                                       ' Strips the tag block so only the JSON part is left
                                                                       ' for the checks below. For example,
@@ -104,25 +103,25 @@ Partial Public Class NETCUS
                                                                       ' TAG_DATA_RES.
                                                                       HTTP_RESPONSE = Replace(HTTP_RESPONSE, "[**::" + TAG_DATA_RES + "::**]", "")
                                                                       '
-                                                                      CODE_INTERNAL = VAR_TAG_BETWEEN(TAG_DATA_RES, "CODE_INTERNAL:", ";")
-                                                                      CODE_PHOENIX = VAR_TAG_BETWEEN(TAG_DATA_RES, "CODE_PHOENIX:", ";")
-                                                                      CODE_BILLER = VAR_TAG_BETWEEN(TAG_DATA_RES, "CODE_BILLER:", ";")
+                                                                      CODE_INTERNAL = VAR_TEXT_BETWEEN(TAG_DATA_RES, "CODE_INTERNAL:", ";")
+                                                                      CODE_PHOENIX = VAR_TEXT_BETWEEN(TAG_DATA_RES, "CODE_PHOENIX:", ";")
+                                                                      CODE_BILLER = VAR_TEXT_BETWEEN(TAG_DATA_RES, "CODE_BILLER:", ";")
                                                                       ' The text is converted to Double implicitly, so
                                                                       ' these three fields must be numeric in the
                                                                       ' response.
-                                                                      PRICE_TOTAL = VAR_TAG_BETWEEN(TAG_DATA_RES, "PRICE_TOTAL:", ";")
-                                                                      PRICE_DEBIT = VAR_TAG_BETWEEN(TAG_DATA_RES, "PRICE_DEBIT:", ";")
-                                                                      WALLET_POINT = VAR_TAG_BETWEEN(TAG_DATA_RES, "WALLET_POINT:", ";")
+                                                                      PRICE_TOTAL = VAR_TEXT_BETWEEN(TAG_DATA_RES, "PRICE_TOTAL:", ";")
+                                                                      PRICE_DEBIT = VAR_TEXT_BETWEEN(TAG_DATA_RES, "PRICE_DEBIT:", ";")
+                                                                      WALLET_POINT = VAR_TEXT_BETWEEN(TAG_DATA_RES, "WALLET_POINT:", ";")
                                                                   End If
                                                                   '
                                                                   ' check for system errors
                                                                   '
-                                                                  If (VAR_CONTAINS(HTTP_RESPONSE, ",""IS_SUCCESS"":""FALSE"",") = True) Then
+                                                                  If (Toolkit.StringHelper.VAR_CONTAINS(HTTP_RESPONSE, ",""IS_SUCCESS"":""FALSE"",") = True) Then
                                                                       ' The server's own failure flag is checked before
                                                                       ' the shape check. A response that reports failure
                                                                       ' is saved with its error message even when it would
                                                                       ' also fail the shape check.
-                                                                      CUS_TRANSACTION_RESULT(LinkerId, HTTP_RESPONSE, VAR_TAG_BETWEEN(HTTP_RESPONSE, "{""ERROR_MESSAGE"":""", ""","""), CODE_INTERNAL, CODE_PHOENIX, CODE_BILLER, PRICE_TOTAL, PRICE_DEBIT, WALLET_POINT)
+                                                                      CUS_TRANSACTION_RESULT(LinkerId, HTTP_RESPONSE, VAR_TEXT_BETWEEN(HTTP_RESPONSE, "{""ERROR_MESSAGE"":""", ""","""), CODE_INTERNAL, CODE_PHOENIX, CODE_BILLER, PRICE_TOTAL, PRICE_DEBIT, WALLET_POINT)
                                                                   End If
                                                                   '
                                                                   ' check for parsing errors

@@ -1,4 +1,4 @@
-Imports NETLIB.NETCLASS.ErrorHandling
+Imports NETLIB.NETCLASS.Toolkit
 Imports NETLIB.NETCLASS.NETRC
 
 Partial Public Class NETCUS

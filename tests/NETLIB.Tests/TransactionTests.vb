@@ -1,0 +1,117 @@
+Imports System.Data.SqlClient
+Imports System.IO
+Imports System.Net
+
+' talvedex.exe run as its users run it (under mono, with its own .exe.config) on one pending linker row.
+Public Class TransactionTests
+    Private Shared ReadOnly EXE_DIR As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "002_talvedexBRIBELIO", "src", "bin", "Debug", "net48"))
+
+    Private Shared Function Sql(text As String, ParamArray values() As Object) As DataTable
+        Using con As New SqlConnection(NETRC.AppConfig._SQL_CONNECTION_STRING), cmd As New SqlCommand(text, con), da As New SqlDataAdapter(cmd)
+            For i = 0 To values.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, values(i))
+            Next
+            Dim dt As New DataTable
+            da.Fill(dt)
+            Return dt
+        End Using
+    End Function
+
+    Private Shared Function Server(path As String, Optional body As String = "") As String
+        Using web As New WebClient()
+            Return web.UploadString("http://127.0.0.1:8099" & path, body)
+        End Using
+    End Function
+
+    Private Shared Function RunExe(exeDir As String) As Process
+        Dim info As New ProcessStartInfo("mono", """" & Path.Combine(exeDir, "talvedexBRIBELIO.exe") & """") With {.UseShellExecute = False, .WorkingDirectory = exeDir}
+        info.EnvironmentVariables("MONO_IOMAP") = "all"
+        Return Process.Start(info)
+    End Function
+
+    ' Queues one request, runs the program, and gives the row it wrote back.
+    Private Shared Function RunOnPendingRow(pricePaid As Decimal, Optional nextReply As String = "", Optional exeDir As String = Nothing) As DataRow
+        Server("/Test/reset", If(nextReply = "", "", "PARAM_NEXT_REPLY=" & Uri.EscapeDataString(nextReply)))
+        Sql("DELETE FROM REC_LINKER")
+        Sql("INSERT INTO REC_LINKER (REC_LINKER_MACHINE, REC_LINKER_STATUS, REC_LINKER_JSON_REQ, REC_LINKER_PRICE_PAID) VALUES (@p0, 1, @p1, @p2)", Environment.MachineName, "{""BILL"":""ACCT-7""}", pricePaid)
+        Using p = RunExe(If(exeDir, EXE_DIR))
+            Assert.True(p.WaitForExit(120000), "the program did not end")
+        End Using
+        Return Sql("SELECT * FROM REC_LINKER").Rows(0)
+    End Function
+
+    <Fact>
+    Public Sub PostsThePendingRequestAndWritesTheServersCodes()
+        Dim row = RunOnPendingRow(120D)
+        Assert.Equal(2, CInt(row("REC_LINKER_STATUS")))
+        Assert.False(String.IsNullOrEmpty(row("REC_LINKER_CODE_INTERNAL").ToString()))
+        Assert.Equal(120D, CDec(row("REC_LINKER_PRICE_DEBIT")))
+        Assert.Equal(880D, CDec(row("REC_LINKER_WALLET_BALANCE")))
+        Assert.Equal("", row("REC_LINKER_SYNC_RES").ToString())
+        Assert.StartsWith("{", row("REC_LINKER_JSON_RES").ToString())
+        Assert.Contains("""WALLET"":880", Server("/Test/state"))
+    End Sub
+
+    <Fact>
+    Public Sub RefusedRequestIsWrittenWithTheServersErrorText()
+        Dim row = RunOnPendingRow(5000D)
+        Assert.Equal(2, CInt(row("REC_LINKER_STATUS")))
+        Assert.False(String.IsNullOrEmpty(row("REC_LINKER_SYNC_RES").ToString()))
+        Assert.Contains(row("REC_LINKER_SYNC_RES").ToString(), row("REC_LINKER_JSON_RES").ToString())
+        Assert.Equal(0D, CDec(row("REC_LINKER_PRICE_DEBIT")))
+        Assert.Contains("""WALLET"":1000", Server("/Test/state"))
+    End Sub
+
+    <Fact>
+    Public Sub ReplyThatIsNotJsonIsWrittenAsTheResult()
+        Dim row = RunOnPendingRow(10D, "Service Unavailable")
+        Assert.Equal("Service Unavailable", row("REC_LINKER_SYNC_RES").ToString())
+    End Sub
+
+    <Fact>
+    Public Sub NoPendingRequestShowsAMessageAndEnds()
+        Server("/Test/reset")
+        Sql("DELETE FROM REC_LINKER")
+        Using p = RunExe(EXE_DIR)
+            ' The message box is the program's only window; xdotool answers it with Return.
+            Dim window = ""
+            For i = 1 To 60
+                window = Xdotool("search --name talvedexBRIBELIO").Split(CChar(vbLf))(0)
+                If window <> "" Then Exit For
+                Threading.Thread.Sleep(500)
+            Next
+            Assert.NotEqual("", window)
+            Assert.False(p.HasExited)
+            Xdotool("key --window " & window & " Return")
+            Assert.True(p.WaitForExit(30000), "the program did not end")
+        End Using
+        Assert.Contains("""TRANSACTIONS"":[]", Server("/Test/state"))
+    End Sub
+
+    Private Shared Function Xdotool(args As String) As String
+        Using p = Process.Start(New ProcessStartInfo("xdotool", args) With {.UseShellExecute = False, .RedirectStandardOutput = True, .RedirectStandardError = True})
+            Dim text = p.StandardOutput.ReadToEnd()
+            p.WaitForExit()
+            Return text.Trim()
+        End Using
+    End Function
+
+    <Fact>
+    Public Sub TransportErrorIsWrittenWithItsMessage()
+        ' A copy of the program whose CLIENT_ADDRESS is http://127.0.0.1:9, where nothing listens.
+        Dim copy = Path.Combine(Path.GetTempPath(), "talvedex_closed_port")
+        If Directory.Exists(copy) Then Directory.Delete(copy, True)
+        Directory.CreateDirectory(copy)
+        For Each f In Directory.GetFiles(EXE_DIR)
+            File.Copy(f, Path.Combine(copy, Path.GetFileName(f)))
+        Next
+        Dim config = Path.Combine(copy, "talvedexBRIBELIO.exe.config")
+        Dim doc = Xml.Linq.XDocument.Load(config)
+        doc...<add>.First(Function(a) a.@key = "CLIENT_ADDRESS").@value = "L5J/qbQGkJR5CbVjkZSfc0XgHuPwZ1a83pnqZpuiC76BFNtapLxYn5838v5ON6DX"
+        doc.Save(config)
+        Dim row = RunOnPendingRow(10D, exeDir:=copy)
+        Assert.Equal(2, CInt(row("REC_LINKER_STATUS")))
+        Assert.Equal("", row("REC_LINKER_JSON_RES").ToString())
+        Assert.False(String.IsNullOrEmpty(row("REC_LINKER_SYNC_RES").ToString()))
+    End Sub
+End Class
