@@ -383,8 +383,8 @@ Partial Public Class NETRC
                     Using eobjSqlCommand = _COMMAND.REF_SET_CONNECTION("", SQL_CONNECTION, SQL_TRANSACTION, Nothing)
                         With eobjSqlCommand
                             .CommandType = CommandType.Text
-                            .CommandText = "SELECT PARAMETER_NAME AS ""PARAMETER"", DATA_TYPE AS ""DBTYPE"", CHARACTER_MAXIMUM_LENGTH AS ""LENGTH"", " &
-                                           "NUMERIC_PRECISION AS ""PRECISION"", NUMERIC_SCALE AS ""SCALE"" " &
+                            .CommandText = "SELECT PARAMETER_NAME AS ""PARAMETER"", DATA_TYPE AS ""DBTYPE"", COALESCE(CHARACTER_MAXIMUM_LENGTH, 0) AS ""LENGTH"", " &
+                                           "COALESCE(NUMERIC_PRECISION, 0) AS ""PRECISION"", COALESCE(NUMERIC_SCALE, 0) AS ""SCALE"" " &
                                            "FROM INFORMATION_SCHEMA.PARAMETERS WHERE SPECIFIC_NAME = @PROCEDURE_NAME AND ORDINAL_POSITION > 0 " &
                                            "ORDER BY ORDINAL_POSITION"
                             _PARAM.REF_ADD(.Parameters, "@PROCEDURE_NAME", SqlDbType.NVarChar, PROCEDURE_NAME, ParameterDirection.Input, 128)

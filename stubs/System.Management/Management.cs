@@ -115,15 +115,29 @@ namespace System.Management
         private readonly ManagementObject[] items;
         internal ManagementObjectCollection(params ManagementObject[] items) { this.items = items; }
         public int Count { get { return items.Length; } }
-        public IEnumerator GetEnumerator() { return items.GetEnumerator(); }
+        public ManagementObjectEnumerator GetEnumerator() { return new ManagementObjectEnumerator(items); }
+        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
         public void Dispose() { }
+
+        // MySql.Data walks a searcher's result through this typed enumerator.
+        public class ManagementObjectEnumerator : IEnumerator, IDisposable
+        {
+            private readonly ManagementObject[] items;
+            private int index = -1;
+            internal ManagementObjectEnumerator(ManagementObject[] items) { this.items = items; }
+            public ManagementBaseObject Current { get { return items[index]; } }
+            object IEnumerator.Current { get { return Current; } }
+            public bool MoveNext() { return ++index < items.Length; }
+            public void Reset() { index = -1; }
+            public void Dispose() { }
+        }
     }
 
-    public class ManagementObject
+    public class ManagementBaseObject
     {
         internal readonly List<PropertyData> properties = new List<PropertyData>();
 
-        public PropertyDataCollection Properties { get { return new PropertyDataCollection(properties); } }
+        public object GetPropertyValue(string propertyName) { return this[propertyName]; }
 
         // Names are matched ignoring case, as WMI does; an unknown name throws "Not found".
         public object this[string propertyName]
@@ -135,6 +149,11 @@ namespace System.Management
                 return p.Value;
             }
         }
+    }
+
+    public class ManagementObject : ManagementBaseObject
+    {
+        public PropertyDataCollection Properties { get { return new PropertyDataCollection(properties); } }
     }
 
     public class PropertyDataCollection : IEnumerable

@@ -211,15 +211,16 @@ Public Class ImportTests
 
     <Fact>
     Public Sub FailedSave_RollsBackThePage()
-        ' The second record's IS_ACTIVE does not fit a TinyInt, so its save fails after the first was written.
-        Dim RECORDS = JArray.Parse("[{""CAT_PRODCAT_ID"":9301,""CAT_PRODCAT_DESCRIPTION"":""kept?"",""CAT_PRODCAT_IS_ACTIVE"":1},{""CAT_PRODCAT_ID"":9302,""CAT_PRODCAT_DESCRIPTION"":""bad"",""CAT_PRODCAT_IS_ACTIVE"":300}]")
-        SQL("DELETE FROM IMP_CAT_PRODCAT WHERE CAT_PRODCAT_ID IN (9301, 9302)")
+        ' The second record's TOQTY does not fit its Decimal(18,5), so its save fails after the first was written.
+        Dim RECORDS = JArray.Parse("[{""CAT_UOMCONV_ID"":9301,""CAT_UOMCONV_CAT_UOM_ID"":1,""CAT_UOMCONV_CAT_PRODUCT_ID"":1,""CAT_UOMCONV_TOQTY"":12,""CAT_UOMCONV_PRICE"":1,""CAT_UOMCONV_BYQTY"":1}," &
+                                   "{""CAT_UOMCONV_ID"":9302,""CAT_UOMCONV_CAT_UOM_ID"":1,""CAT_UOMCONV_CAT_PRODUCT_ID"":1,""CAT_UOMCONV_TOQTY"":1E+15,""CAT_UOMCONV_PRICE"":1,""CAT_UOMCONV_BYQTY"":1}]")
+        SQL("DELETE FROM IMP_CAT_UOMCONV WHERE CAT_UOMCONV_ID IN (9301, 9302)")
         Post("/Test/reset", "PARAM_NEXT_REPLY=" & Uri.EscapeDataString(Reply(RECORDS)))
-        NETCUS.HttpSync.Import._BASE_CATEGORY.CUS_IMPORT(Sub(ex) Note("CALLBACK " & If(ex Is Nothing, "Nothing", ex.Message)), Sub(label, text, at) Note(text), Nothing, 0, 0)
+        NETCUS.HttpSync.Import._INV_UOM_CONVESION.CUS_IMPORT(Sub(ex) Note("CALLBACK " & If(ex Is Nothing, "Nothing", ex.Message)), Sub(label, text, at) Note(text), Nothing, 0, 0)
         WaitUntil(Function() LINES.Count >= 3)
         Assert.Equal({"Downloading Records", "CALLBACK Nothing"}, LINES.Take(2))
         Assert.NotEqual("Record saved.", LINES(2))
-        Assert.Empty(SQL("SELECT 1 FROM IMP_CAT_PRODCAT WHERE CAT_PRODCAT_ID IN (9301, 9302)").Rows)
+        Assert.Empty(SQL("SELECT 1 FROM IMP_CAT_UOMCONV WHERE CAT_UOMCONV_ID IN (9301, 9302)").Rows)
         Thread.Sleep(500)
         Assert.DoesNotContain("CALLBACK CALL-IT-AGAIN!", LINES)
     End Sub
