@@ -16,7 +16,7 @@ wait_port() {
 
 if ! port_open 3306; then
   mkdir -p /run/mysqld && chown mysql:mysql /run/mysqld 2>/dev/null || true
-  (nohup mysqld_safe --bind-address=127.0.0.1 --port=3306 > "$LOGS/mariadb.log" 2>&1 &)
+  (exec nohup mysqld_safe --bind-address=127.0.0.1 --port=3306 > "$LOGS/mariadb.log" 2>&1 < /dev/null &)
   wait_port 3306
 fi
 for _ in $(seq 1 60); do mysqladmin -uroot ping > /dev/null 2>&1 && break; sleep 0.5; done
@@ -39,7 +39,7 @@ start_server() { # folder port
   [ -d "$dir" ] || return 0
   port_open "$2" && return 0
   dotnet build "$dir" -c Release -o "$dir/bin/out" > "$LOGS/$1.build.log" 2>&1
-  (cd "$dir" && nohup dotnet "bin/out/$1.dll" > "$LOGS/$1.log" 2>&1 &)
+  (cd "$dir" && exec nohup dotnet "bin/out/$1.dll" > "$LOGS/$1.log" 2>&1 < /dev/null &)
   wait_port "$2"
 }
 start_server SqlServer 1433
