@@ -11,23 +11,18 @@ Partial Public Class NETRC
         Class CimDescriptions
 
             ''' <summary>
-            ''' CIM_LogicalDevice.Availability, codes 1 to 21.
+            ''' The text at INDEX of DESCRIPTIONS. An index outside the table throws, logged, naming the code.
             ''' </summary>
-            Public Shared Function REF_AVAILABILITY_TO_STRING(ByVal AVAILABILITY_VALUE As Integer) As String
+            Private Shared Function REF_CODE_TO_STRING(ByVal DESCRIPTIONS() As String, ByVal INDEX As Integer, ByVal VALUE_NAME As String, ByVal VALUE As Integer) As String
 
                 Try
 
-                    Dim DESCRIPTIONS() As String = {"Other", "Unknown", "Running/Full Power", "Warning", "In Test", "Not Applicable", _
-                        "Power Off", "Off Line", "Off Duty", "Degraded", "Not Installed", "Install Error", "Power Save - Unknown", _
-                        "Power Save - Low Power Mode", "Power Save - Standby", "Power Cycle", "Power Save - Warning", "Paused", _
-                        "Not Ready", "Not Configured", "Quiesced"}
-
-                    If AVAILABILITY_VALUE < 1 OrElse AVAILABILITY_VALUE > DESCRIPTIONS.Length Then
-                        Throw New Exception(Toolkit._ERROR.VAR_ARGUMENT_EXCEPTION_UNSUPPORTED_TYPE("AVAILABILITY_VALUE : " & AVAILABILITY_VALUE, False))
+                    If INDEX < 0 OrElse INDEX >= DESCRIPTIONS.Length Then
+                        Throw New Exception(Toolkit._ERROR.VAR_ARGUMENT_EXCEPTION_UNSUPPORTED_TYPE(VALUE_NAME & " : " & VALUE, False))
                     End If
 
                     'return
-                    Return DESCRIPTIONS(AVAILABILITY_VALUE - 1)
+                    Return DESCRIPTIONS(INDEX)
 
                 Catch ex As Exception
 
@@ -37,6 +32,20 @@ Partial Public Class NETRC
                     Throw ex
 
                 End Try
+
+            End Function
+
+            ''' <summary>
+            ''' CIM_LogicalDevice.Availability, codes 1 to 21.
+            ''' </summary>
+            Public Shared Function REF_AVAILABILITY_TO_STRING(ByVal AVAILABILITY_VALUE As Integer) As String
+
+                Dim DESCRIPTIONS() As String = {"Other", "Unknown", "Running/Full Power", "Warning", "In Test", "Not Applicable", _
+                    "Power Off", "Off Line", "Off Duty", "Degraded", "Not Installed", "Install Error", "Power Save - Unknown", _
+                    "Power Save - Low Power Mode", "Power Save - Standby", "Power Cycle", "Power Save - Warning", "Paused", _
+                    "Not Ready", "Not Configured", "Quiesced"}
+
+                Return REF_CODE_TO_STRING(DESCRIPTIONS, AVAILABILITY_VALUE - 1, "AVAILABILITY_VALUE", AVAILABILITY_VALUE)
 
             End Function
 
@@ -45,47 +54,31 @@ Partial Public Class NETRC
             ''' </summary>
             Public Shared Function REF_CONFIG_MANAGER_ERROR_CODE_TO_STRING(ByVal CONFIG_MANAGER_ERROR_CODE_VALUE As Integer) As String
 
-                Try
+                Dim DESCRIPTIONS() As String = {"Device is working properly.", "Device is not configured correctly.", _
+                    "Windows cannot load the driver for this device.", _
+                    "Driver for this device might be corrupted, or the system may be low on memory or other resources.", _
+                    "Device is not working properly. One of its drivers or the registry might be corrupted.", _
+                    "Driver for the device requires a resource that Windows cannot manage.", _
+                    "Boot configuration for the device conflicts with other devices.", "Cannot filter.", _
+                    "Driver loader for the device is missing.", _
+                    "Device is not working properly. The controlling firmware is incorrectly reporting the resources for the device.", _
+                    "Device cannot start.", "Device failed.", "Device cannot find enough free resources to use.", _
+                    "Windows cannot verify the device's resources.", "Device cannot work properly until the computer is restarted.", _
+                    "Device is not working properly due to a possible re-enumeration problem.", _
+                    "Windows cannot identify all of the resources that the device uses.", _
+                    "Device is requesting an unknown resource type.", "Device drivers must be reinstalled.", _
+                    "Failure using the VxD loader.", "Registry might be corrupted.", _
+                    "System failure. If changing the device driver is ineffective, see the hardware documentation. Windows is removing the device.", _
+                    "Device is disabled.", _
+                    "System failure. If changing the device driver is ineffective, see the hardware documentation.", _
+                    "Device is not present, not working properly, or does not have all of its drivers installed.", _
+                    "Windows is still setting up the device.", "Windows is still setting up the device.", _
+                    "Device does not have valid log configuration.", "Device drivers are not installed.", _
+                    "Device is disabled. The device firmware did not provide the required resources.", _
+                    "Device is using an IRQ resource that another device is using.", _
+                    "Device is not working properly. Windows cannot load the required device drivers."}
 
-                    Dim DESCRIPTIONS() As String = {"Device is working properly.", "Device is not configured correctly.", _
-                        "Windows cannot load the driver for this device.", _
-                        "Driver for this device might be corrupted, or the system may be low on memory or other resources.", _
-                        "Device is not working properly. One of its drivers or the registry might be corrupted.", _
-                        "Driver for the device requires a resource that Windows cannot manage.", _
-                        "Boot configuration for the device conflicts with other devices.", "Cannot filter.", _
-                        "Driver loader for the device is missing.", _
-                        "Device is not working properly. The controlling firmware is incorrectly reporting the resources for the device.", _
-                        "Device cannot start.", "Device failed.", "Device cannot find enough free resources to use.", _
-                        "Windows cannot verify the device's resources.", "Device cannot work properly until the computer is restarted.", _
-                        "Device is not working properly due to a possible re-enumeration problem.", _
-                        "Windows cannot identify all of the resources that the device uses.", _
-                        "Device is requesting an unknown resource type.", "Device drivers must be reinstalled.", _
-                        "Failure using the VxD loader.", "Registry might be corrupted.", _
-                        "System failure. If changing the device driver is ineffective, see the hardware documentation. Windows is removing the device.", _
-                        "Device is disabled.", _
-                        "System failure. If changing the device driver is ineffective, see the hardware documentation.", _
-                        "Device is not present, not working properly, or does not have all of its drivers installed.", _
-                        "Windows is still setting up the device.", "Windows is still setting up the device.", _
-                        "Device does not have valid log configuration.", "Device drivers are not installed.", _
-                        "Device is disabled. The device firmware did not provide the required resources.", _
-                        "Device is using an IRQ resource that another device is using.", _
-                        "Device is not working properly. Windows cannot load the required device drivers."}
-
-                    If CONFIG_MANAGER_ERROR_CODE_VALUE < 0 OrElse CONFIG_MANAGER_ERROR_CODE_VALUE >= DESCRIPTIONS.Length Then
-                        Throw New Exception(Toolkit._ERROR.VAR_ARGUMENT_EXCEPTION_UNSUPPORTED_TYPE("CONFIG_MANAGER_ERROR_CODE_VALUE : " & CONFIG_MANAGER_ERROR_CODE_VALUE, False))
-                    End If
-
-                    'return
-                    Return DESCRIPTIONS(CONFIG_MANAGER_ERROR_CODE_VALUE)
-
-                Catch ex As Exception
-
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
-
-                    'return
-                    Throw ex
-
-                End Try
+                Return REF_CODE_TO_STRING(DESCRIPTIONS, CONFIG_MANAGER_ERROR_CODE_VALUE, "CONFIG_MANAGER_ERROR_CODE_VALUE", CONFIG_MANAGER_ERROR_CODE_VALUE)
 
             End Function
 
@@ -94,25 +87,9 @@ Partial Public Class NETRC
             ''' </summary>
             Public Shared Function REF_STATUS_INFO_TO_STRING(ByVal STATUS_INFO_VALUE As Integer) As String
 
-                Try
+                Dim DESCRIPTIONS() As String = {"Other", "Unknown", "Enabled", "Disabled", "Not Applicable"}
 
-                    Dim DESCRIPTIONS() As String = {"Other", "Unknown", "Enabled", "Disabled", "Not Applicable"}
-
-                    If STATUS_INFO_VALUE < 1 OrElse STATUS_INFO_VALUE > DESCRIPTIONS.Length Then
-                        Throw New Exception(Toolkit._ERROR.VAR_ARGUMENT_EXCEPTION_UNSUPPORTED_TYPE("STATUS_INFO_VALUE : " & STATUS_INFO_VALUE, False))
-                    End If
-
-                    'return
-                    Return DESCRIPTIONS(STATUS_INFO_VALUE - 1)
-
-                Catch ex As Exception
-
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
-
-                    'return
-                    Throw ex
-
-                End Try
+                Return REF_CODE_TO_STRING(DESCRIPTIONS, STATUS_INFO_VALUE - 1, "STATUS_INFO_VALUE", STATUS_INFO_VALUE)
 
             End Function
 

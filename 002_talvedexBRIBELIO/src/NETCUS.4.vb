@@ -89,44 +89,7 @@ Partial Public Class NETCUS
                                    Async Sub(HTTP_RESPONSE As String,
                                        HTTP_ERR As Exception,
                                        HTTP_MAP_ARRAY As MAPPED_ARRAY)
-                                       ' The flow of the user import (NETCUS.HTTP.vb): a transport error
-                                       ' retries the same page, a reply is handed on with Nothing, a page
-                                       ' with records is saved in one transaction and then
-                                       ' "CALL-IT-AGAIN!" asks for the next page; an empty page ends.
-                                       Dim ACTION_STATE As Boolean = False
-                                       Try
-                                           If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
-                                           If HTTP_MAP_ARRAY IsNot Nothing Then
-                                               CALLBACK_HANDLER(Nothing)
-                                               If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then
-                                                   RESPONSE_DATA = New String() {HTTP_RESPONSE}
-                                                   Using LOCAL_SQL As New SqlClient.SqlConnection(NETLIB.NETCLASS.NETRC.AppConfig._SQL_CONNECTION_STRING)
-                                                       Await LOCAL_SQL.OpenAsync()
-                                                       Using MODULE_TRANSACTION As SqlClient.SqlTransaction = LOCAL_SQL.BeginTransaction
-                                                           Try
-                                                               Await Task.Run(Sub()
-                                                                                  Sql.Import._INV_UOM_CONVERSION.CUS_SAVE(RESPONSE_DATA, LOCAL_SQL, MODULE_TRANSACTION)
-                                                                                  MODULE_TRANSACTION.Commit()
-                                                                              End Sub)
-                                                               ACTION_STATE = True
-                                                               PROGRESS_HANDLER(PROGRESS_LABEL, "Record saved.", Now)
-                                                           Catch ex As Exception
-                                                               ' A failed save or commit is rolled back and
-                                                               ' reported, not retried.
-                                                               MODULE_TRANSACTION.Rollback()
-                                                               VAR_REPORT_ERROR(ex, 0, False)
-                                                               PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
-                                                           End Try
-                                                       End Using
-                                                   End Using
-                                               End If
-                                           End If
-                                       Catch ex As Exception
-                                           VAR_REPORT_ERROR(ex, 0, False)
-                                           PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
-                                           FAILURE_RETRY_HANDLER()
-                                       End Try
-                                       If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
+                                       CUS_SAVE_PAGE(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf Sql.Import._INV_UOM_CONVERSION.CUS_SAVE, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_LABEL, FAILURE_RETRY_HANDLER)
                                    End Sub,
                                    PARENT_FORM, 20000)
 

@@ -77,6 +77,50 @@ Partial Public Class NETCUS
                 End If
                 Return EX.Message
             End Function
+
+            ''' <summary>
+            ''' One page's reply, handled as the user import handles it (NETCUS.HTTP.vb): a transport
+            ''' error retries the same page, a reply is handed on with Nothing, a page with records is
+            ''' saved by SAVE_ACTION in one transaction and then "CALL-IT-AGAIN!" asks for the next
+            ''' page, and a page with no records ends. A failed save is rolled back and reported, not
+            ''' retried.
+            ''' </summary>
+            Private Shared Async Sub CUS_SAVE_PAGE(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY,
+                                                  ByVal SAVE_ACTION As Action(Of String(), SqlConnection, SqlTransaction),
+                                                  ByVal CALLBACK_HANDLER As Action(Of Exception), ByVal PROGRESS_HANDLER As Action(Of String, String, Date),
+                                                  ByVal PROGRESS_LABEL As String, ByVal RETRY_HANDLER As Action)
+                Dim ACTION_STATE As Boolean = False
+                Try
+                    If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
+                    If HTTP_MAP_ARRAY IsNot Nothing Then
+                        CALLBACK_HANDLER(Nothing)
+                        If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then
+                            Using LOCAL_SQL As New SqlConnection(NETLIB.NETCLASS.NETRC.AppConfig._SQL_CONNECTION_STRING)
+                                Await LOCAL_SQL.OpenAsync()
+                                Using MODULE_TRANSACTION As SqlTransaction = LOCAL_SQL.BeginTransaction
+                                    Try
+                                        Await Task.Run(Sub()
+                                                           SAVE_ACTION(New String() {HTTP_RESPONSE}, LOCAL_SQL, MODULE_TRANSACTION)
+                                                           MODULE_TRANSACTION.Commit()
+                                                       End Sub)
+                                        ACTION_STATE = True
+                                        PROGRESS_HANDLER(PROGRESS_LABEL, "Record saved.", Now())
+                                    Catch ex As Exception
+                                        MODULE_TRANSACTION.Rollback()
+                                        NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                                        PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now())
+                                    End Try
+                                End Using
+                            End Using
+                        End If
+                    End If
+                Catch ex As Exception
+                    NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now())
+                    RETRY_HANDLER()
+                End Try
+                If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
+            End Sub
         End Class
     End Class
 End Class

@@ -98,42 +98,7 @@ Partial Public Class NETCUS
     Async Sub(HTTP_RESPONSE As String, _
     HTTP_ERR As Exception, _
     HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY)
-        ' The flow of the user import (NETCUS.HTTP.vb): a transport error retries the same page,
-        ' a reply is handed on with Nothing, a page with records is saved in one transaction and
-        ' then "CALL-IT-AGAIN!" asks for the next page, and a page with no records ends.
-        Dim ACTION_STATE As Boolean = False
-        Try
-            If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
-            If HTTP_MAP_ARRAY IsNot Nothing Then
-                CALLBACK_HANDLER(Nothing)
-                If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then
-                    PARAMETERS_LIST = New String() {HTTP_RESPONSE}
-                    Using LOCAL_SQL As New SqlClient.SqlConnection(NETLIB.NETCLASS.NETRC.AppConfig._SQL_CONNECTION_STRING)
-                        Await LOCAL_SQL.OpenAsync()
-                        Using MODULE_TRANSACTION As SqlClient.SqlTransaction = LOCAL_SQL.BeginTransaction
-                            Try
-                                Await Task.Run(Sub()
-                                                   NETCUS.Sql.Import._BASE_CATEGORY.CUS_SAVE(PARAMETERS_LIST, LOCAL_SQL, MODULE_TRANSACTION)
-                                                   MODULE_TRANSACTION.Commit()
-                                               End Sub)
-                                ACTION_STATE = True
-                                PROGRESS_HANDLER(PROGRESS_FUNCTION, "Record saved.", Now())
-                            Catch ex As Exception
-                                ' A failed save or commit is rolled back and reported, not retried.
-                                MODULE_TRANSACTION.Rollback()
-                                NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
-                                PROGRESS_HANDLER(PROGRESS_FUNCTION, ex.Message, Now())
-                            End Try
-                        End Using
-                    End Using
-                End If
-            End If
-        Catch ex As Exception
-            NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
-            PROGRESS_HANDLER(PROGRESS_FUNCTION, ex.Message, Now())
-            RETRY_OP_HANDLER()
-        End Try
-        If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
+        CUS_SAVE_PAGE(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf NETCUS.Sql.Import._BASE_CATEGORY.CUS_SAVE, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_FUNCTION, RETRY_OP_HANDLER)
                                                                             End Sub, PARENT_FORM, 20000L)
                     Catch ex As Exception
                         ' The error is logged and shown in the progress output before the retry is
@@ -203,42 +168,7 @@ Partial Public Class NETCUS
     Async Sub(HTTP_RESPONSE As String, _
     HTTP_ERR As Exception, _
     HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY)
-        ' The flow of the user import (NETCUS.HTTP.vb): a transport error retries the same page,
-        ' a reply is handed on with Nothing, a page with records is saved in one transaction and
-        ' then "CALL-IT-AGAIN!" asks for the next page, and a page with no records ends.
-        Dim ACTION_STATE As Boolean = False
-        Try
-            If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
-            If HTTP_MAP_ARRAY IsNot Nothing Then
-                CALLBACK_HANDLER(Nothing)
-                If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then
-                    PARAMETERS_LIST = New String() {HTTP_RESPONSE}
-                    Using LOCAL_SQL As New SqlClient.SqlConnection(NETLIB.NETCLASS.NETRC.AppConfig._SQL_CONNECTION_STRING)
-                        Await LOCAL_SQL.OpenAsync()
-                        Using MODULE_TRANSACTION As SqlClient.SqlTransaction = LOCAL_SQL.BeginTransaction
-                            Try
-                                Await Task.Run(Sub()
-                                                   NETCUS.Sql.Import._BASE_PRICING_SCHEME.CUS_SAVE(PARAMETERS_LIST, LOCAL_SQL, MODULE_TRANSACTION)
-                                                   MODULE_TRANSACTION.Commit()
-                                               End Sub)
-                                ACTION_STATE = True
-                                PROGRESS_HANDLER(PROGRESS_FUNCTION, "Record saved.", Now())
-                            Catch ex As Exception
-                                ' A failed save or commit is rolled back and reported, not retried.
-                                MODULE_TRANSACTION.Rollback()
-                                NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
-                                PROGRESS_HANDLER(PROGRESS_FUNCTION, ex.Message, Now())
-                            End Try
-                        End Using
-                    End Using
-                End If
-            End If
-        Catch ex As Exception
-            NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
-            PROGRESS_HANDLER(PROGRESS_FUNCTION, ex.Message, Now())
-            RETRY_OP_HANDLER()
-        End Try
-        If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
+        CUS_SAVE_PAGE(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf NETCUS.Sql.Import._BASE_PRICING_SCHEME.CUS_SAVE, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_FUNCTION, RETRY_OP_HANDLER)
                                                                             End Sub, PARENT_FORM, 20000L)
                     Catch ex As Exception
                         NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
