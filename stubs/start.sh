@@ -38,9 +38,9 @@ start_server() { # folder port
   local dir="$ROOT/stubs/$1"
   [ -d "$dir" ] || return 0
   port_open "$2" && return 0
-  dotnet build "$dir" -c Release -o "$dir/bin/out" > "$LOGS/$1.build.log" 2>&1
+  dotnet build "$dir" -c Release -o "$dir/bin/out" > "$LOGS/$1.build.log" 2>&1 || { cat "$LOGS/$1.build.log"; exit 1; }
   (cd "$dir" && exec nohup dotnet "bin/out/$1.dll" > "$LOGS/$1.log" 2>&1 < /dev/null &)
-  wait_port "$2"
+  wait_port "$2" || { cat "$LOGS/$1.log"; exit 1; }
 }
 start_server SqlServer 1433
 start_server SyncServer 8099

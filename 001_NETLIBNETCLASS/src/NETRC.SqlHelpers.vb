@@ -1,4 +1,3 @@
-Imports System.Configuration
 Imports System.Data.SqlClient
 Imports NETLIB.NETCLASS.Toolkit._ERROR
 Imports NETLIB.NETCLASS.Toolkit.Logger
@@ -10,12 +9,6 @@ Imports NETLIB.NETCLASS.Toolkit.Logger
 ''
 Partial Public Class NETRC
     Partial Public Class SqlHelpers
-
-        Private Shared ReadOnly Property _SQL_CONNECTION_STRING As String
-            Get
-                Return ConfigurationManager.ConnectionStrings("SQL_CONNECTION").ConnectionString
-            End Get
-        End Property
 
 #Region "EXECUTE"
 
@@ -117,7 +110,7 @@ Partial Public Class NETRC
                 Try
                     If SQL_CONNECTION Is Nothing AndAlso SQL_TRANSACTION IsNot Nothing Then SQL_CONNECTION = SQL_TRANSACTION.Connection
                     If SQL_CONNECTION Is Nothing Then
-                        If Len(CONNECTION_STRING) <= 0 Then CONNECTION_STRING = _SQL_CONNECTION_STRING
+                        If Len(CONNECTION_STRING) <= 0 Then CONNECTION_STRING = AppConfig._SQL_CONNECTION_STRING
                         SQL_CONNECTION = New SqlConnection(CONNECTION_STRING)
                     End If
 
@@ -147,7 +140,7 @@ Partial Public Class NETRC
                                                Optional ByVal DO_NOT_BREAK_LINE As Boolean = False,
                                                Optional ByVal LOG_EXECUTION As Boolean = False,
                                                Optional ByVal KEEP_CLOSED As Boolean = False) As SqlConnection
-                If Len(CONNECTION_STRING) <= 0 Then CONNECTION_STRING = _SQL_CONNECTION_STRING
+                If Len(CONNECTION_STRING) <= 0 Then CONNECTION_STRING = AppConfig._SQL_CONNECTION_STRING
                 Dim eans_Connection As New SqlConnection(CONNECTION_STRING)
                 Try
                     If LOG_EXECUTION Then VAR_COMMENTS("", "CONNECT: " & eans_Connection.DataSource & " / " & eans_Connection.Database)

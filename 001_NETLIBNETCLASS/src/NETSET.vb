@@ -25,13 +25,11 @@ Public Class NETSET
     Public Shared APPLICATION_ICON As Icon = Nothing
 
     ''' <summary>
-    ''' Keeps the application's identity, settings object and icon. COMPANY_NAME falls back to
-    ''' the assembly's company when the program has not set one.
+    ''' Keeps the application's identity, settings object and icon.
     ''' </summary>
     Public Shared Sub VAR_LOAD_SETTINGS(ByVal APP_INFO As Microsoft.VisualBasic.ApplicationServices.AssemblyInfo, ByVal APP_SETTINGS As Object, ByVal APP_ICON As Icon)
         APPLICATION_INFO = APP_INFO
         APPLICATION_SETTINGS = APP_SETTINGS
         APPLICATION_ICON = APP_ICON
-        If Len(COMPANY_NAME) = 0 AndAlso APP_INFO IsNot Nothing Then COMPANY_NAME = APP_INFO.CompanyName
     End Sub
 End Class

@@ -88,11 +88,12 @@ Public Class NetocLayoutTests
             F.Show()
             Assert.Equal(35, NETOC._COORD.CTL_GET_ABSOLUTE_POSITION_X(T))
             Assert.Equal(21, NETOC._COORD.CTL_GET_ABSOLUTE_POSITION_Y(T))
+            Dim WAS_BACKGROUND = NETSET.BACKGROUND_MODE
             NETSET.BACKGROUND_MODE = True
             Try
                 Assert.Equal(0, NETOC._COORD.CTL_GET_ABSOLUTE_POSITION_X(New Label))
             Finally
-                NETSET.BACKGROUND_MODE = False
+                NETSET.BACKGROUND_MODE = WAS_BACKGROUND
             End Try
 
             Assert.Equal(New Control() {T}, NETOC._PANEL.CTL_CONTROLS(PN))

@@ -74,7 +74,7 @@ Public Class NetocListTests
     ' The next two run through stubs/SqlServer (bash stubs/start.sh); setup goes straight to its MariaDB
     ' (with MariaDbCollationInterceptor, which old MySql.Data needs there).
     Private Shared Sub MariaDb(sql As String)
-        Using cn As New MySql.Data.MySqlClient.MySqlConnection(Configuration.ConfigurationManager.ConnectionStrings("MYSQL_CONNECTION").ConnectionString & "commandinterceptors=NETLIB.Tests.MariaDbCollationInterceptor,NETLIB.Tests;")
+        Using cn As New MySql.Data.MySqlClient.MySqlConnection(Configuration.ConfigurationManager.ConnectionStrings("MYSQL_CONNECTION").ConnectionString)
             cn.Open()
             For Each q In sql.Split(";"c)
                 Call New MySql.Data.MySqlClient.MySqlCommand(q, cn).ExecuteNonQuery()

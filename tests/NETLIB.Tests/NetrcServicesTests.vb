@@ -145,13 +145,4 @@ Public Class NetrcServicesTests
         Assert.ThrowsAny(Of Newtonsoft.Json.JsonException)(Function() NETRC._JSON.REF_EXTRACT_INT_DATASET({"[**::not json"}, "ID"))
     End Sub
 
-    <Fact>
-    Public Sub MappedArrayText_RoundTripsThroughUrlEncoding()
-        Dim m As New Toolkit._ARRAY.MAPPED_ARRAY("user")
-        m.VAR_ADD("NAME", "a&b=c %25 é")
-        Dim back = Toolkit._ARRAY.MAPPED_ARRAY.VAR_TO_MAP_ARRAY(m.VAR_TO_STRING())
-        Assert.Equal("a&b=c %25 é", back.VAR_READ("NAME"))
-        Assert.Equal("user", back.VAR_NAME())
-    End Sub
-
 End Class

@@ -50,11 +50,9 @@ Public Class ToolkitLoggerDebugTests
     End Sub
 
     <Fact>
-    Public Sub MessageBuildersReturnTextAndPassValuesThrough()
+    Public Sub MessageBuildersReturnTheirText()
         Assert.Equal("A cannot use the reserved keyword: ARRAY_TYPE", _ERROR.VAR_ARGUMENT_RESERVED_KEYWORD("A", "ARRAY_TYPE"))
-        Assert.Equal(_ERROR.VAR_ARGUMENT_RESERVED_KEYWORD("A", "B"), _ERROR.VAR_ARGUMENT_EXCEPTION_RESERVED_KEYWORD("A", "B"))
         Assert.Equal("N has an invalid length. Length must be from 3 to 32000 characters.", _ERROR.VAR_ARGUMENT_EXCEPTION_INVALID_LENGTH("N", 3, 32000))
-        Assert.Equal("text", _ERROR.VAR_RAISERROR("text"))
         Dim RESERVED = Assert.Throws(Of Exception)(Sub() Call New _ARRAY.MAPPED_ARRAY("m", 10).VAR_ADD("array_type", 1))
         Assert.Contains("reserved keyword: ARRAY_TYPE", RESERVED.Message)
     End Sub

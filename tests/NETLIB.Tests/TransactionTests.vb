@@ -35,7 +35,9 @@ Public Class TransactionTests
         Sql("DELETE FROM REC_LINKER")
         Sql("INSERT INTO REC_LINKER (REC_LINKER_MACHINE, REC_LINKER_STATUS, REC_LINKER_JSON_REQ, REC_LINKER_PRICE_PAID) VALUES (@p0, 1, @p1, @p2)", Environment.MachineName, "{""BILL"":""ACCT-7""}", pricePaid)
         Using p = RunExe(If(exeDir, EXE_DIR))
-            Assert.True(p.WaitForExit(120000), "the program did not end")
+            Dim ENDED = p.WaitForExit(120000)
+            If Not ENDED Then p.Kill()
+            Assert.True(ENDED, "the program did not end")
         End Using
         Return Sql("SELECT * FROM REC_LINKER").Rows(0)
     End Function
@@ -44,7 +46,7 @@ Public Class TransactionTests
     Public Sub PostsThePendingRequestAndWritesTheServersCodes()
         Dim row = RunOnPendingRow(120D)
         Assert.Equal(2, CInt(row("REC_LINKER_STATUS")))
-        Assert.False(String.IsNullOrEmpty(row("REC_LINKER_CODE_INTERNAL").ToString()))
+        Assert.Equal("TX000001", row("REC_LINKER_CODE_INTERNAL").ToString())
         Assert.Equal(120D, CDec(row("REC_LINKER_PRICE_DEBIT")))
         Assert.Equal(880D, CDec(row("REC_LINKER_WALLET_BALANCE")))
         Assert.Equal("", row("REC_LINKER_SYNC_RES").ToString())
@@ -56,8 +58,8 @@ Public Class TransactionTests
     Public Sub RefusedRequestIsWrittenWithTheServersErrorText()
         Dim row = RunOnPendingRow(5000D)
         Assert.Equal(2, CInt(row("REC_LINKER_STATUS")))
-        Assert.False(String.IsNullOrEmpty(row("REC_LINKER_SYNC_RES").ToString()))
-        Assert.Contains(row("REC_LINKER_SYNC_RES").ToString(), row("REC_LINKER_JSON_RES").ToString())
+        Assert.Equal("Insufficient wallet balance", row("REC_LINKER_SYNC_RES").ToString())
+        Assert.Contains("""IS_SUCCESS"":""FALSE""", row("REC_LINKER_JSON_RES").ToString())
         Assert.Equal(0D, CDec(row("REC_LINKER_PRICE_DEBIT")))
         Assert.Contains("""WALLET"":1000", Server("/Test/state"))
     End Sub
@@ -73,17 +75,21 @@ Public Class TransactionTests
         Server("/Test/reset")
         Sql("DELETE FROM REC_LINKER")
         Using p = RunExe(EXE_DIR)
-            ' The message box is the program's only window; xdotool answers it with Return.
-            Dim window = ""
-            For i = 1 To 60
-                window = Xdotool("search --name talvedexBRIBELIO").Split(CChar(vbLf))(0)
-                If window <> "" Then Exit For
-                Threading.Thread.Sleep(500)
-            Next
-            Assert.NotEqual("", window)
-            Assert.False(p.HasExited)
-            Xdotool("key --window " & window & " Return")
-            Assert.True(p.WaitForExit(30000), "the program did not end")
+            Try
+                ' The message box is the program's only window; xdotool answers it with Return.
+                Dim window = ""
+                For i = 1 To 60
+                    window = Xdotool("search --name talvedexBRIBELIO").Split(CChar(vbLf))(0)
+                    If window <> "" Then Exit For
+                    Threading.Thread.Sleep(500)
+                Next
+                Assert.NotEqual("", window)
+                Assert.False(p.HasExited)
+                Xdotool("key --window " & window & " Return")
+                Assert.True(p.WaitForExit(30000), "the program did not end")
+            Finally
+                If Not p.HasExited Then p.Kill()
+            End Try
         End Using
         Assert.Contains("""TRANSACTIONS"":[]", Server("/Test/state"))
     End Sub
@@ -99,8 +105,7 @@ Public Class TransactionTests
     <Fact>
     Public Sub TransportErrorIsWrittenWithItsMessage()
         ' A copy of the program whose CLIENT_ADDRESS is http://127.0.0.1:9, where nothing listens.
-        Dim copy = Path.Combine(Path.GetTempPath(), "talvedex_closed_port")
-        If Directory.Exists(copy) Then Directory.Delete(copy, True)
+        Dim copy = Path.Combine(Path.GetTempPath(), "talvedex_closed_port_" & Guid.NewGuid().ToString("N"))
         Directory.CreateDirectory(copy)
         For Each f In Directory.GetFiles(EXE_DIR)
             File.Copy(f, Path.Combine(copy, Path.GetFileName(f)))
