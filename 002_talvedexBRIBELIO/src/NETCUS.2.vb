@@ -141,55 +141,11 @@ Partial Public Class NETCUS
                         Async Sub(HTTP_RESPONSE As String,
                                   HTTP_ERR As Exception,
                                   HTTP_MAP_ARRAY As MAPPED_ARRAY)
-                            ' Set only after the page is saved and committed; it decides whether
-                            ' the caller is told to fetch the next page.
-                            Dim ACTION_STATE As Boolean = False
-                            Try
-                                ' A transport error goes to the Catch below, which retries the page.
-                                If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
-                                If HTTP_MAP_ARRAY IsNot Nothing Then
-                                    CALLBACK_HANDLER(Nothing)
-                                    ' A page with no records is the last one: nothing is saved.
-                                    If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then
-                                        Records = New String() {HTTP_RESPONSE}
-                                        Using CON_MAIN As SqlConnection = CUS_SQL_CONNECTION_SYNC()
-                                            '########DISABLE CONTROL ON PARENT
-                                            CUS_CONTROL(PARENT_FORM, False)
-                                            PROGRESS_HANDLER(EntityName, "Saving Records", Now)
-                                            ' One transaction per page, so a page is saved whole or
-                                            ' not at all.
-                                            Using TRA_MAIN As SqlTransaction = CON_MAIN.BeginTransaction()
-                                                Try
-                                                    'ASYNC CONVERSION FOR THREADS
-                                                    Await Task.Run(Sub()
-                                                                       '---SQL CHECK UPDATE OR INSERT[BEGIN]
-                                                                       Sql.Import._BASE_PRODUCT.CUS_SAVE(Records, CON_MAIN, TRA_MAIN)
-                                                                       '---SQL CHECK UPDATE OR INSERT[END]
-                                                                       PAGE_INDEX += 1
-                                                                       'COMMIT NEW TRANSACTION
-                                                                       TRA_MAIN.Commit()
-                                                                   End Sub)
-                                                    ACTION_STATE = True
-                                                    PROGRESS_HANDLER(EntityName, "Record saved.", Now)
-                                                Catch ex As Exception
-                                                    ' A failed save or commit is rolled back and
-                                                    ' reported; it is not retried.
-                                                    TRA_MAIN.Rollback()
-                                                    VAR_REPORT_ERROR(ex, 0, False)
-                                                    PROGRESS_HANDLER(EntityName, ex.Message, Now)
-                                                End Try
-                                            End Using
-                                            '########ENABLE CONTROL ON PARENT
-                                            CUS_CONTROL(PARENT_FORM, True)
-                                        End Using
-                                    End If
-                                End If
-                            Catch ex As Exception
-                                VAR_REPORT_ERROR(ex, 0, False)
-                                PROGRESS_HANDLER(EntityName, ex.Message, Now)
-                                RetryAction()
-                            End Try
-                            If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
+                            '########DISABLE CONTROL ON PARENT
+                            CUS_CONTROL(PARENT_FORM, False)
+                            Await CUS_SAVE_PAGE(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf Sql.Import._BASE_PRODUCT.CUS_SAVE, CALLBACK_HANDLER, PROGRESS_HANDLER, EntityName, RetryAction)
+                            '########ENABLE CONTROL ON PARENT
+                            CUS_CONTROL(PARENT_FORM, True)
                         End Sub, PARENT_FORM, 20000L)
                         '---
                     Catch ex As Exception
@@ -267,55 +223,11 @@ Partial Public Class NETCUS
                         Async Sub(HTTP_RESPONSE As String,
                                   HTTP_ERR As Exception,
                                   HTTP_MAP_ARRAY As MAPPED_ARRAY)
-                            ' Set only after the page is saved and committed; it decides whether
-                            ' the caller is told to fetch the next page.
-                            Dim ACTION_STATE As Boolean = False
-                            Try
-                                ' A transport error goes to the Catch below, which retries the page.
-                                If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
-                                If HTTP_MAP_ARRAY IsNot Nothing Then
-                                    CALLBACK_HANDLER(Nothing)
-                                    ' A page with no records is the last one: nothing is saved.
-                                    If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then
-                                        Records = New String() {HTTP_RESPONSE}
-                                        Using CON_MAIN As SqlConnection = CUS_SQL_CONNECTION_SYNC()
-                                            '########DISABLE CONTROL ON PARENT
-                                            CUS_CONTROL(PARENT_FORM, False)
-                                            PROGRESS_HANDLER(EntityName, "Saving Records", Now)
-                                            ' One transaction per page, so a page is saved whole or
-                                            ' not at all.
-                                            Using TRA_MAIN As SqlTransaction = CON_MAIN.BeginTransaction()
-                                                Try
-                                                    'ASYNC CONVERSION FOR THREADS
-                                                    Await Task.Run(Sub()
-                                                                       '---SQL CHECK UPDATE OR INSERT[BEGIN]
-                                                                       Sql.Import._BASE_UoM.CUS_SAVE(Records, CON_MAIN, TRA_MAIN)
-                                                                       '---SQL CHECK UPDATE OR INSERT[END]
-                                                                       PAGE_INDEX += 1
-                                                                       'COMMIT NEW TRANSACTION
-                                                                       TRA_MAIN.Commit()
-                                                                   End Sub)
-                                                    ACTION_STATE = True
-                                                    PROGRESS_HANDLER(EntityName, "Record saved.", Now)
-                                                Catch ex As Exception
-                                                    ' A failed save or commit is rolled back and
-                                                    ' reported; it is not retried.
-                                                    TRA_MAIN.Rollback()
-                                                    VAR_REPORT_ERROR(ex, 0, False)
-                                                    PROGRESS_HANDLER(EntityName, ex.Message, Now)
-                                                End Try
-                                            End Using
-                                            '########ENABLE CONTROL ON PARENT
-                                            CUS_CONTROL(PARENT_FORM, True)
-                                        End Using
-                                    End If
-                                End If
-                            Catch ex As Exception
-                                VAR_REPORT_ERROR(ex, 0, False)
-                                PROGRESS_HANDLER(EntityName, ex.Message, Now)
-                                RetryAction()
-                            End Try
-                            If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
+                            '########DISABLE CONTROL ON PARENT
+                            CUS_CONTROL(PARENT_FORM, False)
+                            Await CUS_SAVE_PAGE(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf Sql.Import._BASE_UoM.CUS_SAVE, CALLBACK_HANDLER, PROGRESS_HANDLER, EntityName, RetryAction)
+                            '########ENABLE CONTROL ON PARENT
+                            CUS_CONTROL(PARENT_FORM, True)
                         End Sub, PARENT_FORM, 20000L)
                         '---
                     Catch ex As Exception

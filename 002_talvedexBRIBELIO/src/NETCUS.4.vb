@@ -89,7 +89,7 @@ Partial Public Class NETCUS
                                    Async Sub(HTTP_RESPONSE As String,
                                        HTTP_ERR As Exception,
                                        HTTP_MAP_ARRAY As MAPPED_ARRAY)
-                                       CUS_SAVE_PAGE(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf Sql.Import._INV_UOM_CONVERSION.CUS_SAVE, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_LABEL, FAILURE_RETRY_HANDLER)
+                                       Await CUS_SAVE_PAGE(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf Sql.Import._INV_UOM_CONVERSION.CUS_SAVE, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_LABEL, FAILURE_RETRY_HANDLER)
                                    End Sub,
                                    PARENT_FORM, 20000)
 
@@ -130,6 +130,27 @@ Partial Public Class NETCUS
                 REF_POST_DELAYED(CALLBACK_METHOD, (RETRY_COUNT * 10 * 1000), PARENT_FORM)
                 Return RETRY_COUNT
             End Function
+
+            ''' <summary>
+            ''' One upload's answer. Only IS_SUCCESS TRUE runs SUCCESS_ACTION (which marks the rows),
+            ''' reports "Records synchronized." and calls CALLBACK_HANDLER(Nothing); a transport error or
+            ''' any other answer leaves the rows pending and runs RETRY_ACTION.
+            ''' </summary>
+            Private Shared Sub CUS_SYNC_RESULT(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As MAPPED_ARRAY,
+                                               ByVal SUCCESS_ACTION As Action, ByVal CALLBACK_HANDLER As Action(Of Exception),
+                                               ByVal PROGRESS_HANDLER As Action(Of String, String, DateTime), ByVal PROGRESS_LABEL As String, ByVal RETRY_ACTION As Action)
+                Try
+                    If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
+                    If HTTP_MAP_ARRAY Is Nothing OrElse HTTP_MAP_ARRAY.VAR_READ_AS_STRING("IS_SUCCESS") <> "TRUE" Then Throw New Exception(HTTP_RESPONSE)
+                    SUCCESS_ACTION()
+                    PROGRESS_HANDLER(PROGRESS_LABEL, "Records synchronized.", Now)
+                    CALLBACK_HANDLER(Nothing)
+                Catch ex As Exception
+                    VAR_REPORT_ERROR(ex, 0, False)
+                    PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
+                    RETRY_ACTION()
+                End Try
+            End Sub
 
             ''' <summary>
             ''' This uploads the locally recorded cash denomination counts to the server.
@@ -219,19 +240,7 @@ Partial Public Class NETCUS
                                    Sub(HTTP_RESPONSE As String,
                                        HTTP_ERR As Exception,
                                        HTTP_MAP_ARRAY As MAPPED_ARRAY)
-                                       Try
-                                           ' A transport error or an answer without IS_SUCCESS TRUE
-                                           ' leaves the rows pending and retries the whole upload.
-                                           If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
-                                           If HTTP_MAP_ARRAY Is Nothing OrElse HTTP_MAP_ARRAY.VAR_READ_AS_STRING("IS_SUCCESS") <> "TRUE" Then Throw New Exception(HTTP_RESPONSE)
-                                           SUCCESS_OPERATION_HANDLER()
-                                           PROGRESS_HANDLER(PROGRESS_LABEL, "Records synchronized.", Now)
-                                           CALLBACK_HANDLER(Nothing)
-                                       Catch ex As Exception
-                                           VAR_REPORT_ERROR(ex, 0, False)
-                                           PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
-                                           FAILURE_RETRY_HANDLER()
-                                       End Try
+                                       CUS_SYNC_RESULT(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, SUCCESS_OPERATION_HANDLER, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_LABEL, FAILURE_RETRY_HANDLER)
                                    End Sub,
                                    PARENT_FORM, 20000)
 

@@ -86,17 +86,7 @@ Partial Public Class NETCUS
                     Public Async Sub HandleResponse(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As _ARRAY.MAPPED_ARRAY)
                         ' Only an answer with IS_SUCCESS TRUE marks the rows. A transport error or
                         ' any other answer goes through the failure-and-retry check.
-                        Try
-                            If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
-                            If HTTP_MAP_ARRAY Is Nothing OrElse HTTP_MAP_ARRAY.VAR_READ_AS_STRING("IS_SUCCESS") <> "TRUE" Then Throw New Exception(HTTP_RESPONSE)
-                            Me.CompletionHandler()
-                            Me.ProgressCallback(Me.Endpoint, "Records synchronized.", Now)
-                            Me.ErrorCallback(Nothing)
-                        Catch ex As Exception
-                            Logger.VAR_REPORT_ERROR(ex, 0, False)
-                            Me.ProgressCallback(Me.Endpoint, ex.Message, Now)
-                            Me.RetryOnFailure()
-                        End Try
+                        HttpSync._SYNC.CUS_SYNC_RESULT(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, Me.CompletionHandler, Me.ErrorCallback, Me.ProgressCallback, Me.Endpoint, AddressOf Me.RetryOnFailure)
                     End Sub
 
                     ''' <summary>
@@ -195,17 +185,7 @@ Partial Public Class NETCUS
                     Public Async Sub HandleResponse(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As _ARRAY.MAPPED_ARRAY)
                         ' Only an answer with IS_SUCCESS TRUE marks the rows. A transport error or
                         ' any other answer goes through the failure-and-retry check.
-                        Try
-                            If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
-                            If HTTP_MAP_ARRAY Is Nothing OrElse HTTP_MAP_ARRAY.VAR_READ_AS_STRING("IS_SUCCESS") <> "TRUE" Then Throw New Exception(HTTP_RESPONSE)
-                            Me.CompletionHandler()
-                            Me.ProgressCallback(Me.Endpoint, "Records synchronized.", Now)
-                            Me.ErrorCallback(Nothing)
-                        Catch ex As Exception
-                            Logger.VAR_REPORT_ERROR(ex, 0, False)
-                            Me.ProgressCallback(Me.Endpoint, ex.Message, Now)
-                            Me.RetryOnFailure()
-                        End Try
+                        HttpSync._SYNC.CUS_SYNC_RESULT(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, Me.CompletionHandler, Me.ErrorCallback, Me.ProgressCallback, Me.Endpoint, AddressOf Me.RetryOnFailure)
                     End Sub
 
                 End Class

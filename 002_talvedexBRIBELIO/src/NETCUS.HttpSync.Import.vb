@@ -12,23 +12,13 @@ Partial Public Class NETCUS
             Public Shared _ACTIVE_LINE As Integer = 0
 
             ''' <summary>
-            ''' How GET_ERROR_MESSAGE words a failed save: SqlClient_SqlException for errors the
-            ''' database returned, SqlConnection for any other failure around the connection.
+            ''' The kind of a failed save, as its callers classify it for GET_ERROR_MESSAGE:
+            ''' SqlClient_SqlException for errors the database returned, SqlConnection for any other.
             ''' </summary>
             Private Enum ExceptionConnectionTypeEnum
                 SqlConnection = 0
                 SqlClient_SqlException = 1
             End Enum
-
-            ''' <summary>
-            ''' An open connection on the local database (AppConfig._SQL_CONNECTION_STRING). The
-            ''' caller disposes it.
-            ''' </summary>
-            Private Shared Function CUS_SQL_CONNECTION_SYNC() As SqlConnection
-                Dim SQL_CONNECTION As New SqlConnection(NETLIB.NETCLASS.NETRC.AppConfig._SQL_CONNECTION_STRING)
-                SQL_CONNECTION.Open()
-                Return SQL_CONNECTION
-            End Function
 
             ''' <summary>
             ''' Turns the controls of PARENT_FORM off (False) while a page is saved and on again
@@ -68,13 +58,10 @@ Partial Public Class NETCUS
             End Function
 
             ''' <summary>
-            ''' Readable text of a failed save: every error the database returned with its number,
-            ''' or the message of any other exception.
+            ''' Readable text of a failed save: the exception's message, which for a SqlException holds
+            ''' every error the database returned.
             ''' </summary>
             Private Shared Function GET_ERROR_MESSAGE(ByVal EX As Exception, ByVal EX_CONNECTION_TYPE As ExceptionConnectionTypeEnum) As String
-                If EX_CONNECTION_TYPE = ExceptionConnectionTypeEnum.SqlClient_SqlException Then
-                    Return String.Join(vbNewLine, DirectCast(EX, SqlException).Errors.Cast(Of SqlError).Select(Function(SQL_ERROR) "Error " & SQL_ERROR.Number & ": " & SQL_ERROR.Message))
-                End If
                 Return EX.Message
             End Function
 
@@ -85,10 +72,10 @@ Partial Public Class NETCUS
             ''' page, and a page with no records ends. A failed save is rolled back and reported, not
             ''' retried.
             ''' </summary>
-            Private Shared Async Sub CUS_SAVE_PAGE(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY,
+            Private Shared Async Function CUS_SAVE_PAGE(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY,
                                                   ByVal SAVE_ACTION As Action(Of String(), SqlConnection, SqlTransaction),
                                                   ByVal CALLBACK_HANDLER As Action(Of Exception), ByVal PROGRESS_HANDLER As Action(Of String, String, Date),
-                                                  ByVal PROGRESS_LABEL As String, ByVal RETRY_HANDLER As Action)
+                                                  ByVal PROGRESS_LABEL As String, ByVal RETRY_HANDLER As Action) As Task
                 Dim ACTION_STATE As Boolean = False
                 Try
                     If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
@@ -120,7 +107,7 @@ Partial Public Class NETCUS
                     RETRY_HANDLER()
                 End Try
                 If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
-            End Sub
+            End Function
         End Class
     End Class
 End Class

@@ -19,17 +19,7 @@ Partial Public Class NETCUS
                             Sub(HTTP_RESPONSE As String, HTTP_ERR As Exception, HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY)
                                 ' Only an answer with IS_SUCCESS TRUE marks the shifts; anything else
                                 ' leaves them pending and retries.
-                                Try
-                                    If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
-                                    If HTTP_MAP_ARRAY Is Nothing OrElse HTTP_MAP_ARRAY.VAR_READ_AS_STRING("IS_SUCCESS") <> "TRUE" Then Throw New Exception(HTTP_RESPONSE)
-                                    STATE.NotifyShiftSynchronized()
-                                    PROGRESS_HANDLER(STATE.Endpoint2, "Records synchronized.", Now)
-                                    CALLBACK_HANDLER(Nothing)
-                                Catch ex As Exception
-                                    NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
-                                    PROGRESS_HANDLER(STATE.Endpoint2, ex.Message, Now)
-                                    STATE.RetryFailedSync()
-                                End Try
+                                CUS_SYNC_RESULT(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf STATE.NotifyShiftSynchronized, CALLBACK_HANDLER, PROGRESS_HANDLER, STATE.Endpoint2, AddressOf STATE.RetryFailedSync)
                             End Sub, PARENT_FORM, 20000)
                     Catch ex As Exception
                         NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)

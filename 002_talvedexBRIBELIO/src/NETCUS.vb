@@ -98,7 +98,7 @@ Partial Public Class NETCUS
     Async Sub(HTTP_RESPONSE As String, _
     HTTP_ERR As Exception, _
     HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY)
-        CUS_SAVE_PAGE(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf NETCUS.Sql.Import._BASE_CATEGORY.CUS_SAVE, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_FUNCTION, RETRY_OP_HANDLER)
+        Await CUS_SAVE_PAGE(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf NETCUS.Sql.Import._BASE_CATEGORY.CUS_SAVE, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_FUNCTION, RETRY_OP_HANDLER)
                                                                             End Sub, PARENT_FORM, 20000L)
                     Catch ex As Exception
                         ' The error is logged and shown in the progress output before the retry is
@@ -168,7 +168,7 @@ Partial Public Class NETCUS
     Async Sub(HTTP_RESPONSE As String, _
     HTTP_ERR As Exception, _
     HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY)
-        CUS_SAVE_PAGE(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf NETCUS.Sql.Import._BASE_PRICING_SCHEME.CUS_SAVE, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_FUNCTION, RETRY_OP_HANDLER)
+        Await CUS_SAVE_PAGE(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf NETCUS.Sql.Import._BASE_PRICING_SCHEME.CUS_SAVE, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_FUNCTION, RETRY_OP_HANDLER)
                                                                             End Sub, PARENT_FORM, 20000L)
                     Catch ex As Exception
                         NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
