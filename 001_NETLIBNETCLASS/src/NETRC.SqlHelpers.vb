@@ -26,24 +26,7 @@ Partial Public Class NETRC
                                                      Optional ByVal LOG_PARAMETERS_ON_ERROR As Boolean = True,
                                                      Optional ByVal DO_NOT_BREAK_LINE As Boolean = False,
                                                      Optional ByVal LOG_EXECUTION As Boolean = False) As Integer
-            If SQL_COMMAND Is Nothing Then Throw VAR_RAISERROR(Of NullReferenceException)(New NullReferenceException(VAR_NULL_REFERENCE_EXCEPTION("SQL_COMMAND", False)))
-            If SQL_COMMAND.Connection Is Nothing Then Throw VAR_RAISERROR(Of NullReferenceException)(New NullReferenceException(VAR_NULL_REFERENCE_EXCEPTION("SQL_COMMAND.Connection", False)))
-
-            Dim OPENED_HERE As Boolean = False
-            Try
-                If LOG_EXECUTION Then VAR_COMMENTS(LOG_TITLE, "EXECUTE: " & SQL_COMMAND.CommandText)
-                If SQL_COMMAND.Connection.State <> ConnectionState.Open Then
-                    SQL_COMMAND.Connection.Open()
-                    OPENED_HERE = True
-                End If
-                Return SQL_COMMAND.ExecuteNonQuery()
-            Catch ex As Exception
-                VAR_REPORT_ERROR(ex, ERROR_LEVEL, DO_NOT_BREAK_LINE)
-                If LOG_PARAMETERS_ON_ERROR Then VAR_COMMENTS(LOG_TITLE, "COMMAND: " & SQL_COMMAND.CommandText & " PARAMETERS: " & REF_PARAMETER_NAMES(SQL_COMMAND))
-                Throw ex
-            Finally
-                If OPENED_HERE Then SQL_COMMAND.Connection.Close()
-            End Try
+            Return REF_EXECUTE(SQL_COMMAND, LOG_TITLE, ERROR_LEVEL, LOG_PARAMETERS_ON_ERROR, DO_NOT_BREAK_LINE, LOG_EXECUTION, Function() SQL_COMMAND.ExecuteNonQuery())
         End Function
 
         ''' <summary>
@@ -56,6 +39,23 @@ Partial Public Class NETRC
                                                     Optional ByVal LOG_PARAMETERS_ON_ERROR As Boolean = True,
                                                     Optional ByVal DO_NOT_BREAK_LINE As Boolean = False,
                                                     Optional ByVal LOG_EXECUTION As Boolean = False) As DataSet
+            Return REF_EXECUTE(SQL_COMMAND, LOG_TITLE, ERROR_LEVEL, LOG_PARAMETERS_ON_ERROR, DO_NOT_BREAK_LINE, LOG_EXECUTION,
+                               Function()
+                                   Dim eans_Result As New DataSet
+                                   Using eobjAdapter As New SqlDataAdapter(SQL_COMMAND)
+                                       eobjAdapter.Fill(eans_Result)
+                                   End Using
+                                   Return eans_Result
+                               End Function)
+        End Function
+
+        ''' <summary>
+        ''' The frame both execute calls share: argument checks, a closed connection opened for the
+        ''' call only, logging, and the failure thrown on.
+        ''' </summary>
+        Private Shared Function REF_EXECUTE(Of T)(ByVal SQL_COMMAND As SqlCommand, ByVal LOG_TITLE As String, ByVal ERROR_LEVEL As Integer,
+                                                  ByVal LOG_PARAMETERS_ON_ERROR As Boolean, ByVal DO_NOT_BREAK_LINE As Boolean,
+                                                  ByVal LOG_EXECUTION As Boolean, ByVal RUN_COMMAND As Func(Of T)) As T
             If SQL_COMMAND Is Nothing Then Throw VAR_RAISERROR(Of NullReferenceException)(New NullReferenceException(VAR_NULL_REFERENCE_EXCEPTION("SQL_COMMAND", False)))
             If SQL_COMMAND.Connection Is Nothing Then Throw VAR_RAISERROR(Of NullReferenceException)(New NullReferenceException(VAR_NULL_REFERENCE_EXCEPTION("SQL_COMMAND.Connection", False)))
 
@@ -66,12 +66,7 @@ Partial Public Class NETRC
                     SQL_COMMAND.Connection.Open()
                     OPENED_HERE = True
                 End If
-
-                Dim eans_Result As New DataSet
-                Using eobjAdapter As New SqlDataAdapter(SQL_COMMAND)
-                    eobjAdapter.Fill(eans_Result)
-                End Using
-                Return eans_Result
+                Return RUN_COMMAND()
             Catch ex As Exception
                 VAR_REPORT_ERROR(ex, ERROR_LEVEL, DO_NOT_BREAK_LINE)
                 If LOG_PARAMETERS_ON_ERROR Then VAR_COMMENTS(LOG_TITLE, "COMMAND: " & SQL_COMMAND.CommandText & " PARAMETERS: " & REF_PARAMETER_NAMES(SQL_COMMAND))
