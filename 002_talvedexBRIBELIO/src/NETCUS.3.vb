@@ -74,15 +74,8 @@ Partial Public Class NETCUS
                                          Async Sub(HTTP_RESPONSE As String, HTTP_ERR As Exception, HTTP_MAP_ARRAY As MAPPED_ARRAY)
                                              ' A transport error retries the same page. A reply is handed on, and its records,
                                              ' when it has any, are saved below; a page with no records ends the import.
-                                             If HTTP_ERR IsNot Nothing Then
-                                                 VAR_REPORT_ERROR(HTTP_ERR, 0, False)
-                                                 PROGRESS_HANDLER(RC_TITLE, HTTP_ERR.Message, Now)
-                                                 CUS_RETRY_PROCEDURE()
-                                                 Return
-                                             End If
-                                             If HTTP_MAP_ARRAY Is Nothing Then Return
-                                             If Not CALLBACK_HANDLER Is Nothing Then CALLBACK_HANDLER(Nothing)
-                                             If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then RC_RECORDS = New String() {HTTP_RESPONSE}
+                                             RC_RECORDS = CUS_PAGE_RECORDS(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, CALLBACK_HANDLER, PROGRESS_HANDLER, RC_TITLE, CUS_RETRY_PROCEDURE)
+                                             If RC_RECORDS Is Nothing Then Return
                                              '------------------------------------------------------------------------------------------------------------------------------------------------
                                              Using MRC_CONNECTION As New SqlClient.SqlConnection(GET_CONNECTION_STRING(PARENT_FORM, CALLBACK_HANDLER))
                                                  Try
@@ -191,15 +184,8 @@ Partial Public Class NETCUS
                                          Async Sub(HTTP_RESPONSE As String, HTTP_ERR As Exception, HTTP_MAP_ARRAY As MAPPED_ARRAY)
                                              ' A transport error retries the same page. A reply is handed on, and its records,
                                              ' when it has any, are saved below; a page with no records ends the import.
-                                             If HTTP_ERR IsNot Nothing Then
-                                                 VAR_REPORT_ERROR(HTTP_ERR, 0, False)
-                                                 PROGRESS_HANDLER(RC_TITLE, HTTP_ERR.Message, Now)
-                                                 CUS_RETRY_PROCEDURE()
-                                                 Return
-                                             End If
-                                             If HTTP_MAP_ARRAY Is Nothing Then Return
-                                             If Not CALLBACK_HANDLER Is Nothing Then CALLBACK_HANDLER(Nothing)
-                                             If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then RC_RECORDS = New String() {HTTP_RESPONSE}
+                                             RC_RECORDS = CUS_PAGE_RECORDS(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, CALLBACK_HANDLER, PROGRESS_HANDLER, RC_TITLE, CUS_RETRY_PROCEDURE)
+                                             If RC_RECORDS Is Nothing Then Return
                                              '------------------------------------------------------------------------------------------------------------------------------------------------
                                              Using MRC_CONNECTION As New SqlClient.SqlConnection(GET_CONNECTION_STRING(PARENT_FORM, CALLBACK_HANDLER))
                                                  Try
@@ -290,15 +276,8 @@ Partial Public Class NETCUS
                                          Async Sub(HTTP_RESPONSE As String, HTTP_ERR As Exception, HTTP_MAP_ARRAY As MAPPED_ARRAY)
                                              ' A transport error retries the same page. A reply is handed on, and its records,
                                              ' when it has any, are saved below; a page with no records ends the import.
-                                             If HTTP_ERR IsNot Nothing Then
-                                                 VAR_REPORT_ERROR(HTTP_ERR, 0, False)
-                                                 PROGRESS_HANDLER(RC_TITLE, HTTP_ERR.Message, Now)
-                                                 CUS_RETRY_PROCEDURE()
-                                                 Return
-                                             End If
-                                             If HTTP_MAP_ARRAY Is Nothing Then Return
-                                             If Not CALLBACK_HANDLER Is Nothing Then CALLBACK_HANDLER(Nothing)
-                                             If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then RC_RECORDS = New String() {HTTP_RESPONSE}
+                                             RC_RECORDS = CUS_PAGE_RECORDS(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, CALLBACK_HANDLER, PROGRESS_HANDLER, RC_TITLE, CUS_RETRY_PROCEDURE)
+                                             If RC_RECORDS Is Nothing Then Return
                                              '------------------------------------------------------------------------------------------------------------------------------------------------
                                              Using MRC_CONNECTION As New SqlClient.SqlConnection(GET_CONNECTION_STRING(PARENT_FORM, CALLBACK_HANDLER))
                                                  Try

@@ -108,6 +108,26 @@ Partial Public Class NETCUS
                 End Try
                 If ACTION_STATE Then CALLBACK_HANDLER(New Exception("CALL-IT-AGAIN!"))
             End Function
+
+            ''' <summary>
+            ''' The start of a new-stock-line, bundle or price reply: a transport error is reported and
+            ''' the same page retried, a reply is handed on with Nothing, and the page's records come
+            ''' back wrapped for CUS_SAVE. Nothing when there is nothing to save, which ends the page.
+            ''' </summary>
+            Private Shared Function CUS_PAGE_RECORDS(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY,
+                                                     ByVal CALLBACK_HANDLER As Action(Of Exception), ByVal PROGRESS_HANDLER As Action(Of String, String, Date),
+                                                     ByVal PROGRESS_LABEL As String, ByVal RETRY_HANDLER As Action) As String()
+                If HTTP_ERR IsNot Nothing Then
+                    NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(HTTP_ERR, 0, False)
+                    PROGRESS_HANDLER(PROGRESS_LABEL, HTTP_ERR.Message, Now)
+                    RETRY_HANDLER()
+                    Return Nothing
+                End If
+                If HTTP_MAP_ARRAY Is Nothing Then Return Nothing
+                If Not CALLBACK_HANDLER Is Nothing Then CALLBACK_HANDLER(Nothing)
+                If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then Return New String() {HTTP_RESPONSE}
+                Return Nothing
+            End Function
         End Class
     End Class
 End Class
