@@ -2,8 +2,7 @@
 // System.Management throws NotImplementedException on ManagementObjectSearcher.Get(). This holds
 // only the members that NETLIB's NETRC._DEVICE calls, and answers "SELECT * FROM <class>" for
 // Win32_MotherboardDevice, Win32_BaseBoard and Win32_Processor from /sys/class/dmi/id and
-// /proc/cpuinfo. A property the machine does not give is null, as WMI gives it; the fixed texts of
-// Win32_MotherboardDevice are the ones WMI gives for every running board.
+// /proc/cpuinfo. A property the machine does not give is null, as WMI gives it.
 using System.Collections;
 using System.Collections.Generic;
 using System.IO;
@@ -37,13 +36,13 @@ namespace System.Management
         private static ManagementObject MotherboardDevice()
         {
             return Obj(
-                "Availability", (ushort)3, "Caption", "Motherboard", "ConfigManagerErrorCode", null,
+                "Availability", null, "Caption", null, "ConfigManagerErrorCode", null,
                 "ConfigManagerUserConfig", null, "CreationClassName", "Win32_MotherboardDevice",
-                "Description", "Motherboard", "DeviceID", "Motherboard", "ErrorCleared", null,
-                "ErrorDescription", null, "InstallDate", null, "LastErrorCode", null, "Name", "Motherboard",
-                "PNPDeviceID", null, "PowerManagementCapabilities", null, "PowerManagementSupported", false,
+                "Description", null, "DeviceID", null, "ErrorCleared", null,
+                "ErrorDescription", null, "InstallDate", null, "LastErrorCode", null, "Name", null,
+                "PNPDeviceID", null, "PowerManagementCapabilities", null, "PowerManagementSupported", null,
                 "PrimaryBusType", Directory.Exists("/sys/bus/pci") ? "PCI" : null, "RevisionNumber", null,
-                "SecondaryBusType", Directory.Exists("/sys/bus/isa") ? "ISA" : null, "Status", "OK", "StatusInfo", null,
+                "SecondaryBusType", Directory.Exists("/sys/bus/isa") ? "ISA" : null, "Status", null, "StatusInfo", null,
                 "SystemCreationClassName", "Win32_ComputerSystem", "SystemName", Environment.MachineName);
         }
 
@@ -115,22 +114,8 @@ namespace System.Management
         private readonly ManagementObject[] items;
         internal ManagementObjectCollection(params ManagementObject[] items) { this.items = items; }
         public int Count { get { return items.Length; } }
-        public ManagementObjectEnumerator GetEnumerator() { return new ManagementObjectEnumerator(items); }
-        IEnumerator IEnumerable.GetEnumerator() { return GetEnumerator(); }
+        public IEnumerator GetEnumerator() { return items.GetEnumerator(); }
         public void Dispose() { }
-
-        // MySql.Data walks a searcher's result through this typed enumerator.
-        public class ManagementObjectEnumerator : IEnumerator, IDisposable
-        {
-            private readonly ManagementObject[] items;
-            private int index = -1;
-            internal ManagementObjectEnumerator(ManagementObject[] items) { this.items = items; }
-            public ManagementBaseObject Current { get { return items[index]; } }
-            object IEnumerator.Current { get { return Current; } }
-            public bool MoveNext() { return ++index < items.Length; }
-            public void Reset() { index = -1; }
-            public void Dispose() { }
-        }
     }
 
     public class ManagementBaseObject

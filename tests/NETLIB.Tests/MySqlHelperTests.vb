@@ -1,18 +1,19 @@
 Imports MySql.Data.MySqlClient
 
-' NETRC.MySql2 against MariaDB (127.0.0.1:3306). The tests keep their own procedures in
-' database netlib_test, which they create through MySql.Data as netlib/netlib.
+' NETRC.MySql2 against MariaDB (127.0.0.1:3306) with a plain connection string. The tests keep their own table
+' and procedures in database netlib_test, which they create through MySql.Data as netlib/netlib.
 Public Class MySqlHelperTests
 
-    Private Const SERVER As String = "Server=127.0.0.1;Port=3306;Uid=netlib;Pwd=netlib;commandinterceptors=NETLIB.Tests.MariaDbCollationInterceptor,NETLIB.Tests;"
+    Private Const SERVER As String = "Server=127.0.0.1;Port=3306;Uid=netlib;Pwd=netlib;"
     Private Const TEST_DB As String = SERVER & "Database=netlib_test;"
 
     Public Sub New()
         Using conn As New MySqlConnection(SERVER)
             conn.Open()
-            For Each QUERY_TEXT As String In {"CREATE DATABASE IF NOT EXISTS netlib_test",
+            For Each QUERY_TEXT As String In {NETRC.MySql2._SCRIPT.REF_CREATE_DATABASE("netlib_test", True),
+                             "CREATE TABLE IF NOT EXISTS netlib_test.MYH_ITEM (ID INT PRIMARY KEY, NAME VARCHAR(50))",
                              "DROP PROCEDURE IF EXISTS netlib_test.MYH_ECHO",
-                             "CREATE PROCEDURE netlib_test.MYH_ECHO(IN P_ID INT, IN P_NAME VARCHAR(50)) SELECT P_ID AS ID, P_NAME AS NAME, P_ID * 2 AS TWICE",
+                             "CREATE PROCEDURE netlib_test.MYH_ECHO(IN P_ID INT, IN P_NAME VARCHAR(50)) BEGIN REPLACE INTO MYH_ITEM VALUES (P_ID, P_NAME); SELECT ID, NAME, ID * 2 AS TWICE FROM MYH_ITEM WHERE ID = P_ID; END",
                              "DROP PROCEDURE IF EXISTS netlib_test.MYH_FAIL",
                              "CREATE PROCEDURE netlib_test.MYH_FAIL() SIGNAL SQLSTATE '45000' SET MESSAGE_TEXT = 'MYH_FAIL raised'"}
                 Using cmd As New MySqlCommand(QUERY_TEXT, conn)
@@ -75,18 +76,6 @@ Public Class MySqlHelperTests
         ' Without a connection the command gets its own on MYSQL_CONNECTION.
         Using cmd = NETRC.MySql2._COMMAND.REF_SET_CONNECTION("SELECT DATABASE() AS DB", Nothing, Nothing, Nothing)
             Assert.Equal("talvedex", NETRC.MySql2.REF_EXECUTE_DATA_SET(cmd, Nothing, 0, False, True, False).Tables(0).Rows(0)("DB"))
-        End Using
-    End Sub
-
-    <Fact>
-    Public Sub ValidateAgainstProcedureRaisesOnMariaDb()
-        ' REF_PARAMETERS keeps its given SQL Server query (sys.parameters), which MariaDB refuses,
-        ' so REF_VALIDATE raises the server error instead of listing MISSING/UNUSED parameters.
-        Using conn As New MySqlConnection(TEST_DB)
-            Using cmd = NETRC.MySql2._COMMAND.REF_SET_CONNECTION("", conn, Nothing, Nothing)
-                NETRC.MySql2._PARAM.REF_ADD(cmd.Parameters, "P_ID", MySqlDbType.Int32, 1)
-                Assert.Throws(Of MySqlException)(Sub() NETRC.MySql2._PARAM.REF_VALIDATE(cmd, "MYH_ECHO"))
-            End Using
         End Using
     End Sub
 

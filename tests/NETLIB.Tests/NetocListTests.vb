@@ -71,8 +71,7 @@ Public Class NetocListTests
         Assert.Equal("Bob", nm.Text)
     End Sub
 
-    ' The next two run through stubs/SqlServer (bash stubs/start.sh); setup goes straight to its MariaDB
-    ' (with MariaDbCollationInterceptor, which old MySql.Data needs there).
+    ' The next two run through stubs/SqlServer (bash stubs/start.sh); setup goes straight to its MariaDB.
     Private Shared Sub MariaDb(sql As String)
         Using cn As New MySql.Data.MySqlClient.MySqlConnection(Configuration.ConfigurationManager.ConnectionStrings("MYSQL_CONNECTION").ConnectionString)
             cn.Open()

@@ -11,7 +11,7 @@ Public Class SqlHelperTests
         Dim builder As New SqlConnectionStringBuilder(NETRC.AppConfig._SQL_CONNECTION_STRING)
         builder.InitialCatalog = "netlib_test"
         TEST_CS = builder.ConnectionString
-        Using conn As New MySqlConnection("Server=127.0.0.1;Port=3306;Uid=netlib;Pwd=netlib;commandinterceptors=NETLIB.Tests.MariaDbCollationInterceptor,NETLIB.Tests;")
+        Using conn As New MySqlConnection("Server=127.0.0.1;Port=3306;Uid=netlib;Pwd=netlib;")
             conn.Open()
             For Each QUERY_TEXT As String In {"CREATE DATABASE IF NOT EXISTS netlib_test",
                              "CREATE TABLE IF NOT EXISTS netlib_test.SQLH_ITEM (ID INT PRIMARY KEY, NAME VARCHAR(50), PRICE DECIMAL(18,2))",
