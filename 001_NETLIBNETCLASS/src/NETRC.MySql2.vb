@@ -1,11 +1,11 @@
 Imports System.Configuration
 Imports MySql.Data.MySqlClient
 
-''
-'' MySql2 members that the rest of this class calls: building a command on a connection and
-'' running it into a DataSet. The default connection is connectionStrings MYSQL_CONNECTION.
-''
 Partial Public Class NETRC
+    ''' <summary>
+    ''' MySql2 members that the rest of this class calls: building a command on a connection and
+    ''' running it into a DataSet. The default connection is connectionStrings MYSQL_CONNECTION.
+    ''' </summary>
     Partial Public Class MySql2
 
         ''' <summary>

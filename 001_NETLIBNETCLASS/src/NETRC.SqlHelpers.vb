@@ -2,12 +2,12 @@ Imports System.Data.SqlClient
 Imports NETLIB.NETCLASS.Toolkit._ERROR
 Imports NETLIB.NETCLASS.Toolkit.Logger
 
-''
-'' SqlHelpers: the SQL Server (System.Data.SqlClient) twin of MySql2. Parameters, commands,
-'' connections, execution, the stored procedure parameter list and the paging data source.
-'' The default connection is connectionStrings SQL_CONNECTION.
-''
 Partial Public Class NETRC
+    ''' <summary>
+    ''' The SQL Server (System.Data.SqlClient) twin of MySql2. Parameters, commands, connections,
+    ''' execution, the stored procedure parameter list and the paging data source. The default
+    ''' connection is connectionStrings SQL_CONNECTION.
+    ''' </summary>
     Partial Public Class SqlHelpers
 
 #Region "EXECUTE"

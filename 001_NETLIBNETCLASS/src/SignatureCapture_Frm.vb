@@ -2,14 +2,13 @@
 ''' Signature pad opened by NETOC._DIALOG.CTL_SIGNATURE_CAPTURE. The mouse or pen draws on
 ''' SIGNATURE_PIC with PROPERTY_PEN_COLOR and PROPERTY_PEN_SIZE. ACCEPT_CMD copies the drawing
 ''' into PROPERTY_RESULT_IMAGE and closes with DialogResult.Yes; it stays disabled until
-''' something is drawn. CANCEL_CMD closes with Cancel and CLEAR_CMD wipes the pad.
+''' something is drawn. CANCEL_CMD closes with Cancel.
 ''' </summary>
 Public Class SignatureCapture_Frm
     Inherits Form
 
     Friend WithEvents SIGNATURE_PIC As PictureBox
     Friend WithEvents ACCEPT_CMD As Button
-    Friend WithEvents CLEAR_CMD As Button
     Friend WithEvents CANCEL_CMD As Button
 
     Public Property PROPERTY_IS_FULLSCREEN As Boolean = False
@@ -24,7 +23,6 @@ Public Class SignatureCapture_Frm
         Dim BUTTON_PANEL As New FlowLayoutPanel()
         SIGNATURE_PIC = New PictureBox()
         ACCEPT_CMD = New Button()
-        CLEAR_CMD = New Button()
         CANCEL_CMD = New Button()
 
         SIGNATURE_PIC.Name = "SIGNATURE_PIC"
@@ -34,8 +32,6 @@ Public Class SignatureCapture_Frm
         ACCEPT_CMD.Name = "ACCEPT_CMD"
         ACCEPT_CMD.Text = "Accept"
         ACCEPT_CMD.Enabled = False
-        CLEAR_CMD.Name = "CLEAR_CMD"
-        CLEAR_CMD.Text = "Clear"
         CANCEL_CMD.Name = "CANCEL_CMD"
         CANCEL_CMD.Text = "Cancel"
         CANCEL_CMD.DialogResult = DialogResult.Cancel
@@ -43,7 +39,7 @@ Public Class SignatureCapture_Frm
         BUTTON_PANEL.Dock = DockStyle.Bottom
         BUTTON_PANEL.Height = 36
         BUTTON_PANEL.FlowDirection = FlowDirection.RightToLeft
-        BUTTON_PANEL.Controls.AddRange(New Control() {CANCEL_CMD, ACCEPT_CMD, CLEAR_CMD})
+        BUTTON_PANEL.Controls.AddRange(New Control() {CANCEL_CMD, ACCEPT_CMD})
 
         Me.Name = "SignatureCapture_Frm"
         Me.Text = "Signature"
@@ -57,14 +53,7 @@ Public Class SignatureCapture_Frm
     Protected Overrides Sub OnLoad(ByVal e As EventArgs)
         If PROPERTY_IS_FULLSCREEN Then NETOC._FORM.CTL_FULLSCREEN(Me, True)
         MyBase.OnLoad(e)
-        CLEAR_PAD()
-    End Sub
-
-    ''' <summary>
-    ''' Puts a new white page the size of the pad in SIGNATURE_PIC and disposes the old one.
-    ''' </summary>
-    Private Sub CLEAR_PAD()
-        Dim OLD_IMAGE As Image = SIGNATURE_PIC.Image
+        ' A white page the size of the pad.
         Dim PAGE As New Bitmap(Math.Max(SIGNATURE_PIC.ClientSize.Width, 1), Math.Max(SIGNATURE_PIC.ClientSize.Height, 1))
         ' Screen resolution, as Windows gives a new bitmap (libgdiplus leaves it at 0).
         PAGE.SetResolution(96, 96)
@@ -72,13 +61,6 @@ Public Class SignatureCapture_Frm
             G.Clear(Color.White)
         End Using
         SIGNATURE_PIC.Image = PAGE
-        If OLD_IMAGE IsNot Nothing Then OLD_IMAGE.Dispose()
-        ACCEPT_CMD.Enabled = False
-    End Sub
-
-    Private Sub SIGNATURE_PIC_Resize(ByVal sender As Object, ByVal e As EventArgs) Handles SIGNATURE_PIC.Resize
-        ' A blank page follows the pad's size (e.g. when full screen takes effect after Load).
-        If SIGNATURE_PIC.Image IsNot Nothing AndAlso Not ACCEPT_CMD.Enabled Then CLEAR_PAD()
     End Sub
 
     Private Sub SIGNATURE_PIC_MouseDown(ByVal sender As Object, ByVal e As MouseEventArgs) Handles SIGNATURE_PIC.MouseDown
@@ -116,10 +98,6 @@ Public Class SignatureCapture_Frm
         LAST_POINT = TO_POINT
         ACCEPT_CMD.Enabled = True
         SIGNATURE_PIC.Invalidate()
-    End Sub
-
-    Private Sub CLEAR_CMD_Click(ByVal sender As Object, ByVal e As EventArgs) Handles CLEAR_CMD.Click
-        CLEAR_PAD()
     End Sub
 
     Private Sub ACCEPT_CMD_Click(ByVal sender As Object, ByVal e As EventArgs) Handles ACCEPT_CMD.Click

@@ -1,12 +1,12 @@
 Imports System.Data.SqlClient
 Imports System.Runtime.CompilerServices
 
-''
-'' Lets callers write .REF_ADD(...) on a SqlParameterCollection (for example inside
-'' With cmd.Parameters). A Module cannot sit inside a class, so it stands at namespace level,
-'' in NETLIB.NETCLASS; projects that import NETLIB.NETCLASS get it. It hands over to
-'' NETRC.SqlHelpers._PARAM.REF_ADD.
-''
+''' <summary>
+''' Lets callers write .REF_ADD(...) on a SqlParameterCollection (for example inside
+''' With cmd.Parameters). A Module cannot sit inside a class, so it stands at namespace level,
+''' in NETLIB.NETCLASS; projects that import NETLIB.NETCLASS get it. It hands over to
+''' NETRC.SqlHelpers._PARAM.REF_ADD.
+''' </summary>
 Public Module SqlParameterExtensions
 
     <Extension()>

@@ -52,7 +52,7 @@ Partial Public Class NETCUS
                     End Sub
                     ' This Try only covers building the filter and starting the request. Errors
                     ' raised in the response callback, which is an Async Sub, do not come back
-                    ' here, so a failed response is retried through the callback's own Catch.
+                    ' here, so a failed response is retried by CUS_SAVE_PAGE, which the callback awaits.
                     Try
                         '---
                         FILTER = REF_ADD_PARAMETER(FILTER, "PARAM_CAT_PRODUCT_ID", CStr(-9223372036854700000L), True)
@@ -197,7 +197,7 @@ Partial Public Class NETCUS
                         '---
                     End Sub
                     ' As with products, this Try covers only building the filter and starting the
-                    ' request. A failed response is retried through the callback's own Catch.
+                    ' request. A failed response is retried by CUS_SAVE_PAGE, which the callback awaits.
                     Try
                         '---
                         FILTER = REF_ADD_PARAMETER(FILTER, "PARAM_CAT_UOM_ID", CStr(-9223372036854700000L), True)

@@ -37,9 +37,9 @@ Partial Public Class NETCUS
             ''' </summary>
             Private Shared Function GET_CONNECTION_STRING(ByVal PARENT_FORM As Form, ByVal ERROR_HANDLER As Action(Of Exception)) As String
                 Try
-                    Return NETLIB.NETCLASS.NETRC.AppConfig._SQL_CONNECTION_STRING
+                    Return NETRC.AppConfig._SQL_CONNECTION_STRING
                 Catch ex As Exception
-                    NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    VAR_REPORT_ERROR(ex, 0, False)
                     If Not ERROR_HANDLER Is Nothing Then ERROR_HANDLER(ex)
                     Return ""
                 End Try
@@ -72,37 +72,34 @@ Partial Public Class NETCUS
             ''' page, and a page with no records ends. A failed save is rolled back and reported, not
             ''' retried.
             ''' </summary>
-            Private Shared Async Function CUS_SAVE_PAGE(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY,
+            Private Shared Async Function CUS_SAVE_PAGE(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As Toolkit._ARRAY.MAPPED_ARRAY,
                                                   ByVal SAVE_ACTION As Action(Of String(), SqlConnection, SqlTransaction),
                                                   ByVal CALLBACK_HANDLER As Action(Of Exception), ByVal PROGRESS_HANDLER As Action(Of String, String, Date),
                                                   ByVal PROGRESS_LABEL As String, ByVal RETRY_HANDLER As Action) As Task
                 Dim ACTION_STATE As Boolean = False
                 Try
-                    If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
-                    If HTTP_MAP_ARRAY IsNot Nothing Then
-                        CALLBACK_HANDLER(Nothing)
-                        If HTTP_MAP_ARRAY.VAR_TOTAL_RECORD > 0 Then
-                            Using LOCAL_SQL As New SqlConnection(NETLIB.NETCLASS.NETRC.AppConfig._SQL_CONNECTION_STRING)
-                                Await LOCAL_SQL.OpenAsync()
-                                Using MODULE_TRANSACTION As SqlTransaction = LOCAL_SQL.BeginTransaction
-                                    Try
-                                        Await Task.Run(Sub()
-                                                           SAVE_ACTION(New String() {HTTP_RESPONSE}, LOCAL_SQL, MODULE_TRANSACTION)
-                                                           MODULE_TRANSACTION.Commit()
-                                                       End Sub)
-                                        ACTION_STATE = True
-                                        PROGRESS_HANDLER(PROGRESS_LABEL, "Record saved.", Now())
-                                    Catch ex As Exception
-                                        MODULE_TRANSACTION.Rollback()
-                                        NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
-                                        PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now())
-                                    End Try
-                                End Using
+                    Dim PAGE_RECORDS As String() = CUS_PAGE_RECORDS(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_LABEL, RETRY_HANDLER)
+                    If PAGE_RECORDS IsNot Nothing Then
+                        Using LOCAL_SQL As New SqlConnection(NETRC.AppConfig._SQL_CONNECTION_STRING)
+                            Await LOCAL_SQL.OpenAsync()
+                            Using MODULE_TRANSACTION As SqlTransaction = LOCAL_SQL.BeginTransaction
+                                Try
+                                    Await Task.Run(Sub()
+                                                       SAVE_ACTION(PAGE_RECORDS, LOCAL_SQL, MODULE_TRANSACTION)
+                                                       MODULE_TRANSACTION.Commit()
+                                                   End Sub)
+                                    ACTION_STATE = True
+                                    PROGRESS_HANDLER(PROGRESS_LABEL, "Record saved.", Now())
+                                Catch ex As Exception
+                                    MODULE_TRANSACTION.Rollback()
+                                    VAR_REPORT_ERROR(ex, 0, False)
+                                    PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now())
+                                End Try
                             End Using
-                        End If
+                        End Using
                     End If
                 Catch ex As Exception
-                    NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    VAR_REPORT_ERROR(ex, 0, False)
                     PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now())
                     RETRY_HANDLER()
                 End Try
@@ -110,15 +107,15 @@ Partial Public Class NETCUS
             End Function
 
             ''' <summary>
-            ''' The start of a new-stock-line, bundle or price reply: a transport error is reported and
+            ''' The start of a page's reply (CUS_SAVE_PAGE, and the new-stock-line, bundle and price imports): a transport error is reported and
             ''' the same page retried, a reply is handed on with Nothing, and the page's records come
             ''' back wrapped for CUS_SAVE. Nothing when there is nothing to save, which ends the page.
             ''' </summary>
-            Private Shared Function CUS_PAGE_RECORDS(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY,
+            Private Shared Function CUS_PAGE_RECORDS(ByVal HTTP_RESPONSE As String, ByVal HTTP_ERR As Exception, ByVal HTTP_MAP_ARRAY As Toolkit._ARRAY.MAPPED_ARRAY,
                                                      ByVal CALLBACK_HANDLER As Action(Of Exception), ByVal PROGRESS_HANDLER As Action(Of String, String, Date),
                                                      ByVal PROGRESS_LABEL As String, ByVal RETRY_HANDLER As Action) As String()
                 If HTTP_ERR IsNot Nothing Then
-                    NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(HTTP_ERR, 0, False)
+                    VAR_REPORT_ERROR(HTTP_ERR, 0, False)
                     PROGRESS_HANDLER(PROGRESS_LABEL, HTTP_ERR.Message, Now)
                     RETRY_HANDLER()
                     Return Nothing

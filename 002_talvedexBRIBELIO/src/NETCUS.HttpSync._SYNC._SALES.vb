@@ -79,18 +79,14 @@ Partial Public Class NETCUS
                                                      End Sub
                         ''----------------------------------------------------------------------------------------
                         ''----------------------------------------------------------------------------------------
-                        Dim WHILE_FINISH As Action(Of String, Exception, NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY) = Async Sub(HTTP_RESPONSE As String, HTTP_ERR As Exception, HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY)
+                        Dim WHILE_FINISH As Action(Of String, Exception, NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY) = Sub(HTTP_RESPONSE As String, HTTP_ERR As Exception, HTTP_MAP_ARRAY As NETLIB.NETCLASS.Toolkit._ARRAY.MAPPED_ARRAY)
                                                                                                                                    ''SYNCHRONIZED ALL DOCUMENTS SUCCEED.
                                                                                                                                    ' Only an answer with IS_SUCCESS TRUE marks the rows; anything else leaves them
-                                                                                                                                   ' pending and retries.
-                                                                                                                                   Try
-                                                                                                                                       If HTTP_ERR IsNot Nothing Then Throw HTTP_ERR
-                                                                                                                                       If HTTP_MAP_ARRAY Is Nothing OrElse HTTP_MAP_ARRAY.VAR_READ_AS_STRING("IS_SUCCESS") <> "TRUE" Then Throw New Exception(HTTP_RESPONSE)
-                                                                                                                                   Await Task.Run(Sub()
+                                                                                                                                   ' pending and retries (CUS_SYNC_RESULT).
+                                                                                                                                   CUS_SYNC_RESULT(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, Sub()
                                                                                                                                                       ' A new reader restarts from the first row of the
                                                                                                                                                       ' same dataset, so no second query runs between
-                                                                                                                                                      ' sending and marking; this pass also runs off the
-                                                                                                                                                      ' UI thread.
+                                                                                                                                                      ' sending and marking.
                                                                                                                                                       Using DSR As DataTableReader = CUS_DATASET.CreateDataReader
                                                                                                                                                           While DSR.Read
                                                                                                                                                               ' Each row is identified by its transaction date and
@@ -100,14 +96,7 @@ Partial Public Class NETCUS
                                                                                                                                                               HTTP_RESULT_DATA += 1
                                                                                                                                                           End While
                                                                                                                                                       End Using
-                                                                                                                                                  End Sub)
-                                                                                                                                       PROGRESS_HANDLER(PROGRESS_LABEL, "Records synchronized.", Now)
-                                                                                                                                       CALLBACK_HANDLER(Nothing)
-                                                                                                                                   Catch ex As Exception
-                                                                                                                                       NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
-                                                                                                                                       PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
-                                                                                                                                       RETRY_ACTION()
-                                                                                                                                   End Try
+                                                                                                                                                   End Sub, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_LABEL, RETRY_ACTION)
                                                                                                                                End Sub
                         ''----------------------------------------------------------------------------------------
                         Await Task.Run(RECEIPT_SYNC)

@@ -3,8 +3,8 @@
 // clients work against MariaDB on 127.0.0.1:3306 (user netlib): PRELOGIN (no encryption), LOGIN7 (any
 // login; the login's database is the MariaDB database), SQL batches (text sent to MariaDB as it is), RPC
 // calls of stored procedures (CALL, parameters matched by name, '@' dropped, missing ones NULL),
-// sp_executesql (@name parameters), transaction requests, typed result sets, row counts, output
-// parameters of procedures, and MariaDB errors as TDS ERROR tokens. One MariaDB connection per client.
+// sp_executesql (@name parameters), transaction begin/commit/rollback requests, typed result sets, row
+// counts, and MariaDB errors as TDS ERROR tokens. One MariaDB connection per client.
 using System.Globalization;
 using System.Net;
 using System.Net.Sockets;
@@ -15,7 +15,7 @@ using MySqlConnector;
 using T = MySqlConnector.MySqlDbType;
 
 Encoding.RegisterProvider(CodePagesEncodingProvider.Instance);
-var listener = new TcpListener(IPAddress.Loopback, args.Length > 0 ? int.Parse(args[0]) : 1433); // port argument: for trying a build beside a running one
+var listener = new TcpListener(IPAddress.Loopback, 1433);
 listener.Start();
 Console.WriteLine("SQL Server stand-in (TDS -> MariaDB) on " + listener.LocalEndpoint);
 while (true)
@@ -25,7 +25,7 @@ while (true)
 }
 
 class Col { public string Name = ""; public byte T; public int Len; public byte P, S; }
-record Par(string Name, byte Status, Col Col, object Value);
+record Par(string Name, object Value);
 
 class Rd(byte[] d)
 {
@@ -42,13 +42,13 @@ class Rd(byte[] d)
 class Session(TcpClient tc)
 {
     const byte INTN = 0x26, BITN = 0x68, FLTN = 0x6D, DECN = 0x6A, NUMN = 0x6C, DTN = 0x6F, DATEN = 0x28, TIMEN = 0x29,
-        DT2N = 0x2A, DTON = 0x2B, GUID = 0x24, MONEYN = 0x6E, NVC = 0xE7, NCHAR = 0xEF, VC = 0xA7, CHAR = 0xAF, VB = 0xA5,
+        DT2N = 0x2A, DTON = 0x2B, NVC = 0xE7, NCHAR = 0xEF, VC = 0xA7, CHAR = 0xAF, VB = 0xA5,
         BIN = 0xAD, TEXT = 0x23, NTEXT = 0x63, IMAGE = 0x22;
     static readonly byte[] Collation = [0x09, 0x04, 0xD0, 0x00, 0x34]; // SQL_Latin1_General_CP1_CI_AS
     static readonly Encoding Ansi = Encoding.GetEncoding(1252);
     static readonly DateTime Y1900 = new(1900, 1, 1);
     NetworkStream ns; readonly MemoryStream o = new(); int pkt = 4096; byte pid;
-    MySqlConnection db; string loginDb = ""; long tran;
+    MySqlConnection db; long tran;
 
     public void Run()
     {
@@ -83,11 +83,7 @@ class Session(TcpClient tc)
         bool rpc = type == 3;
         try
         {
-            if ((status & 0x18) != 0) // reset connection (pool reuse): drop the transaction, back to the login database
-            {
-                if ((status & 0x08) != 0) Exec("ROLLBACK");
-                if (loginDb != "" && db.Database != loginDb) db.ChangeDatabase(loginDb);
-            }
+            if ((status & 0x08) != 0) Exec("ROLLBACK"); // reset connection (pool reuse): drop the transaction
             var r = new Rd(d); r.SkipHeaders();
             if (type == 1) Batch(Encoding.Unicode.GetString(d, r.Pos, d.Length - r.Pos));
             else if (rpc) Rpc(r);
@@ -147,7 +143,7 @@ class Session(TcpClient tc)
         var r = new Rd(d);
         r.Pos = 4; uint version = (uint)r.Int(4); pkt = Math.Clamp((int)r.Int(4), 512, 32767);
         r.Pos = 68; int ib = r.U16(), cch = r.U16();
-        loginDb = Encoding.Unicode.GetString(d, ib, cch * 2);
+        string loginDb = Encoding.Unicode.GetString(d, ib, cch * 2);
         try
         {
             db = new MySqlConnection(new MySqlConnectionStringBuilder
@@ -178,13 +174,6 @@ class Session(TcpClient tc)
 
     void Batch(string text)
     {
-        var use = Regex.Match(text, @"^\s*use\s+[\[`]?([^\]`;]+)[\]`]?\s*;?\s*$", RegexOptions.IgnoreCase);
-        if (use.Success)
-        {
-            string old = db.Database; db.ChangeDatabase(use.Groups[1].Value.Trim());
-            EnvChange(1, () => { BVar(db.Database); BVar(old); });
-            Done(0xFD, 0, 0, 0); return;
-        }
         text = NoSetOptions(text);
         long ra = text.Trim() == "" ? -1 : Run(new MySqlCommand(text, db), 0xFD);
         Done(0xFD, ra >= 0 ? 0x10 : 0, 0, Math.Max(ra, 0));
@@ -231,8 +220,8 @@ class Session(TcpClient tc)
             var ps = new List<Par>();
             while (r.Pos < r.D.Length && r.D[r.Pos] is not (0x80 or 0xFE or 0xFF))
             {
-                string pn = r.BVar(); byte st = r.U8(); var c = ReadTypeInfo(r);
-                ps.Add(new Par(pn, st, c, ReadValue(r, c)));
+                string pn = r.BVar(); r.U8(); var c = ReadTypeInfo(r); // status flags: only input parameters are sent
+                ps.Add(new Par(pn, ReadValue(r, c)));
             }
             bool more = r.Pos++ < r.D.Length;
             if (procId == 10 || string.Equals(name, "sp_executesql", StringComparison.OrdinalIgnoreCase))
@@ -253,63 +242,45 @@ class Session(TcpClient tc)
     {
         var parts = name.Replace("[", "").Replace("]", "").Replace("`", "").Split('.');
         string schema = parts.Length == 3 ? parts[0] : null, proc = parts[^1];
-        var defs = new List<(string Name, string Mode)>();
-        using (var q = new MySqlCommand("SELECT PARAMETER_NAME, PARAMETER_MODE FROM information_schema.PARAMETERS WHERE SPECIFIC_SCHEMA = COALESCE(@s, DATABASE()) AND SPECIFIC_NAME = @p AND ROUTINE_TYPE = 'PROCEDURE' AND ORDINAL_POSITION > 0 ORDER BY ORDINAL_POSITION", db))
+        var defs = new List<string>();
+        using (var q = new MySqlCommand("SELECT PARAMETER_NAME FROM information_schema.PARAMETERS WHERE SPECIFIC_SCHEMA = COALESCE(@s, DATABASE()) AND SPECIFIC_NAME = @p AND ROUTINE_TYPE = 'PROCEDURE' AND ORDINAL_POSITION > 0 ORDER BY ORDINAL_POSITION", db))
         {
             q.Parameters.AddWithValue("@s", schema); q.Parameters.AddWithValue("@p", proc);
             using var qr = q.ExecuteReader();
-            while (qr.Read()) defs.Add((qr.GetString(0), qr.GetString(1)));
+            while (qr.Read()) defs.Add(qr.GetString(0));
         }
-        var cmd = new MySqlCommand { Connection = db }; var args = new List<string>(); var outs = new List<(Par P, string Var)>();
-        string pre = "";
+        var cmd = new MySqlCommand { Connection = db }; var args = new List<string>();
         for (int i = 0; i < defs.Count; i++)
         {
-            var p = ps.FirstOrDefault(x => x.Name.TrimStart('@').Equals(defs[i].Name, StringComparison.OrdinalIgnoreCase))
+            var p = ps.FirstOrDefault(x => x.Name.TrimStart('@').Equals(defs[i], StringComparison.OrdinalIgnoreCase))
                 ?? (i < ps.Count && ps[i].Name == "" ? ps[i] : null);
-            if (p == null) { args.Add(defs[i].Mode == "IN" ? "NULL" : "@__o" + i); continue; }
-            cmd.Parameters.AddWithValue("@p" + i, p.Value);
-            if ((p.Status & 1) == 0 || defs[i].Mode == "IN") { args.Add("@p" + i); continue; }
-            pre += $"SET @__o{i} = @p{i}; "; args.Add("@__o" + i); outs.Add((p, "@__o" + i));
+            if (p == null) { args.Add("NULL"); continue; }
+            cmd.Parameters.AddWithValue("@p" + i, p.Value); args.Add("@p" + i);
         }
-        cmd.CommandText = pre + $"CALL {(schema == null ? "" : $"`{schema}`.")}`{proc}`({string.Join(", ", args)})";
+        cmd.CommandText = $"CALL {(schema == null ? "" : $"`{schema}`.")}`{proc}`({string.Join(", ", args)})";
         long ra = Run(cmd, 0xFF);
         if (ra >= 0) Done(0xFF, 0x11, 0, ra);
         B(0x79); LE(0, 4);
-        if (outs.Count == 0) return;
-        using var c = new MySqlCommand("SELECT " + string.Join(", ", outs.Select(x => x.Var)), db);
-        using var vr = c.ExecuteReader(); vr.Read();
-        for (int i = 0; i < outs.Count; i++)
-        {
-            var t = outs[i].P.Col;
-            var col = t.T switch { TEXT or NTEXT => new Col { T = NVC, Len = 0xFFFF }, IMAGE => new Col { T = VB, Len = 0xFFFF }, DTON => new Col { T = DT2N, S = t.S }, _ => t };
-            B(0xAC); U16(ps.IndexOf(outs[i].P)); BVar(outs[i].P.Name); B(1); LE(0, 4); U16(1); TypeInfo(col); Value(col, vr.GetValue(i));
-        }
     }
 
     void TranRequest(Rd r)
     {
         int type = r.U16();
-        if (type == 5) Begin(r);
+        if (type == 5) Begin();
         else if (type is 7 or 8)
         {
-            string name = Encoding.Unicode.GetString(r.Bytes(r.U8())); bool again = r.Pos < r.D.Length && (r.U8() & 1) != 0;
-            if (type == 8 && name != "") Exec($"ROLLBACK TO SAVEPOINT `{name}`");
-            else
-            {
-                Exec(type == 7 ? "COMMIT" : "ROLLBACK");
-                EnvChange(type == 7 ? 9 : 10, () => { B(0); B(8); LE(tran, 8); });
-                if (again) Begin(r);
-            }
+            r.Bytes(r.U8()); bool again = r.Pos < r.D.Length && (r.U8() & 1) != 0;
+            Exec(type == 7 ? "COMMIT" : "ROLLBACK");
+            EnvChange(type == 7 ? 9 : 10, () => { B(0); B(8); LE(tran, 8); });
+            if (again) Begin();
         }
-        else if (type == 9) Exec($"SAVEPOINT `{Encoding.Unicode.GetString(r.Bytes(r.U8()))}`"); // names here count bytes
         else throw new NotSupportedException("transaction request " + type);
         Done(0xFD, 0, 0, 0);
     }
 
-    void Begin(Rd r)
+    void Begin()
     {
-        string level = r.U8() switch { 1 => "READ UNCOMMITTED", 2 => "READ COMMITTED", 3 => "REPEATABLE READ", 4 or 5 => "SERIALIZABLE", _ => null };
-        Exec((level == null ? "" : $"SET TRANSACTION ISOLATION LEVEL {level}; ") + "START TRANSACTION");
+        Exec("START TRANSACTION");
         tran++;
         EnvChange(8, () => { B(8); LE(tran, 8); B(0); });
     }
@@ -346,7 +317,7 @@ class Session(TcpClient tc)
         B(c.T);
         switch (c.T)
         {
-            case INTN or BITN or FLTN or DTN or GUID or MONEYN: B(c.Len); break;
+            case INTN or BITN or FLTN or DTN: B(c.Len); break;
             case DECN or NUMN: B(c.Len); B(c.P); B(c.S); break;
             case TIMEN or DT2N: B(c.S); break;
             case NVC or NCHAR or VC or CHAR: U16(c.Len); o.Write(Collation); break;
@@ -359,7 +330,7 @@ class Session(TcpClient tc)
         var c = new Col { T = r.U8() };
         switch (c.T)
         {
-            case INTN or BITN or FLTN or DTN or GUID or MONEYN: c.Len = r.U8(); break;
+            case INTN or BITN or FLTN or DTN: c.Len = r.U8(); break;
             case DECN or NUMN: c.Len = r.U8(); c.P = r.U8(); c.S = r.U8(); break;
             case DATEN: break;
             case TIMEN or DT2N or DTON: c.S = r.U8(); break;
@@ -391,9 +362,7 @@ class Session(TcpClient tc)
                 INTN => n == 1 ? (byte)r.Int(1) : n == 2 ? (short)r.Int(2) : n == 4 ? (int)r.Int(4) : r.Int(8),
                 BITN => r.U8() != 0,
                 FLTN => n == 4 ? BitConverter.ToSingle(r.Bytes(4)) : BitConverter.ToDouble(r.Bytes(8)),
-                MONEYN => (n == 4 ? r.Int(4) << 32 >> 32 : r.Int(4) << 32 | r.Int(4)) / 10000m,
                 DTN => n == 4 ? Y1900.AddDays(r.Int(2)).AddMinutes(r.Int(2)) : Y1900.AddDays((int)r.Int(4)).AddMilliseconds(Math.Round(r.Int(4) * 10 / 3.0)),
-                GUID => new Guid(r.Bytes(16)),
                 DECN or NUMN => Dec(r.Bytes(n), c.S),
                 DATEN => new DateTime(r.Int(3) * TimeSpan.TicksPerDay),
                 TIMEN => new TimeSpan(r.Int(n) * Pow10(7 - c.S)),
@@ -433,8 +402,6 @@ class Session(TcpClient tc)
             case INTN: B(c.Len); LE(Convert.ToInt64(v), c.Len); break;
             case BITN: B(1); B(Convert.ToBoolean(v) ? 1 : 0); break;
             case FLTN: B(c.Len); o.Write(c.Len == 4 ? BitConverter.GetBytes(Convert.ToSingle(v)) : BitConverter.GetBytes(Convert.ToDouble(v))); break;
-            case MONEYN: long m = (long)Math.Round(Convert.ToDecimal(v) * 10000m); B(c.Len); if (c.Len == 4) LE(m, 4); else { LE(m >> 32, 4); LE(m, 4); } break;
-            case GUID: B(16); o.Write((v is Guid g ? g : Guid.Parse(v.ToString())).ToByteArray()); break;
             case DECN or NUMN:
                 var bits = decimal.GetBits(Math.Round(Convert.ToDecimal(v), Math.Min((int)c.S, 28)));
                 var mag = (new BigInteger((uint)bits[2]) << 64 | new BigInteger((uint)bits[1]) << 32 | (uint)bits[0]) * BigInteger.Pow(10, c.S - (bits[3] >> 16 & 0xFF));

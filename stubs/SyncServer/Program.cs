@@ -3,16 +3,17 @@
 // answers {"ERROR_MESSAGE":"…","IS_SUCCESS":"TRUE"|"FALSE","TOTAL_RECORD":n,"DATA":[…]} (n = rows in DATA).
 // Records: data.json beside it (ACCOUNT, RECORDS per import URL, GENERATE = rows made at start from a template
 // whose first field, the id, counts up from its value and "{n}" in texts becomes that id). What changes (wallet,
-// uploads, transactions) is kept in data.runtime.json; POST /Test/reset starts again from data.json.
+// uploads, transactions) is kept in memory; POST /Test/reset starts again from data.json.
 //   /System/nonce/get            one-use nonce in DATA[0].NONCE; any request sending PARAM_NONCE must use one
 //   /Category|Record/<kind>/get  imports: PARAM_ACCOUNT_USERNAME/PASSWORD checked, PARAM_ORDER_FIELD/_TYPE order,
 //                                PARAM_SKIP/PARAM_LIMIT paging; the other filters are ignored
-//   /Category/<kind>/sync        uploads (cashbreakdown, product, sales, return, shift; /Record/<kind>/sync too):
+//   /Category/<kind>/sync        uploads (cashbreakdown, product, sales, return, shift):
 //                                rows stored under UPLOADS.<kind>; FALSE when the NAME[] arrays differ in length
 //   /Record/transaction/save     credentials checked; wallet debited by PARAM_REC_TRANSACTION_PRICE_PAID, refused
 //                                when short; on success the [**::…::**] tag block comes before the JSON
 //   /Test/state                  {"WALLET":…,"UPLOADS":{kind:[rows]},"TRANSACTIONS":[…]}
-//   /Test/reset                  back to data.json; PARAM_NEXT_REPLY=<text>: the next request (not a nonce one) gets that text
+//   /Test/reset                  back to data.json
+//   any other address            the text "Unknown address <path>", which is not JSON
 using System.Globalization;
 using System.Net;
 using System.Security.Cryptography;
@@ -23,16 +24,14 @@ using System.Text.Json.Nodes;
 using System.Text.RegularExpressions;
 
 var dir = File.Exists("data.json") ? "." : AppContext.BaseDirectory;
-string seedFile = Path.Combine(dir, "data.json"), runFile = Path.Combine(dir, "data.runtime.json");
+string seedFile = Path.Combine(dir, "data.json");
 var opts = new JsonSerializerOptions { Encoder = JavaScriptEncoder.UnsafeRelaxedJsonEscaping };
 var inv = CultureInfo.InvariantCulture;
 var nonces = new HashSet<string>();
-string nextReply = null;
 JsonObject db = null;
 
-void Load(bool fresh)
+void Load()
 {
-    if (!fresh && File.Exists(runFile)) { db = JsonNode.Parse(File.ReadAllText(runFile)).AsObject(); return; }
     db = JsonNode.Parse(File.ReadAllText(seedFile)).AsObject();
     foreach (var (url, g) in db["GENERATE"]?.AsObject() ?? new JsonObject())
     {
@@ -47,7 +46,6 @@ void Load(bool fresh)
     db.Remove("GENERATE");
     db["UPLOADS"] = new JsonObject();
     db["TRANSACTIONS"] = new JsonArray();
-    File.Delete(runFile);
 }
 
 string Reply(bool ok, string error, JsonArray data = null) => new JsonObject
@@ -67,13 +65,12 @@ string Handle(string path, List<(string k, string v)> form)
     const string badCred = "Invalid account username or password";
     if (path == "/Test/state")
         return new JsonObject { ["WALLET"] = acct["WALLET"].DeepClone(), ["UPLOADS"] = db["UPLOADS"].DeepClone(), ["TRANSACTIONS"] = db["TRANSACTIONS"].DeepClone() }.ToJsonString(opts);
-    if (path == "/Test/reset") { Load(true); nonces.Clear(); nextReply = F("PARAM_NEXT_REPLY"); return Reply(true, ""); }
+    if (path == "/Test/reset") { Load(); nonces.Clear(); return Reply(true, ""); }
     if (path == "/System/nonce/get")
     {
         var n = Guid.NewGuid().ToString("N"); nonces.Add(n);
         return Reply(true, "", new JsonArray(new JsonObject { ["NONCE"] = n }));
     }
-    if (nextReply != null) { var r = nextReply; nextReply = null; return r; }
     if (F("PARAM_NONCE") is string nonce && !nonces.Remove(nonce)) return Reply(false, "Invalid or used nonce");
 
     if (db["RECORDS"][path] is JsonArray rows)
@@ -87,14 +84,14 @@ string Handle(string path, List<(string k, string v)> form)
         return Reply(true, "", new JsonArray(sorted.Skip(skip).Take(limit).Select(r => r.DeepClone()).ToArray()));
     }
 
-    var m = Regex.Match(path, "^/(Category|Record)/(cashbreakdown|product|sales|return|shift)/sync$");
+    var m = Regex.Match(path, "^/Category/(cashbreakdown|product|sales|return|shift)/sync$");
     if (m.Success)
     {
         var arrays = form.Where(x => x.k.EndsWith("[]")).GroupBy(x => x.k[..^2]).ToList();
         if (arrays.Select(a => a.Count()).Distinct().Count() > 1) return Reply(false, "Arrays of unequal length");
         var count = arrays.Count == 0 ? 0 : arrays[0].Count();
         for (int i = 0; i < count; i++)
-            (db["UPLOADS"][m.Groups[2].Value] ??= new JsonArray()).AsArray().Add(new JsonObject(arrays.Select(a => KeyValuePair.Create(a.Key, (JsonNode)JsonValue.Create(a.ElementAt(i).v)))));
+            (db["UPLOADS"][m.Groups[1].Value] ??= new JsonArray()).AsArray().Add(new JsonObject(arrays.Select(a => KeyValuePair.Create(a.Key, (JsonNode)JsonValue.Create(a.ElementAt(i).v)))));
         return Reply(true, "", new JsonArray(new JsonObject { ["COUNT"] = count }));
     }
 
@@ -120,10 +117,10 @@ string Handle(string path, List<(string k, string v)> form)
         tx.Add(t);
         return "[**::" + tag + "::**]" + Reply(true, "", data);
     }
-    return null;
+    return "Unknown address " + path;
 }
 
-Load(false);
+Load();
 var listener = new HttpListener();
 listener.Prefixes.Add("http://127.0.0.1:8099/");
 listener.Start();
@@ -138,8 +135,6 @@ while (true)
         var form = body.Split('&', StringSplitOptions.RemoveEmptyEntries)
             .Select(p => p.Split('=', 2)).Select(p => (WebUtility.UrlDecode(p[0]), p.Length > 1 ? WebUtility.UrlDecode(p[1]) : "")).ToList();
         res = Handle(ctx.Request.Url.AbsolutePath, form);
-        if (res == null) { code = 404; res = Reply(false, "Unknown address " + ctx.Request.Url.AbsolutePath); }
-        else File.WriteAllText(runFile, db.ToJsonString(opts));
     }
     catch (Exception e) { code = 500; res = Reply(false, e.Message); }
     Console.WriteLine($"{DateTime.Now:HH:mm:ss} {ctx.Request.Url.AbsolutePath} -> {code}");

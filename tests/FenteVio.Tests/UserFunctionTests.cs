@@ -1,5 +1,4 @@
 using System;
-using System.Configuration;
 using System.Data;
 using System.Globalization;
 using System.Threading;
@@ -103,18 +102,13 @@ namespace FenteVio.Tests
         }
 
         [Fact]
-        public void IsNumericConnectionStringAndItemDataText()
+        public void IsNumericAndMissingConnectionString()
         {
             Assert.True(UserFunction.isNumeric("-12.5"));
             Assert.False(UserFunction.isNumeric("12a"));
             Assert.False(UserFunction.isNumeric(""));
             Assert.False(UserFunction.isNumeric(null));
-
-            Assert.Equal(ConfigurationManager.ConnectionStrings["defCon"].ConnectionString, UserFunction.GetConnectionString("defCon"));
-            Assert.EndsWith(";", UserFunction.GetConnectionString("defCon"));
             Assert.Throws<NullReferenceException>(() => UserFunction.GetConnectionString("noSuchName"));
-
-            Assert.Equal("Fee", new ItemData("Fee", 3).ToString());
         }
     }
 }

@@ -5,34 +5,70 @@ Imports System.Data.SqlClient
 Imports Newtonsoft.Json.Linq
 Imports talvedex.BRIBELIO
 
-' The eleven import jobs of 002 (NETCUS.HttpSync.Import.<kind>.CUS_IMPORT) driven as a caller drives them: the
-' Nothing callback says a reply came, "CALL-IT-AGAIN!" that its page was saved, so the next page is asked for.
-' stubs/SyncServer is the server, the local database talvedex (through stubs/SqlServer) holds the IMP_* tables.
-Public Class ImportTests
+' What the import, upload and transaction tests share: stubs/SyncServer's address, SQL on the local database
+' talvedex as the program reaches it (connectionStrings SQL_CONNECTION, through stubs/SqlServer), and a log of
+' a job's progress texts and callbacks.
+Public MustInherit Class ServerJobTests
 
-    Private Const SERVER As String = "http://127.0.0.1:8099"
-    Private ReadOnly LINES As New List(Of String)
+    Protected Const SERVER As String = "http://127.0.0.1:8099"
+    Protected ReadOnly LINES As New List(Of String)
 
-    Public Sub New()
-        NETSET.SERVER_URL = SERVER
-        Post("/Test/reset", "PARAM_TEST=1")
-    End Sub
-
-    Private Shared Function Post(PATH As String, BODY As String) As String
+    Protected Shared Function Post(PATH As String, Optional BODY As String = "") As String
         Using client As New WebClient
             client.Headers(HttpRequestHeader.ContentType) = "application/x-www-form-urlencoded"
             Return client.UploadString(SERVER & PATH, BODY)
         End Using
     End Function
 
-    ' A statement on the local database, as the program reaches it (connectionStrings SQL_CONNECTION).
-    Private Shared Function SQL(QUERY As String) As DataTable
+    ' One batch; VALUES are its parameters @p0, @p1, ….
+    Protected Shared Function SQL(QUERY As String, ParamArray VALUES() As Object) As DataTable
         SQL = New DataTable
         Using conn As New SqlConnection(NETRC.AppConfig._SQL_CONNECTION_STRING), cmd As New SqlCommand(QUERY, conn)
+            For i = 0 To VALUES.Length - 1
+                cmd.Parameters.AddWithValue("@p" & i, VALUES(i))
+            Next
             conn.Open()
             SQL.Load(cmd.ExecuteReader())
         End Using
     End Function
+
+    Protected Sub Note(TEXT As String)
+        SyncLock LINES
+            LINES.Add(TEXT)
+        End SyncLock
+    End Sub
+
+    Protected Sub WaitUntil(DONE As Func(Of Boolean), Optional SECONDS As Integer = 60)
+        Dim UNTIL = Now.AddSeconds(SECONDS)
+        Do Until DONE()
+            SyncLock LINES
+                Assert.True(Now < UNTIL, "waited: " & String.Join(" | ", LINES))
+            End SyncLock
+            Thread.Sleep(50)
+        Loop
+    End Sub
+
+    ' Until TEXT was noted TIMES times.
+    Protected Sub WaitFor(TEXT As String, Optional TIMES As Integer = 1, Optional SECONDS As Integer = 30)
+        WaitUntil(Function()
+                      SyncLock LINES
+                          Return LINES.Where(Function(l) l = TEXT).Count >= TIMES
+                      End SyncLock
+                  End Function, SECONDS)
+    End Sub
+
+End Class
+
+' The eleven import jobs of 002 (NETCUS.HttpSync.Import.<kind>.CUS_IMPORT) driven as a caller drives them: the
+' Nothing callback says a reply came, "CALL-IT-AGAIN!" that its page was saved, so the next page is asked for.
+' stubs/SyncServer is the server, the local database talvedex (through stubs/SqlServer) holds the IMP_* tables.
+Public Class ImportTests
+    Inherits ServerJobTests
+
+    Public Sub New()
+        NETSET.SERVER_URL = SERVER
+        Post("/Test/reset")
+    End Sub
 
     ' Every record the server holds at URL, in ID order.
     Private Shared Function ServerRows(URL As String, ID As String) As JArray
@@ -56,22 +92,6 @@ Public Class ImportTests
                 If RECORDS(i)(COL.ColumnName) IsNot Nothing Then Assert.Equal(COL.ColumnName & "=" & Norm(CType(RECORDS(i)(COL.ColumnName), JValue).Value), COL.ColumnName & "=" & Norm(TABLE.Rows(i)(COL)))
             Next
         Next
-    End Sub
-
-    Private Sub Note(TEXT As String)
-        SyncLock LINES
-            LINES.Add(TEXT)
-        End SyncLock
-    End Sub
-
-    Private Sub WaitUntil(DONE As Func(Of Boolean), Optional SECONDS As Integer = 60)
-        Dim UNTIL = Now.AddSeconds(SECONDS)
-        Do Until DONE()
-            SyncLock LINES
-                Assert.True(Now < UNTIL, "waited: " & String.Join(" | ", LINES))
-            End SyncLock
-            Thread.Sleep(50)
-        Loop
     End Sub
 
     ' Drives one import from page 0 as its caller does: the next page on "CALL-IT-AGAIN!", until the reply to
@@ -212,18 +232,19 @@ Public Class ImportTests
 
     <Fact>
     Public Sub FailedSave_RollsBackThePage()
-        ' The second record's TOQTY does not fit its Decimal(18,5), so its save fails after the first was written.
-        Dim RECORDS = JArray.Parse("[{""CAT_UOMCONV_ID"":9301,""CAT_UOMCONV_CAT_UOM_ID"":1,""CAT_UOMCONV_CAT_PRODUCT_ID"":1,""CAT_UOMCONV_TOQTY"":12,""CAT_UOMCONV_PRICE"":1,""CAT_UOMCONV_BYQTY"":1}," &
-                                   "{""CAT_UOMCONV_ID"":9302,""CAT_UOMCONV_CAT_UOM_ID"":1,""CAT_UOMCONV_CAT_PRODUCT_ID"":1,""CAT_UOMCONV_TOQTY"":1E+15,""CAT_UOMCONV_PRICE"":1,""CAT_UOMCONV_BYQTY"":1}]")
-        SQL("DELETE FROM IMP_CAT_UOMCONV WHERE CAT_UOMCONV_ID IN (9301, 9302)")
-        Post("/Test/reset", "PARAM_NEXT_REPLY=" & Uri.EscapeDataString(Reply(RECORDS)))
-        NETCUS.HttpSync.Import._INV_UOM_CONVESION.CUS_IMPORT(Sub(ex) Note("CALLBACK " & If(ex Is Nothing, "Nothing", ex.Message)), Sub(label, text, at) Note(text), Nothing, 0, 0)
-        WaitUntil(Function() LINES.Count >= 3)
-        Assert.Equal({"Downloading Records", "CALLBACK Nothing"}, LINES.Take(2))
-        Assert.NotEqual("Record saved.", LINES(2))
-        Assert.Empty(SQL("SELECT 1 FROM IMP_CAT_UOMCONV WHERE CAT_UOMCONV_ID IN (9301, 9302)").Rows)
-        Thread.Sleep(500)
-        Assert.DoesNotContain("CALLBACK CALL-IT-AGAIN!", LINES)
+        ' The local table refuses the server's second UoM conversion, so the page's save fails after the first was written.
+        SQL("DELETE FROM IMP_CAT_UOMCONV; ALTER TABLE IMP_CAT_UOMCONV ADD CONSTRAINT TEST_REFUSE_2 CHECK (CAT_UOMCONV_ID <> 2)")
+        Try
+            NETCUS.HttpSync.Import._INV_UOM_CONVESION.CUS_IMPORT(Sub(ex) Note("CALLBACK " & If(ex Is Nothing, "Nothing", ex.Message)), Sub(label, text, at) Note(text), Nothing, 0, 0)
+            WaitUntil(Function() LINES.Count >= 3)
+            Assert.Equal({"Downloading Records", "CALLBACK Nothing"}, LINES.Take(2))
+            Assert.Contains("TEST_REFUSE_2", LINES(2))
+            Assert.Empty(SQL("SELECT 1 FROM IMP_CAT_UOMCONV").Rows)
+            Thread.Sleep(500)
+            Assert.DoesNotContain("CALLBACK CALL-IT-AGAIN!", LINES)
+        Finally
+            SQL("ALTER TABLE IMP_CAT_UOMCONV DROP CONSTRAINT TEST_REFUSE_2")
+        End Try
     End Sub
 
 End Class

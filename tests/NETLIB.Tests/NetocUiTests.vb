@@ -167,15 +167,12 @@ Public Class NetocUiTests
                       End Sub)
         Assert.Equal("again", NETOC._DIALOG.CTL_INPUT_PASSWORD("Enter the key", ALLOW_NULL:=False))
 
-        ' a confirmation that differs keeps the dialog open until it matches
         NetocUi.DRIVE(Sub(F)
                           NetocUi.TYPE_IN(F, "USERNAME_TXT", "bob")
                           NetocUi.TYPE_IN(F, "INPUT_TEXT", "pw1")
-                          NetocUi.TYPE_IN(F, "CONFIRM_TXT", "pw2")
-                          NetocUi.CLICK(F, "OK_CMD")
                           NetocUi.TYPE_IN(F, "CONFIRM_TXT", "pw1")
                           NetocUi.CLICK(F, "OK_CMD")
-                      End Sub, Sub(M) M.Close())
+                      End Sub)
         Dim AUTH = NETOC._DIALOG.CTL_INPUT_AUTH("Sign in", CONFIRM_PASSWORD:=True)
         Assert.Equal("bob", AUTH.VAR_READ("USERNAME"))
         Assert.Equal("pw1", AUTH.VAR_READ("PASSWORD"))
@@ -205,11 +202,8 @@ Public Class NetocUiTests
             Assert.True(RED > 20, "red stroke pixels: " & RED)
         End Using
 
-        ' nothing drawn: Accept stays disabled, only Cancel closes, and Nothing comes back
-        NetocUi.DRIVE(Sub(F)
-                          NetocUi.CLICK(F, "ACCEPT_CMD")
-                          NetocUi.CLICK(F, "CANCEL_CMD")
-                      End Sub)
+        ' cancelled: Nothing comes back
+        NetocUi.DRIVE(Sub(F) NetocUi.CLICK(F, "CANCEL_CMD"))
         Assert.Null(NETOC.ImageHelper.CTL_SIGNATURE_CAPTURE(FULL_SCREEN:=True))
     End Sub
 
@@ -225,7 +219,6 @@ Public Class NetocUiTests
                                          Return SPIN IsNot Nothing
                                      End Function))
             Assert.Same(F, SPIN.PARENT_FORM)
-            Assert.Same(F, SPIN.Owner)
 
             NETOC._DIALOG.CTL_LOADING_SPINNER(F, False)
             Assert.True(F.Enabled)

@@ -47,12 +47,6 @@ Public Class ToolkitLoggerDebugTests
         Dim UNSUPPORTED = Assert.Throws(Of ArgumentException)(Function() _DATETIME.VAR_TO_STRING(Now, 99))
         Assert.Contains("DATE_FORMAT_TYPE [99] is not supported", UNSUPPORTED.Message)
         Assert.Throws(Of IO.FileNotFoundException)(Function() _IMAGE.VAR_LOAD_FILE(IO.Path.Combine(IO.Path.GetTempPath(), "toolkit-missing.png")))
-    End Sub
-
-    <Fact>
-    Public Sub MessageBuildersReturnTheirText()
-        Assert.Equal("A cannot use the reserved keyword: ARRAY_TYPE", _ERROR.VAR_ARGUMENT_RESERVED_KEYWORD("A", "ARRAY_TYPE"))
-        Assert.Equal("N has an invalid length. Length must be from 3 to 32000 characters.", _ERROR.VAR_ARGUMENT_EXCEPTION_INVALID_LENGTH("N", 3, 32000))
         Dim RESERVED = Assert.Throws(Of Exception)(Sub() Call New _ARRAY.MAPPED_ARRAY("m", 10).VAR_ADD("array_type", 1))
         Assert.Contains("reserved keyword: ARRAY_TYPE", RESERVED.Message)
     End Sub

@@ -1,27 +1,11 @@
-Imports System.Data.SqlClient
 Imports System.IO
-Imports System.Net
+Imports Newtonsoft.Json.Linq
 
 ' talvedex.exe run as its users run it (under mono, with its own .exe.config) on one pending linker row.
 Public Class TransactionTests
+    Inherits ServerJobTests
+
     Private Shared ReadOnly EXE_DIR As String = Path.GetFullPath(Path.Combine(AppDomain.CurrentDomain.BaseDirectory, "..", "..", "..", "..", "..", "002_talvedexBRIBELIO", "src", "bin", "Debug", "net48"))
-
-    Private Shared Function Sql(text As String, ParamArray values() As Object) As DataTable
-        Using con As New SqlConnection(NETRC.AppConfig._SQL_CONNECTION_STRING), cmd As New SqlCommand(text, con), da As New SqlDataAdapter(cmd)
-            For i = 0 To values.Length - 1
-                cmd.Parameters.AddWithValue("@p" & i, values(i))
-            Next
-            Dim dt As New DataTable
-            da.Fill(dt)
-            Return dt
-        End Using
-    End Function
-
-    Private Shared Function Server(path As String, Optional body As String = "") As String
-        Using web As New WebClient()
-            Return web.UploadString("http://127.0.0.1:8099" & path, body)
-        End Using
-    End Function
 
     Private Shared Function RunExe(exeDir As String) As Process
         Dim info As New ProcessStartInfo("mono", """" & Path.Combine(exeDir, "talvedexBRIBELIO.exe") & """") With {.UseShellExecute = False, .WorkingDirectory = exeDir}
@@ -30,16 +14,16 @@ Public Class TransactionTests
     End Function
 
     ' Queues one request, runs the program, and gives the row it wrote back.
-    Private Shared Function RunOnPendingRow(pricePaid As Decimal, Optional nextReply As String = "", Optional exeDir As String = Nothing) As DataRow
-        Server("/Test/reset", If(nextReply = "", "", "PARAM_NEXT_REPLY=" & Uri.EscapeDataString(nextReply)))
-        Sql("DELETE FROM REC_LINKER")
-        Sql("INSERT INTO REC_LINKER (REC_LINKER_MACHINE, REC_LINKER_STATUS, REC_LINKER_JSON_REQ, REC_LINKER_PRICE_PAID) VALUES (@p0, 1, @p1, @p2)", Environment.MachineName, "{""BILL"":""ACCT-7""}", pricePaid)
+    Private Shared Function RunOnPendingRow(pricePaid As Decimal, Optional exeDir As String = Nothing) As DataRow
+        Post("/Test/reset")
+        SQL("DELETE FROM REC_LINKER")
+        SQL("INSERT INTO REC_LINKER (REC_LINKER_MACHINE, REC_LINKER_STATUS, REC_LINKER_JSON_REQ, REC_LINKER_PRICE_PAID) VALUES (@p0, 1, @p1, @p2)", Environment.MachineName, "{""BILL"":""ACCT-7""}", pricePaid)
         Using p = RunExe(If(exeDir, EXE_DIR))
             Dim ENDED = p.WaitForExit(120000)
             If Not ENDED Then p.Kill()
             Assert.True(ENDED, "the program did not end")
         End Using
-        Return Sql("SELECT * FROM REC_LINKER").Rows(0)
+        Return SQL("SELECT * FROM REC_LINKER").Rows(0)
     End Function
 
     <Fact>
@@ -51,7 +35,9 @@ Public Class TransactionTests
         Assert.Equal(880D, CDec(row("REC_LINKER_WALLET_BALANCE")))
         Assert.Equal("", row("REC_LINKER_SYNC_RES").ToString())
         Assert.StartsWith("{", row("REC_LINKER_JSON_RES").ToString())
-        Assert.Contains("""WALLET"":880", Server("/Test/state"))
+        Dim state = JObject.Parse(Post("/Test/state"))
+        Assert.Equal(880D, CDec(state("WALLET")))
+        Assert.Equal("{""BILL"":""ACCT-7""}", CStr(state("TRANSACTIONS")(0)("JSON_REQ")))
     End Sub
 
     <Fact>
@@ -61,19 +47,35 @@ Public Class TransactionTests
         Assert.Equal("Insufficient wallet balance", row("REC_LINKER_SYNC_RES").ToString())
         Assert.Contains("""IS_SUCCESS"":""FALSE""", row("REC_LINKER_JSON_RES").ToString())
         Assert.Equal(0D, CDec(row("REC_LINKER_PRICE_DEBIT")))
-        Assert.Contains("""WALLET"":1000", Server("/Test/state"))
+        Assert.Contains("""WALLET"":1000", Post("/Test/state"))
     End Sub
 
     <Fact>
     Public Sub ReplyThatIsNotJsonIsWrittenAsTheResult()
-        Dim row = RunOnPendingRow(10D, "Service Unavailable")
-        Assert.Equal("Service Unavailable", row("REC_LINKER_SYNC_RES").ToString())
+        ' CLIENT_ADDRESS http://127.0.0.1:8099/Unknown, an address the server does not serve.
+        Dim row = RunOnPendingRow(10D, CopyWithAddress("F2V31XMLjbZVfcdduLNymJDvdjZR5CLo1Wgv1BtCp62s6i9cnpmE+BFWt4t5mHPS"))
+        Assert.Equal("Unknown address /Unknown/Record/transaction/save", row("REC_LINKER_SYNC_RES").ToString())
+        Assert.Equal(row("REC_LINKER_SYNC_RES"), row("REC_LINKER_JSON_RES"))
     End Sub
+
+    ' A copy of the program whose CLIENT_ADDRESS is the given encrypted value.
+    Private Shared Function CopyWithAddress(encrypted As String) As String
+        Dim copy = Path.Combine(Path.GetTempPath(), "talvedex_" & Guid.NewGuid().ToString("N"))
+        Directory.CreateDirectory(copy)
+        For Each f In Directory.GetFiles(EXE_DIR)
+            File.Copy(f, Path.Combine(copy, Path.GetFileName(f)))
+        Next
+        Dim config = Path.Combine(copy, "talvedexBRIBELIO.exe.config")
+        Dim doc = Xml.Linq.XDocument.Load(config)
+        doc...<add>.First(Function(a) a.@key = "CLIENT_ADDRESS").@value = encrypted
+        doc.Save(config)
+        Return copy
+    End Function
 
     <Fact>
     Public Sub NoPendingRequestShowsAMessageAndEnds()
-        Server("/Test/reset")
-        Sql("DELETE FROM REC_LINKER")
+        Post("/Test/reset")
+        SQL("DELETE FROM REC_LINKER")
         Using p = RunExe(EXE_DIR)
             Try
                 ' The message box is the program's only window; xdotool answers it with Return.
@@ -91,7 +93,7 @@ Public Class TransactionTests
                 If Not p.HasExited Then p.Kill()
             End Try
         End Using
-        Assert.Contains("""TRANSACTIONS"":[]", Server("/Test/state"))
+        Assert.Contains("""TRANSACTIONS"":[]", Post("/Test/state"))
     End Sub
 
     Private Shared Function Xdotool(args As String) As String
@@ -104,17 +106,8 @@ Public Class TransactionTests
 
     <Fact>
     Public Sub TransportErrorIsWrittenWithItsMessage()
-        ' A copy of the program whose CLIENT_ADDRESS is http://127.0.0.1:9, where nothing listens.
-        Dim copy = Path.Combine(Path.GetTempPath(), "talvedex_closed_port_" & Guid.NewGuid().ToString("N"))
-        Directory.CreateDirectory(copy)
-        For Each f In Directory.GetFiles(EXE_DIR)
-            File.Copy(f, Path.Combine(copy, Path.GetFileName(f)))
-        Next
-        Dim config = Path.Combine(copy, "talvedexBRIBELIO.exe.config")
-        Dim doc = Xml.Linq.XDocument.Load(config)
-        doc...<add>.First(Function(a) a.@key = "CLIENT_ADDRESS").@value = "L5J/qbQGkJR5CbVjkZSfc0XgHuPwZ1a83pnqZpuiC76BFNtapLxYn5838v5ON6DX"
-        doc.Save(config)
-        Dim row = RunOnPendingRow(10D, exeDir:=copy)
+        ' CLIENT_ADDRESS http://127.0.0.1:9, where nothing listens.
+        Dim row = RunOnPendingRow(10D, CopyWithAddress("L5J/qbQGkJR5CbVjkZSfc0XgHuPwZ1a83pnqZpuiC76BFNtapLxYn5838v5ON6DX"))
         Assert.Equal(2, CInt(row("REC_LINKER_STATUS")))
         Assert.Equal("", row("REC_LINKER_JSON_RES").ToString())
         Assert.False(String.IsNullOrEmpty(row("REC_LINKER_SYNC_RES").ToString()))

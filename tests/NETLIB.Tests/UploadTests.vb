@@ -1,6 +1,3 @@
-Imports System.Net
-Imports System.Threading
-Imports System.Data.SqlClient
 Imports Newtonsoft.Json.Linq
 Imports talvedex.BRIBELIO
 
@@ -8,62 +5,26 @@ Imports talvedex.BRIBELIO
 ' pending rows in the local database talvedex (through stubs/SqlServer), stubs/SyncServer as the server.
 ' The upload tables belong to these jobs, so each test empties them first (SQL text through the stand-in).
 Public Class UploadTests
-
-    Private ReadOnly LINES As New List(Of String)
+    Inherits ServerJobTests
 
     Public Sub New()
-        NETSET.SERVER_URL = "http://127.0.0.1:8099"
-        SQL("DELETE FROM REC_CASHBD", "DELETE FROM REC_PRODUCT", "DELETE FROM REC_RETURN", "DELETE FROM REC_SALES", "DELETE FROM REC_SHIFT")
-        Post("/Test/reset", "PARAM_TEST=1")
+        NETSET.SERVER_URL = SERVER
+        SQL("DELETE FROM REC_CASHBD; DELETE FROM REC_PRODUCT; DELETE FROM REC_RETURN; DELETE FROM REC_SALES; DELETE FROM REC_SHIFT")
+        Post("/Test/reset")
     End Sub
 
-    Private Shared Function SQL(ParamArray QUERIES() As String) As Object
-        Using conn As New SqlConnection(NETRC.AppConfig._SQL_CONNECTION_STRING)
-            conn.Open()
-            For Each q In QUERIES
-                Using cmd As New SqlCommand(q, conn)
-                    SQL = cmd.ExecuteScalar()
-                End Using
-            Next
-        End Using
-    End Function
-
     Private Shared Function Pending(TABLE As String) As Long
-        Return CLng(SQL("SELECT COUNT(*) FROM " & TABLE & " WHERE IS_SYNCHRONIZED = 0"))
-    End Function
-
-    Private Shared Function Post(PATH As String, BODY As String) As String
-        Using client As New WebClient
-            client.Headers(HttpRequestHeader.ContentType) = "application/x-www-form-urlencoded"
-            Return client.UploadString("http://127.0.0.1:8099" & PATH, BODY)
-        End Using
+        Return CLng(SQL("SELECT COUNT(*) FROM " & TABLE & " WHERE IS_SYNCHRONIZED = 0").Rows(0)(0))
     End Function
 
     ' The rows the server stored for one upload kind, one object of NAME (without []) = value per row.
     Private Shared Function Uploads(KIND As String) As JArray
-        Return If(TryCast(JObject.Parse(Post("/Test/state", "PARAM_TEST=1"))("UPLOADS")(KIND), JArray), New JArray)
+        Return If(TryCast(JObject.Parse(Post("/Test/state"))("UPLOADS")(KIND), JArray), New JArray)
     End Function
 
     ' Starts an upload as a caller does (no form, first attempt); its progress texts and callbacks go to LINES.
     Private Sub Start(JOB As Action(Of Action(Of Exception), Action(Of String, String, Date), Form, Integer))
         JOB(Sub(ex) Note("CALLBACK " & If(ex Is Nothing, "Nothing", ex.Message)), Sub(label, text, at) Note(text), Nothing, 0)
-    End Sub
-
-    Private Sub Note(TEXT As String)
-        SyncLock LINES
-            LINES.Add(TEXT)
-        End SyncLock
-    End Sub
-
-    Private Sub WaitFor(TEXT As String, Optional TIMES As Integer = 1, Optional SECONDS As Integer = 30)
-        Dim until = Now.AddSeconds(SECONDS)
-        Do
-            SyncLock LINES
-                If LINES.Where(Function(l) l = TEXT).Count >= TIMES Then Return
-                Assert.True(Now < until, "waited for " & TEXT & ": " & String.Join(" | ", LINES))
-            End SyncLock
-            Thread.Sleep(50)
-        Loop
     End Sub
 
     ' Runs the upload, checks that its rows are marked, runs it again and checks that nothing more arrives.
@@ -115,7 +76,7 @@ Public Class UploadTests
 
     <Fact>
     Public Sub Shifts_AreSentAndMarked_CashBreakdownsLeftPending()
-        SQL("INSERT INTO REC_SHIFT (REC_SHIFT_COUNT, REC_SHIFT_CASHIER, REC_SHIFT_TOTAL, REC_SHIFT_BEGIN, LAST_MODIFIED_DATE) VALUES (12, 'Ana', 1500.5, '2024-05-05 08:00:00', '2024-05-05 17:00:00')",
+        SQL("INSERT INTO REC_SHIFT (REC_SHIFT_COUNT, REC_SHIFT_CASHIER, REC_SHIFT_TOTAL, REC_SHIFT_BEGIN, LAST_MODIFIED_DATE) VALUES (12, 'Ana', 1500.5, '2024-05-05 08:00:00', '2024-05-05 17:00:00'); " &
             "INSERT INTO REC_CASHBD (REC_CASHBD_ID, LAST_MODIFIED_DATE) VALUES (201, '2024-05-05 16:00:00')")
         Dim rows = UploadTwice(AddressOf NETCUS.HttpSync._SYNC._SHIFT.CUS_SYNCHRONIZER, "shift", "REC_SHIFT")
         Assert.Single(rows)
@@ -125,14 +86,17 @@ Public Class UploadTests
     End Sub
 
     <Fact>
-    Public Sub RefusedUpload_LeavesRowsPending_ThenRetries()
-        Post("/Test/reset", "PARAM_NEXT_REPLY=" & WebUtility.UrlEncode("{""ERROR_MESSAGE"":""Refused"",""IS_SUCCESS"":""FALSE"",""TOTAL_RECORD"":0,""DATA"":[]}"))
+    Public Sub ReplyWithoutSuccess_LeavesRowsPending_ThenRetries()
+        ' An address the server does not serve answers with text, not JSON.
+        NETSET.SERVER_URL = SERVER & "/Unknown"
         SQL("INSERT INTO REC_SALES (REC_TRANS_COUNT, REC_TRANS_TOTAL) VALUES (3, 30)")
         Start(AddressOf NETCUS.HttpSync._SYNC._SALES.CUS_SYNCHRONIZER)
+        WaitFor("Unknown address /Unknown/Category/sales/sync")
         WaitFor("System will retry in 10 seconds")
         Assert.Equal(1L, Pending("REC_SALES"))
         Assert.Empty(Uploads("sales"))
-        ' The retry after 10 s finds the server willing.
+        ' The retry after 10 s goes to the server's own address.
+        NETSET.SERVER_URL = SERVER
         WaitFor("CALLBACK Nothing", 1, 40)
         Assert.Equal(0L, Pending("REC_SALES"))
         Assert.Equal("3", CStr(Uploads("sales").Single()("PARAM_REC_SALE_COUNT")))
@@ -140,8 +104,8 @@ Public Class UploadTests
 
     <Fact>
     Public Sub RowsWithIdOrCountNotAboveZero_AreNotSent()
-        SQL("INSERT INTO REC_CASHBD (REC_CASHBD_ID, REC_CASHBD_ORIGINAL_ID) VALUES (0, 1), (-5, 2), (301, 3)",
-            "INSERT INTO REC_PRODUCT (CAT_PRODUCT_ID, REC_PRODUCT_SALES_DATE, CAT_PRODUCT_NAME) VALUES (0, '2024-05-06', 'none'), (601, '2024-05-06', 'Ink')",
+        SQL("INSERT INTO REC_CASHBD (REC_CASHBD_ID, REC_CASHBD_ORIGINAL_ID) VALUES (0, 1), (-5, 2), (301, 3); " &
+            "INSERT INTO REC_PRODUCT (CAT_PRODUCT_ID, REC_PRODUCT_SALES_DATE, CAT_PRODUCT_NAME) VALUES (0, '2024-05-06', 'none'), (601, '2024-05-06', 'Ink'); " &
             "INSERT INTO REC_SHIFT (REC_SHIFT_COUNT, REC_SHIFT_CASHIER) VALUES (0, 'idle'), (4, 'Ben')")
         Start(AddressOf NETCUS.HttpSync._SYNC._CASH_BREAK_DOWN.CUS_SYNCHRONIZER)
         Start(AddressOf NETCUS.HttpSync._SYNC._PRODUCT.CUS_SYNCHRONIZER)
