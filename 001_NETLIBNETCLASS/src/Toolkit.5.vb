@@ -100,6 +100,8 @@ Partial Public Class Toolkit
                     End If
 
                     'SORT DATA
+                    ' VAR_SHIFT moves items inside the array it is given, so the loops shift a copy.
+                    MAP_ARRAY_DATA = MAP_ARRAY_DATA.Clone()
                     If STR_ARRAY_EXISTING.Count > 0 Then
                         Do Until MAP_ARRAY_DATA.Count() <= 0
 
@@ -112,8 +114,8 @@ Partial Public Class Toolkit
                             MAP_ARRAY_RESULT(idx) = MAP_ARRAY_DATA(0)
 
                             ' The loop always reads element 0 and ends only when the shift shrinks
-                            ' the array to nothing. MAP_ARRAY_DATA is ByVal, so reassigning it
-                            ' never changes the caller's variable.
+                            ' the array to nothing. MAP_ARRAY_DATA holds the copy made above, so
+                            ' the shift never changes the caller's list.
                             MAP_ARRAY_DATA = Toolkit._ARRAY.VAR_SHIFT(Of MAPPED_ARRAY)(MAP_ARRAY_DATA, 1)
 
                             ' Overwriting the used slot makes a later record with an equal value

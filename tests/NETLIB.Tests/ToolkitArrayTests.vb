@@ -48,6 +48,10 @@ Public Class ToolkitArrayTests
         Assert.Equal(260, MAP.VAR_INDEX("k260"))
         MAP.VAR_REMOVE(260L)
         Assert.False(MAP.VAR_CONTAINS_KEY("k260"))
+        ' Issue 13 item 1: sorting leaves the caller's list as it was.
+        Dim LIST = {"b2", "a1", "c3"}.Select(Function(C) _ARRAY.MAPPED_ARRAY.VAR_TO_MAP_ARRAY("ARRAY_TYPE=rec&code=" & C)).ToArray()
+        Assert.Equal({"a1", "b2", "c3"}, _ARRAY.MAPPED_ARRAY_LIST.VAR_TO_ARRAY_STRING(_ARRAY.MAPPED_ARRAY_LIST.VAR_SORT(LIST, "code"), "code"))
+        Assert.Equal({"b2", "a1", "c3"}, _ARRAY.MAPPED_ARRAY_LIST.VAR_TO_ARRAY_STRING(LIST, "code"))
     End Sub
 
     <Fact>
