@@ -133,20 +133,21 @@ Partial Public Class NETOC
                     Dim CACHE_CELL_COORDINATE() As String = Nothing
                     Dim CACHE_INDEX As Integer = 0
                     Dim ARRAY_INDEX As Integer = 1
-                    ' Walks mapped positions from 1 up to VAR_COUNT - 1. CTL_TO_DATASET walks the
+                    Dim MAPPED_KEY() As String = CACHE_MAPPED_ARRAY.VAR_KEYS()
+                    ' Walks the keys from 1 up to VAR_COUNT - 1. CTL_TO_DATASET walks the
                     ' same range, so import and export cover the same entries.
                     Do Until CACHE_MAPPED_ARRAY.VAR_COUNT <= ARRAY_INDEX
                         '> Skip Keys not found in Dataset
-                        If NETRC._DATASET._READER.REF_IS_FIELD_EXISTS(DATA_SET, CACHE_MAPPED_ARRAY.VAR_KEY(ARRAY_INDEX)) = False Then
+                        If NETRC._DATASET._READER.REF_IS_FIELD_EXISTS(DATA_SET, MAPPED_KEY(ARRAY_INDEX)) = False Then
                             ARRAY_INDEX += 1
                             Continue Do
                         End If
-                        CACHE_CELL_COORDINATE = (CACHE_MAPPED_ARRAY.VAR_READ(ARRAY_INDEX).ToString.Split(":"))
+                        CACHE_CELL_COORDINATE = (CACHE_MAPPED_ARRAY.VAR_READ(MAPPED_KEY(ARRAY_INDEX)).ToString.Split(":"))
                         ' Same two-part rule as in CTL_VALUE. A malformed entry stops the whole
                         ' fill, and cells already written stay written.
-                        If CACHE_CELL_COORDINATE.Count <> 2 Then Throw New Exception("Invalid MappedArray Cell Coordinates : [" & CACHE_MAPPED_ARRAY.VAR_READ(ARRAY_INDEX) & "]")
+                        If CACHE_CELL_COORDINATE.Count <> 2 Then Throw New Exception("Invalid MappedArray Cell Coordinates : [" & CACHE_MAPPED_ARRAY.VAR_READ(MAPPED_KEY(ARRAY_INDEX)) & "]")
                         DATA_CELL = CACHE_DATAGRIDVIEW_CONTROL.Item(VbConversions.NVALI(CACHE_CELL_COORDINATE(0), ""), VbConversions.NVALI(CACHE_CELL_COORDINATE(1), ""))
-                        DATA_ROW = NETRC._DATASET._READER.REF_FETCH(DATA_SET, CACHE_MAPPED_ARRAY.VAR_KEY(ARRAY_INDEX))
+                        DATA_ROW = NETRC._DATASET._READER.REF_FETCH(DATA_SET, MAPPED_KEY(ARRAY_INDEX))
                         ' The checkbox, date picker and textbox tests are separate Ifs. A cell
                         ' whose column matches none of them keeps its current value.
                         If CTL_IS_CHECKBOX(CACHE_DATAGRIDVIEW_CONTROL.Columns(DATA_CELL.ColumnIndex)) = True Then

@@ -143,7 +143,7 @@ Partial Public Class Toolkit
 					' Like VAR_TO_DATASET, this starts at index 1, so the key at index 0 is
 					' never filled from the query.
 					While LOOP_COUNT > COUNTER
-						FIELD_NAME = VAR_KEY(COUNTER)
+						FIELD_NAME = VAR_KEYS()(COUNTER)
 						FIELD_KEY = FIELD_NAME
 
 						' A prefix match is tested before a suffix match, so only one end is

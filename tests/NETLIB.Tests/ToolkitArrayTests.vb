@@ -52,6 +52,11 @@ Public Class ToolkitArrayTests
         Dim LIST = {"b2", "a1", "c3"}.Select(Function(C) _ARRAY.MAPPED_ARRAY.VAR_TO_MAP_ARRAY("ARRAY_TYPE=rec&code=" & C)).ToArray()
         Assert.Equal({"a1", "b2", "c3"}, _ARRAY.MAPPED_ARRAY_LIST.VAR_TO_ARRAY_STRING(_ARRAY.MAPPED_ARRAY_LIST.VAR_SORT(LIST, "code"), "code"))
         Assert.Equal({"b2", "a1", "c3"}, _ARRAY.MAPPED_ARRAY_LIST.VAR_TO_ARRAY_STRING(LIST, "code"))
+        ' Issue 13 item 2: the fill from a data set steps over the row a removed key left free.
+        Dim REC As New _ARRAY.MAPPED_ARRAY("rec", 10) : REC.VAR_ADD("sku", "") : REC.VAR_ADD("color", "") : REC.VAR_ADD("qty", 0)
+        REC.VAR_REMOVE("color")
+        REC.VAR_ADD_FROM_QUERY(Table("sku,qty", {"Z-9", "55"}))
+        Assert.Equal({"Z-9", "55"}, {REC.VAR_READ_AS_STRING("sku"), REC.VAR_READ_AS_STRING("qty")})
     End Sub
 
     <Fact>
