@@ -73,8 +73,8 @@ Partial Public Class Toolkit
 
                     _RETURN(0) = Mid(STRING_SET, STRING_START + START_STRING.Length + 1, STRING_END - STRING_START - START_STRING.Length)
                     ' For "a[b]c" with "[" and "]", the start is 1 and the end is 3, so element 0
-                    ' is "b" and element 1 is 3 + 1 + 1 = 5.
-                    _RETURN(1) = STRING_END + Len(END_STRING) + 1
+                    ' is "b" and element 1 is 3 + 1 = 4.
+                    _RETURN(1) = STRING_END + Len(END_STRING)
 
                     Return _RETURN
                 End If

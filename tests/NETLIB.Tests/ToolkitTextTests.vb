@@ -23,6 +23,8 @@ Public Class ToolkitTextTests
         Assert.Throws(Of ArgumentException)(Function() StringHelper.VAR_RANDOM_SPCHR(5, False, False, False))
         ' Issue 7 item 12: hex digits A-F are read and the character itself is written.
         Assert.Equal("caf" & ChrW(&HE9) & " AB", StringHelper.VAR_UNICODE_UNESCAPE("caf\u00e9 \u0041\u0042"))
+        ' Issue 13 item 3: the character after each end marker is not skipped.
+        Assert.Equal({"x", "y", "z"}, StringHelper.VAR_ALL_TEXT_BETWEEN("[x][y][z]", "[", "]"))
     End Sub
 
     <Fact>
