@@ -70,9 +70,9 @@ Partial Public Class Toolkit
                 End If
 
                 y = Val(X)
-                ' Zero, negatives and text that Val cannot read return here unscaled, so "-2K"
-                ' stays -2.
-                If y <= 0 Then
+                ' Zero and text that Val cannot read return here; negatives are scaled like
+                ' positives, so "-2K" gives -2048.
+                If y = 0 Then
                     Return y
                 End If
 

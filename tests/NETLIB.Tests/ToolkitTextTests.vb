@@ -49,6 +49,8 @@ Public Class ToolkitTextTests
         ' Issue 7 item 15: a letter "P" stays; the yen and peso signs go.
         Assert.Equal("P5", NumberHelper.VAR_TRIM("P5"))
         Assert.Equal("5", NumberHelper.VAR_TRIM(ChrW(&H20B1) & "5"))
+        ' Issue 13 item 4: a negative value is scaled by its suffix too.
+        Assert.Equal(-2048.0, NumberHelper.VAR_NUMBER_VALUE("-2K"))
     End Sub
 
 End Class
