@@ -221,9 +221,9 @@ Partial Public Class Toolkit
 
             Try
                 ' Only a hex string of exactly 6 characters, or 7 with a leading "#", is
-                ' parsed as hex. Anything else, including three-digit forms like "#FFF", is
-                ' looked up as a color name.
-                If Not (StringHelper.VAR_IS_HEX(COLOR_HEX_STRING) = True AndAlso
+                ' parsed as hex, in either case. Anything else, including three-digit forms
+                ' like "#FFF", is looked up as a color name.
+                If Not (StringHelper.VAR_IS_HEX(UCase(Right(COLOR_HEX_STRING, 6))) = True AndAlso
                    ((StringHelper.VAR_CONTAINS_LEFT(COLOR_HEX_STRING, "#", False) = False AndAlso Len(COLOR_HEX_STRING) = 6) OrElse
                     (StringHelper.VAR_CONTAINS_LEFT(COLOR_HEX_STRING, "#", False) = True AndAlso Len(COLOR_HEX_STRING) = 7))) Then
                     ' FromName does not throw for an unknown name. It returns a color whose

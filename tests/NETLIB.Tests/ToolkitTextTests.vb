@@ -51,6 +51,8 @@ Public Class ToolkitTextTests
         Assert.Equal("5", NumberHelper.VAR_TRIM(ChrW(&H20B1) & "5"))
         ' Issue 13 item 4: a negative value is scaled by its suffix too.
         Assert.Equal(-2048.0, NumberHelper.VAR_NUMBER_VALUE("-2K"))
+        ' Issue 13 item 5: a 7-character text with a leading "#" is read as hex, in either case.
+        Assert.Equal({Color.FromArgb(26, 43, 60).ToArgb, Color.FromArgb(255, 136, 0).ToArgb}, {_COLOR.VAR_COLOR_VALUE("#1A2B3C").ToArgb, _COLOR.VAR_COLOR_VALUE("#ff8800").ToArgb})
     End Sub
 
 End Class
