@@ -53,18 +53,18 @@ Partial Public Class NETOC
                         _COLUMNTEXT = _DATAGRIDVIEW.Columns(_COLUMN_INDEX).Name
 
                         If Toolkit.StringHelper.VAR_IS_BLANK(IGNORE_COLUMN_EXTENSION, False) = False Then
-                            If Toolkit.StringHelper.VAR_CONTAINS_LEFT(_COLUMNTEXT, _COLUMNTEXT, False) Then
-                                _COLUMNTEXT = Toolkit.StringHelper.VAR_DLEFT(_COLUMNTEXT, Len(_COLUMNTEXT))
-                            ElseIf Toolkit.StringHelper.VAR_CONTAINS_RIGHT(_COLUMNTEXT, _COLUMNTEXT, False) Then
-                                _COLUMNTEXT = Toolkit.StringHelper.VAR_DRIGHT(_COLUMNTEXT, Len(_COLUMNTEXT))
+                            If Toolkit.StringHelper.VAR_CONTAINS_LEFT(_COLUMNTEXT, IGNORE_COLUMN_EXTENSION, False) Then
+                                _COLUMNTEXT = Toolkit.StringHelper.VAR_DLEFT(_COLUMNTEXT, Len(IGNORE_COLUMN_EXTENSION))
+                            ElseIf Toolkit.StringHelper.VAR_CONTAINS_RIGHT(_COLUMNTEXT, IGNORE_COLUMN_EXTENSION, False) Then
+                                _COLUMNTEXT = Toolkit.StringHelper.VAR_DRIGHT(_COLUMNTEXT, Len(IGNORE_COLUMN_EXTENSION))
                             End If
                         End If
 
-                        ' The dataset column takes the grid column's Name, not _COLUMNTEXT.
+                        ' The dataset column takes the grid column's Name less the extension.
                         ' DataTable rejects a second column with the same name, so two
-                        ' qualifying grid columns sharing a Name end the conversion with an
+                        ' qualifying grid columns sharing that name end the conversion with an
                         ' exception.
-                        _DATASET.Tables(0).Columns.Add(_DATAGRIDVIEW.Columns(_COLUMN_INDEX).Name)
+                        _DATASET.Tables(0).Columns.Add(_COLUMNTEXT)
 
                         If _TYPE.CTL_IS_COMBOBOX(_DATAGRIDVIEW.Columns(_COLUMN_INDEX)) Then
                             _DATASET.Tables(0).Rows(0).Item(_VALIST_COUNT) = _DATAGRIDVIEW.Item(_COLUMN_INDEX, _ROWINDEX).Value

@@ -95,6 +95,9 @@ Public Class NetocGridTests
         Assert.Throws(Of ArgumentException)(Sub() DGH.CTL_TO_DATASET(g, 0, 1, {"Y"}))
         Dim r = DGH._ROWS.CTL_TO_DATASET(g.Rows(0), Nothing, {"Y", "N"}).Tables("DGVROW_DATA")
         Assert.Equal({"x", "h", "Y"}, r.Rows(0).ItemArray.Select(Function(o) CStr(o)).ToArray())
+        ' Issue 13 item 6: the column extension is stripped from the exported names.
+        g.FindForm().Dispose() : g = ShowGrid("txtCODE", "txtPRICE") : AddRows(g, {"A1", "2"})
+        Assert.Equal({"CODE", "PRICE"}, (From c As DataColumn In DGH._ROWS.CTL_TO_DATASET(g.Rows(0), "txt").Tables(0).Columns Select c.ColumnName).ToArray())
     End Sub
 
     <Fact> Public Sub FocusAndNavigationSkipHiddenCellsAndMoveByCount()
