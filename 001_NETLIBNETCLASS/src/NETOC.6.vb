@@ -384,10 +384,10 @@ Partial Public Class NETOC
                                                   New String() {IS_LESS_THAN},
                                                   New String() {IS_GREATER_THAN}, EXCEPTED_ROW_INDEX) = True Then
 
-                            'Remove, or update increment
+                            'Remove, or update increment; excepted rows after the removed one move up with it
                             If DGV_CONTROL.AllowUserToAddRows = True And DGV_CONTROL.RowCount - 1 = ROWCOUNT Then
                                 ROWCOUNT = ROWCOUNT + 1
-                            Else : DGV_CONTROL.Rows.RemoveAt(ROWCOUNT) : End If
+                            Else : DGV_CONTROL.Rows.RemoveAt(ROWCOUNT) : EXCEPTED_ROW_INDEX = If(EXCEPTED_ROW_INDEX, {}).Select(Function(I) If(I > ROWCOUNT, I - 1, I)).ToArray() : End If
                         Else : ROWCOUNT = ROWCOUNT + 1 : End If
 
                     End While
@@ -425,10 +425,10 @@ Partial Public Class NETOC
                                                   ROWCOUNT, IS_EQUALS_TO_ARRAY,
                                                   IS_LESS_THAN_ARRAY, IS_GREATER_THAN_ARRAY, EXCEPTED_ROW_INDEX) = True Then
 
-                            'Remove, or update increment
+                            'Remove, or update increment; excepted rows after the removed one move up with it
                             If DGV_CONTROL.AllowUserToAddRows = True And DGV_CONTROL.RowCount - 1 = ROWCOUNT Then
                                 ROWCOUNT = ROWCOUNT + 1
-                            Else : DGV_CONTROL.Rows.RemoveAt(ROWCOUNT) : End If
+                            Else : DGV_CONTROL.Rows.RemoveAt(ROWCOUNT) : EXCEPTED_ROW_INDEX = If(EXCEPTED_ROW_INDEX, {}).Select(Function(I) If(I > ROWCOUNT, I - 1, I)).ToArray() : End If
                         Else : ROWCOUNT = ROWCOUNT + 1 : End If
                     End While
                 Catch ex As Exception

@@ -189,6 +189,13 @@ Public Class NetocGridTests
         Assert.Equal({"15", "5"}, Col(g, "QTY"))
         DGH._ROWS.CTL_REMOVE_AT(g, {0, 1})
         Assert.Equal(0, g.RowCount)
+        ' Issue 13 item 7: excepted rows keep their number while earlier rows are removed.
+        AddRows(g, {"4"}, {"8"}, {"15"}, {"16"}, {"23"})
+        DGH._ROWS.CTL_REMOVE_WHERE(g, q, IS_GREATER_THAN:="5", EXCEPTED_ROW_INDEX:={2})
+        Assert.Equal({"4", "15"}, Col(g, "QTY"))
+        AddRows(g, {"8"}, {"16"})
+        DGH._ROWS.CTL_REMOVE_WHERE(g, {q}, Nothing, Nothing, {"5"}, {2})
+        Assert.Equal({"4", "8"}, Col(g, "QTY"))
     End Sub
 
     Private Shared Function v(c As DataGridViewCell, Optional minL As Long = -1, Optional maxV As Double = Double.MaxValue, Optional wl() As String = Nothing, Optional uq As Boolean = False) As Boolean
