@@ -58,8 +58,9 @@ Partial Public Class DataGridViewHelpers
             Try
                 For iLoopIndex As Long = 0 To ITEM_KEY.Length - 1
                     ' The loop stops at the first failed add. Items added before it stay in the
-                    ' column and the result is False.
-                    If Not CTL_ADD(DG_ComboBoxColumn, ITEM_KEY(iLoopIndex), ITEM_VAL(iLoopIndex), ADD_AS_DICTIONARY, True, False) _
+                    ' column and the result is False. The first item starts from this column's
+                    ' own dictionary; the later ones add to the cache it leaves.
+                    If Not CTL_ADD(DG_ComboBoxColumn, ITEM_KEY(iLoopIndex), ITEM_VAL(iLoopIndex), ADD_AS_DICTIONARY, iLoopIndex > 0, False) _
                     Then Return False
                 Next
                 Return True
