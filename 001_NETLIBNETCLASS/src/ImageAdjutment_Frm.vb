@@ -19,7 +19,7 @@ Public Class ImageAdjutment_Frm
     Private SOURCE_IMAGE As Image = Nothing
 
     Public Sub New()
-        Dim TOOL_PANEL As New TableLayoutPanel() With {.Dock = DockStyle.Bottom, .Height = 150, .ColumnCount = 2, .RowCount = 4}
+        Dim TOOL_PANEL As New TableLayoutPanel() With {.Dock = DockStyle.Bottom, .Height = 190, .ColumnCount = 2, .RowCount = 4}
         PICTURE_PIC = New PictureBox() With {.Name = "PICTURE_PIC", .Dock = DockStyle.Fill, .SizeMode = PictureBoxSizeMode.Zoom}
         BRIGHTNESS_TRK = NEW_SLIDER("BRIGHTNESS_TRK", 0, 200)
         CONTRAST_TRK = NEW_SLIDER("CONTRAST_TRK", 0, 200)

@@ -263,13 +263,17 @@ Public Class NetocUiTests
             NETOC.ImageHelper.CTL_PREVIEW(Nothing, Nothing, ESCAPE_ON_NULL:=True)
             Assert.ThrowsAny(Of Exception)(Sub() NETOC.ImageHelper.CTL_PREVIEW(Nothing, Nothing))
 
+            ' Issue 13 item 9: OK and Cancel lie inside the window.
+            Dim INSIDE As Boolean() = Nothing
             NetocUi.DRIVE(Sub(F)
                               NetocUi.FIND(Of TrackBar)(F, "BRIGHTNESS_TRK").Value = 150
+                              INSIDE = {"OK_CMD", "CANCEL_CMD"}.Select(Function(N) F.ClientRectangle.Contains(F.RectangleToClient(NetocUi.FIND(Of Button)(F, N).Parent.RectangleToScreen(NetocUi.FIND(Of Button)(F, N).Bounds)))).ToArray()
                               NetocUi.CLICK(F, "OK_CMD")
                           End Sub)
             Using BRIGHT = NETOC.ImageHelper.CTL_EDIT_ATTRIBUTES(GRAY)
                 Assert.True(BRIGHT.GetPixel(4, 4).R > 200)
             End Using
+            Assert.Equal({True, True}, INSIDE)
             ' the caller's image is left as it was
             Assert.Equal(100, GRAY.GetPixel(4, 4).R)
 
