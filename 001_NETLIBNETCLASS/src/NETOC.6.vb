@@ -53,18 +53,18 @@ Partial Public Class NETOC
                         _COLUMNTEXT = _DATAGRIDVIEW.Columns(_COLUMN_INDEX).Name
 
                         If Toolkit.StringHelper.VAR_IS_BLANK(IGNORE_COLUMN_EXTENSION, False) = False Then
-                            If Toolkit.StringHelper.VAR_CONTAINS_LEFT(_COLUMNTEXT, _COLUMNTEXT, False) Then
-                                _COLUMNTEXT = Toolkit.StringHelper.VAR_DLEFT(_COLUMNTEXT, Len(_COLUMNTEXT))
-                            ElseIf Toolkit.StringHelper.VAR_CONTAINS_RIGHT(_COLUMNTEXT, _COLUMNTEXT, False) Then
-                                _COLUMNTEXT = Toolkit.StringHelper.VAR_DRIGHT(_COLUMNTEXT, Len(_COLUMNTEXT))
+                            If Toolkit.StringHelper.VAR_CONTAINS_LEFT(_COLUMNTEXT, IGNORE_COLUMN_EXTENSION, False) Then
+                                _COLUMNTEXT = Toolkit.StringHelper.VAR_DLEFT(_COLUMNTEXT, Len(IGNORE_COLUMN_EXTENSION))
+                            ElseIf Toolkit.StringHelper.VAR_CONTAINS_RIGHT(_COLUMNTEXT, IGNORE_COLUMN_EXTENSION, False) Then
+                                _COLUMNTEXT = Toolkit.StringHelper.VAR_DRIGHT(_COLUMNTEXT, Len(IGNORE_COLUMN_EXTENSION))
                             End If
                         End If
 
-                        ' The dataset column takes the grid column's Name, not _COLUMNTEXT.
+                        ' The dataset column takes the grid column's Name less the extension.
                         ' DataTable rejects a second column with the same name, so two
-                        ' qualifying grid columns sharing a Name end the conversion with an
+                        ' qualifying grid columns sharing that name end the conversion with an
                         ' exception.
-                        _DATASET.Tables(0).Columns.Add(_DATAGRIDVIEW.Columns(_COLUMN_INDEX).Name)
+                        _DATASET.Tables(0).Columns.Add(_COLUMNTEXT)
 
                         If _TYPE.CTL_IS_COMBOBOX(_DATAGRIDVIEW.Columns(_COLUMN_INDEX)) Then
                             _DATASET.Tables(0).Rows(0).Item(_VALIST_COUNT) = _DATAGRIDVIEW.Item(_COLUMN_INDEX, _ROWINDEX).Value
@@ -384,10 +384,10 @@ Partial Public Class NETOC
                                                   New String() {IS_LESS_THAN},
                                                   New String() {IS_GREATER_THAN}, EXCEPTED_ROW_INDEX) = True Then
 
-                            'Remove, or update increment
+                            'Remove, or update increment; excepted rows after the removed one move up with it
                             If DGV_CONTROL.AllowUserToAddRows = True And DGV_CONTROL.RowCount - 1 = ROWCOUNT Then
                                 ROWCOUNT = ROWCOUNT + 1
-                            Else : DGV_CONTROL.Rows.RemoveAt(ROWCOUNT) : End If
+                            Else : DGV_CONTROL.Rows.RemoveAt(ROWCOUNT) : EXCEPTED_ROW_INDEX = If(EXCEPTED_ROW_INDEX, {}).Select(Function(I) If(I > ROWCOUNT, I - 1, I)).ToArray() : End If
                         Else : ROWCOUNT = ROWCOUNT + 1 : End If
 
                     End While
@@ -425,10 +425,10 @@ Partial Public Class NETOC
                                                   ROWCOUNT, IS_EQUALS_TO_ARRAY,
                                                   IS_LESS_THAN_ARRAY, IS_GREATER_THAN_ARRAY, EXCEPTED_ROW_INDEX) = True Then
 
-                            'Remove, or update increment
+                            'Remove, or update increment; excepted rows after the removed one move up with it
                             If DGV_CONTROL.AllowUserToAddRows = True And DGV_CONTROL.RowCount - 1 = ROWCOUNT Then
                                 ROWCOUNT = ROWCOUNT + 1
-                            Else : DGV_CONTROL.Rows.RemoveAt(ROWCOUNT) : End If
+                            Else : DGV_CONTROL.Rows.RemoveAt(ROWCOUNT) : EXCEPTED_ROW_INDEX = If(EXCEPTED_ROW_INDEX, {}).Select(Function(I) If(I > ROWCOUNT, I - 1, I)).ToArray() : End If
                         Else : ROWCOUNT = ROWCOUNT + 1 : End If
                     End While
                 Catch ex As Exception

@@ -23,6 +23,8 @@ Public Class ToolkitTextTests
         Assert.Throws(Of ArgumentException)(Function() StringHelper.VAR_RANDOM_SPCHR(5, False, False, False))
         ' Issue 7 item 12: hex digits A-F are read and the character itself is written.
         Assert.Equal("caf" & ChrW(&HE9) & " AB", StringHelper.VAR_UNICODE_UNESCAPE("caf\u00e9 \u0041\u0042"))
+        ' Issue 13 item 3: the character after each end marker is not skipped.
+        Assert.Equal({"x", "y", "z"}, StringHelper.VAR_ALL_TEXT_BETWEEN("[x][y][z]", "[", "]"))
     End Sub
 
     <Fact>
@@ -47,6 +49,10 @@ Public Class ToolkitTextTests
         ' Issue 7 item 15: a letter "P" stays; the yen and peso signs go.
         Assert.Equal("P5", NumberHelper.VAR_TRIM("P5"))
         Assert.Equal("5", NumberHelper.VAR_TRIM(ChrW(&H20B1) & "5"))
+        ' Issue 13 item 4: a negative value is scaled by its suffix too.
+        Assert.Equal(-2048.0, NumberHelper.VAR_NUMBER_VALUE("-2K"))
+        ' Issue 13 item 5: a 7-character text with a leading "#" is read as hex, in either case.
+        Assert.Equal({Color.FromArgb(26, 43, 60).ToArgb, Color.FromArgb(255, 136, 0).ToArgb}, {_COLOR.VAR_COLOR_VALUE("#1A2B3C").ToArgb, _COLOR.VAR_COLOR_VALUE("#ff8800").ToArgb})
     End Sub
 
 End Class
