@@ -7,9 +7,9 @@ namespace FenteVio.Functions
     {
         public static string DefaultConnectionName = "defCon";
         /// <summary>
-        /// Text is appended directly, so the configured string must end with a semicolon. A missing
+        /// The configured string is used as is, so it must carry its own credentials. A missing
         /// entry makes the first use of this class throw.
         /// </summary>
-        public static string connString = string.Concat(ConfigurationManager.ConnectionStrings[DefaultConnectionName].ConnectionString ,"User Id=sa;Password=<password>");
+        public static string connString = ConfigurationManager.ConnectionStrings[DefaultConnectionName].ConnectionString;
      }
 }
