@@ -95,7 +95,7 @@ Public Class NetocGridTests
         Assert.Throws(Of ArgumentException)(Sub() DGH.CTL_TO_DATASET(g, 0, 1, {"Y"}))
         Dim r = DGH._ROWS.CTL_TO_DATASET(g.Rows(0), Nothing, {"Y", "N"}).Tables("DGVROW_DATA")
         Assert.Equal({"x", "h", "Y"}, r.Rows(0).ItemArray.Select(Function(o) CStr(o)).ToArray())
-        ' Issue 13 item 6: the column extension is stripped from the exported names.
+        ' The column extension is stripped from the exported names.
         g.FindForm().Dispose() : g = ShowGrid("txtCODE", "txtPRICE") : AddRows(g, {"A1", "2"})
         Assert.Equal({"CODE", "PRICE"}, (From c As DataColumn In DGH._ROWS.CTL_TO_DATASET(g.Rows(0), "txt").Tables(0).Columns Select c.ColumnName).ToArray())
     End Sub
@@ -189,7 +189,7 @@ Public Class NetocGridTests
         Assert.Equal({"15", "5"}, Col(g, "QTY"))
         DGH._ROWS.CTL_REMOVE_AT(g, {0, 1})
         Assert.Equal(0, g.RowCount)
-        ' Issue 13 item 7: excepted rows keep their number while earlier rows are removed.
+        ' Excepted rows keep their number while earlier rows are removed.
         AddRows(g, {"4"}, {"8"}, {"15"}, {"16"}, {"23"})
         DGH._ROWS.CTL_REMOVE_WHERE(g, q, IS_GREATER_THAN:="5", EXCEPTED_ROW_INDEX:={2})
         Assert.Equal({"4", "15"}, Col(g, "QTY"))
@@ -253,7 +253,7 @@ Public Class NetocGridTests
         g = ShowGrid("#M", "#UNIT")
         Dim m = CType(g.Columns("M"), DataGridViewComboBoxColumn)
         Assert.True(DGH.ComboBoxColumns.CTL_ADD_WITH_ARRAY(m, {"1", "2"}, {"One", "Two"}, True))
-        ' Issue 13 item 8: a second column starts from its own items, not the first column's.
+        ' A second column starts from its own items, not the first column's.
         DGH.ComboBoxColumns.CTL_ADD_WITH_ARRAY(g.Columns("UNIT"), {"KG", "G"}, {"KG", "G"}, True)
         Assert.Equal({"KG", "G"}, NETOC._DICTIONARY.VAR_GET_BINDED_DICTIONARY(g.Columns("UNIT")).Keys)
         Assert.True(DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "2") And DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "1", "Two"))

@@ -256,7 +256,7 @@ Public Class NetocUiTests
             NETOC.ImageHelper.CTL_PREVIEW(Nothing, Nothing, ESCAPE_ON_NULL:=True)
             Assert.ThrowsAny(Of Exception)(Sub() NETOC.ImageHelper.CTL_PREVIEW(Nothing, Nothing))
 
-            ' Issue 13 item 9: OK and Cancel lie inside the window.
+            ' OK and Cancel lie inside the window.
             Dim INSIDE As Boolean() = Nothing
             NetocUi.DRIVE(Sub(F)
                               NetocUi.FIND(Of TrackBar)(F, "BRIGHTNESS_TRK").Value = 150

@@ -12,7 +12,7 @@ Public Class ToolkitArrayTests
         Assert.Equal(New Integer() {2, 3}, _ARRAY.VAR_SHIFT(A))
         Assert.Equal(New Integer() {1, 3, 2}, _ARRAY.VAR_REMOVE_DUPLICATES(New Integer() {1, 2, 1, 3, 2}))
         Assert.True(_ARRAY.VAR_EMPTY(New String() {Nothing, Nothing}))
-        ' Issue 7 item 1: the case-insensitive search no longer pops a debug message per item.
+        ' The case-insensitive search no longer pops a debug message per item.
         Assert.Equal(2L, _ARRAY.VAR_INDEX_OF(New String() {"a", "b", "C"}, "c"))
         Assert.Equal(New String() {"", "", "x"}, _ARRAY.VAR_STRING_CLEAN(New String() {"", Nothing, "x"}))
     End Sub
@@ -35,24 +35,24 @@ Public Class ToolkitArrayTests
 
     <Fact>
     Public Sub MappedArrayMends()
-        ' Issue 7 item 3: CompareTo orders maps by name instead of calling itself.
+        ' CompareTo orders maps by name instead of calling itself.
         Assert.True(New _ARRAY.MAPPED_ARRAY("a", 10).CompareTo(New _ARRAY.MAPPED_ARRAY("b", 10)) < 0)
-        ' Issue 7 item 4: a row index past the last row is reported as not found.
+        ' A row index past the last row is reported as not found.
         Dim MAP As New _ARRAY.MAPPED_ARRAY("rows", 300)
         Dim ERR As Exception = Assert.Throws(Of Exception)(Function() MAP.VAR_READ(400))
         Assert.Contains("was not found", ERR.Message)
-        ' Issue 7 item 5: rows above 250 can be removed.
+        ' Rows above 250 can be removed.
         For I As Integer = 1 To 260
             MAP.VAR_ADD("k" & I, I)
         Next
         Assert.Equal(260, MAP.VAR_INDEX("k260"))
         MAP.VAR_REMOVE(260L)
         Assert.False(MAP.VAR_CONTAINS_KEY("k260"))
-        ' Issue 13 item 1: sorting leaves the caller's list as it was.
+        ' Sorting leaves the caller's list as it was.
         Dim LIST = {"b2", "a1", "c3"}.Select(Function(C) _ARRAY.MAPPED_ARRAY.VAR_TO_MAP_ARRAY("ARRAY_TYPE=rec&code=" & C)).ToArray()
         Assert.Equal({"a1", "b2", "c3"}, _ARRAY.MAPPED_ARRAY_LIST.VAR_TO_ARRAY_STRING(_ARRAY.MAPPED_ARRAY_LIST.VAR_SORT(LIST, "code"), "code"))
         Assert.Equal({"b2", "a1", "c3"}, _ARRAY.MAPPED_ARRAY_LIST.VAR_TO_ARRAY_STRING(LIST, "code"))
-        ' Issue 13 item 2: the fill from a data set steps over the row a removed key left free.
+        ' The fill from a data set steps over the row a removed key left free.
         Dim REC As New _ARRAY.MAPPED_ARRAY("rec", 10) : REC.VAR_ADD("sku", "") : REC.VAR_ADD("color", "") : REC.VAR_ADD("qty", 0)
         REC.VAR_REMOVE("color")
         REC.VAR_ADD_FROM_QUERY(Table("sku,qty", {"Z-9", "55"}))

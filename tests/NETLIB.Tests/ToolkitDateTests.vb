@@ -16,9 +16,9 @@ Public Class ToolkitDateTests
 
     <Fact>
     Public Sub DateMends()
-        ' Issue 7 item 7: an unreadable date gives the MinValue fallback, not the current time.
+        ' An unreadable date gives the MinValue fallback, not the current time.
         Assert.Equal(DateTime.MinValue, VAR_DATE_VAL("not a date", DateTime.MinValue))
-        ' Issue 7 item 8: a bad time code is reported under its own name.
+        ' A bad time code is reported under its own name.
         Dim ERR = Assert.Throws(Of ArgumentException)(Function() _DATETIME.VAR_TO_STRING(Now, 2, 99))
         Assert.Equal("TIME_FORMAT_TYPE", ERR.ParamName)
     End Sub
@@ -29,7 +29,7 @@ Public Class ToolkitDateTests
         Assert.Equal("one", DICT("k1"))
         Assert.Equal(2, _DICTIONARY.VAR_ADD_ITEM_AS_ARRAY(New String(,) {{"a", "1"}, {"b", "2"}}).Count)
         Assert.False(_DICTIONARY.VAR_IS_DICTIONARY_VALUE("k, v"))
-        ' Issue 7 item 9: both brackets are trimmed.
+        ' Both brackets are trimmed.
         Assert.Equal(New String() {"k", "v"}, _DICTIONARY.VAR_READ_DICTIONARY_VALUE("[k, v]"))
     End Sub
 

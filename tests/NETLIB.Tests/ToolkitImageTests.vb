@@ -31,7 +31,7 @@ Public Class ToolkitImageTests
 
     <Fact>
     Public Sub JpegQualityAppliesToLoadedJpeg()
-        ' Issue 7 item 14: a JPEG format taken from a loaded image still gets the quality setting.
+        ' A JPEG format taken from a loaded image still gets the quality setting.
         Dim DIR As String = IO.Path.Combine(IO.Path.GetTempPath(), "toolkit_jpeg_" & Guid.NewGuid.ToString("N"))
         IO.Directory.CreateDirectory(DIR)
         Using NOISE As New Bitmap(64, 64)

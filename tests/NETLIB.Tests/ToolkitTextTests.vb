@@ -15,15 +15,15 @@ Public Class ToolkitTextTests
 
     <Fact>
     Public Sub StringHelperMends()
-        ' Issue 7 item 10: the reverse search keeps the last character.
+        ' The reverse search keeps the last character.
         Assert.Equal("ab", StringHelper.VAR_TEXT_BETWEEN_REVERSE("x[ab]", "[", "]"))
         Assert.Equal("b", StringHelper.VAR_TEXT_BETWEEN_REVERSE("[a[b]", "[", "]"))
-        ' Issue 7 item 11: nothing to generate throws instead of looping for ever.
+        ' Nothing to generate throws instead of looping for ever.
         Assert.Throws(Of ArgumentException)(Function() StringHelper.VAR_RANDOM(5, False, False, False))
         Assert.Throws(Of ArgumentException)(Function() StringHelper.VAR_RANDOM_SPCHR(5, False, False, False))
-        ' Issue 7 item 12: hex digits A-F are read and the character itself is written.
+        ' Hex digits A-F are read and the character itself is written.
         Assert.Equal("caf" & ChrW(&HE9) & " AB", StringHelper.VAR_UNICODE_UNESCAPE("caf\u00e9 \u0041\u0042"))
-        ' Issue 13 item 3: the character after each end marker is not skipped.
+        ' The character after each end marker is not skipped.
         Assert.Equal({"x", "y", "z"}, StringHelper.VAR_ALL_TEXT_BETWEEN("[x][y][z]", "[", "]"))
     End Sub
 
@@ -42,16 +42,16 @@ Public Class ToolkitTextTests
 
     <Fact>
     Public Sub NumberHelperMends()
-        ' Issue 7 item 1: decoding no longer fails on the debug message of VAR_INDEX_OF.
+        ' Decoding no longer fails on the debug message of VAR_INDEX_OF.
         Assert.Equal(65L, NumberHelper.VAR_FROM_ALPHA32(NumberHelper.VAR_TO_ALPHA32(65)))
-        ' Issue 7 item 2: the 64-symbol alphabet is read case-sensitively ("b" is 27, "B" is 1).
+        ' The 64-symbol alphabet is read case-sensitively ("b" is 27, "B" is 1).
         Assert.Equal(27L, NumberHelper.VAR_FROM_ALPHA64(NumberHelper.VAR_TO_ALPHA64(27)))
-        ' Issue 7 item 15: a letter "P" stays; the yen and peso signs go.
+        ' A letter "P" stays; the yen and peso signs go.
         Assert.Equal("P5", NumberHelper.VAR_TRIM("P5"))
         Assert.Equal("5", NumberHelper.VAR_TRIM(ChrW(&H20B1) & "5"))
-        ' Issue 13 item 4: a negative value is scaled by its suffix too.
+        ' A negative value is scaled by its suffix too.
         Assert.Equal(-2048.0, NumberHelper.VAR_NUMBER_VALUE("-2K"))
-        ' Issue 13 item 5: a 7-character text with a leading "#" is read as hex, in either case.
+        ' A 7-character text with a leading "#" is read as hex, in either case.
         Assert.Equal({Color.FromArgb(26, 43, 60).ToArgb, Color.FromArgb(255, 136, 0).ToArgb}, {_COLOR.VAR_COLOR_VALUE("#1A2B3C").ToArgb, _COLOR.VAR_COLOR_VALUE("#ff8800").ToArgb})
     End Sub
 
