@@ -26,11 +26,9 @@ Partial Public Class NETCUS
                         ' Using disposes the command on every path, including when the call
                         ' throws.
                         Using SQL_COMMAND As SqlClient.SqlCommand = REF_SET_CONNECTION("", SQL_CONNECTION, SQL_TRANSACTION, Nothing)
-                            Dim PARAMS As SqlClient.SqlParameterCollection = SQL_COMMAND.Parameters
                             SQL_COMMAND.CommandType = CommandType.StoredProcedure
                             SQL_COMMAND.CommandText = "SYNCHRONIZER_SALES"
-                            Dim SQL_DATASET As DataSet = REF_EXECUTE_DATA_SET(SQL_COMMAND, Nothing, 0, True, False, False)
-                            Return SQL_DATASET
+                            Return REF_EXECUTE_DATA_SET(SQL_COMMAND, Nothing, 0, True, False, False)
                         End Using
                     Catch ex As Exception
                         ' The error is reported here and then rethrown, so callers still receive
@@ -74,11 +72,9 @@ Partial Public Class NETCUS
                     If (SQL_TRANSACTION IsNot Nothing AndAlso SQL_TRANSACTION.Connection Is Nothing) Then Throw VAR_RAISERROR(Of NullReferenceException)(New NullReferenceException(VAR_NULL_REFERENCE_EXCEPTION("SQL_TRANSACTION.Connection", False)))
                     Try
                         Using SQL_COMMAND As SqlClient.SqlCommand = REF_SET_CONNECTION("", SQL_CONNECTION, SQL_TRANSACTION, Nothing)
-                            Dim PARAMS As SqlClient.SqlParameterCollection = SQL_COMMAND.Parameters
                             SQL_COMMAND.CommandType = CommandType.StoredProcedure
                             SQL_COMMAND.CommandText = "SYNCHRONIZER_RETURN"
-                            Dim SQL_DATASET As DataSet = REF_EXECUTE_DATA_SET(SQL_COMMAND, Nothing, 0, True, False, False)
-                            Return SQL_DATASET
+                            Return REF_EXECUTE_DATA_SET(SQL_COMMAND, Nothing, 0, True, False, False)
                         End Using
                     Catch ex As Exception
                         VAR_REPORT_ERROR(ex, 10, False)
@@ -112,11 +108,9 @@ Partial Public Class NETCUS
                     If (SQL_TRANSACTION IsNot Nothing AndAlso SQL_TRANSACTION.Connection Is Nothing) Then Throw VAR_RAISERROR(Of NullReferenceException)(New NullReferenceException(VAR_NULL_REFERENCE_EXCEPTION("SQL_TRANSACTION.Connection", False)))
                     Try
                         Using SQL_COMMAND As SqlClient.SqlCommand = REF_SET_CONNECTION("", SQL_CONNECTION, SQL_TRANSACTION, Nothing)
-                            Dim PARAMS As SqlClient.SqlParameterCollection = SQL_COMMAND.Parameters
                             SQL_COMMAND.CommandType = CommandType.StoredProcedure
                             SQL_COMMAND.CommandText = "SYNCHRONIZER_SHIFT"
-                            Dim SQL_DATASET As DataSet = REF_EXECUTE_DATA_SET(SQL_COMMAND, Nothing, 0, True, False, False)
-                            Return SQL_DATASET
+                            Return REF_EXECUTE_DATA_SET(SQL_COMMAND, Nothing, 0, True, False, False)
                         End Using
                     Catch ex As Exception
                         VAR_REPORT_ERROR(ex, 10, False)
