@@ -67,7 +67,7 @@ Partial Public Class NETOC
 
             Catch EX As Exception
 
-                VAR_REPORT_ERROR(EX, 0, False)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.LOW, False)
                 Throw EX
 
             End Try
@@ -91,7 +91,7 @@ Partial Public Class NETOC
 
             Catch EX As Exception
 
-                VAR_REPORT_ERROR(EX, 0, False)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.LOW, False)
                 Throw EX
 
             End Try
@@ -114,7 +114,7 @@ Partial Public Class NETOC
 
             Catch EX As Exception
 
-                VAR_REPORT_ERROR(EX, 0, False)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.LOW, False)
                 Throw EX
 
             End Try
@@ -156,7 +156,7 @@ Partial Public Class NETOC
                     DGV_CONTROL.DefaultCellStyle.ForeColor = Color.Gray
                 End If
             Catch EX As Exception
-                VAR_REPORT_ERROR(EX, 0, False)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.LOW, False)
                 Throw EX
             End Try
 
@@ -178,7 +178,7 @@ Partial Public Class NETOC
                 DGV_CONTROL.DefaultCellStyle.BackColor = APPLY_COLOR
 
             Catch EX As Exception
-                VAR_REPORT_ERROR(EX, 0, False)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.LOW, False)
                 Throw EX
             End Try
 
@@ -301,7 +301,7 @@ Partial Public Class NETOC
 
             Catch EX As Exception
 
-                VAR_REPORT_ERROR(EX, 0, False)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.LOW, False)
                 Throw EX
 
             End Try
@@ -421,7 +421,7 @@ CTL_SET_FOCUS_END:
             Catch EX As Exception
 
                 ' FOCUS_COL is logged as 0 when the failure happens before it is assigned.
-                VAR_REPORT_ERROR(EX, 0, True)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.LOW, True)
                 VAR_COMMENTS(System.Reflection.MethodBase.GetCurrentMethod().Name, "SRC: " & DATA_GRID.Name)
                 VAR_COMMENTS(System.Reflection.MethodBase.GetCurrentMethod().Name, "COL: " & FOCUS_COL)
                 VAR_BR()
@@ -479,7 +479,7 @@ CTL_SET_FOCUS_END:
                 Return COL_INDEX
 
             Catch EX As Exception
-                VAR_REPORT_ERROR(EX, 0, False)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.LOW, False)
                 Throw EX
             End Try
 
@@ -546,7 +546,7 @@ CTL_SET_FOCUS_END:
                 Return RW_INDEX
 
             Catch EX As Exception
-                VAR_REPORT_ERROR(EX, 0, False)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.LOW, False)
                 Throw EX
             End Try
 
@@ -642,7 +642,7 @@ CTL_SET_FOCUS_END:
                 ' Failures, such as a Nothing cell value reaching ToString, are logged and
                 ' reported as False instead of thrown, unlike the other helpers here. The cell
                 ' keeps its old value.
-                VAR_REPORT_ERROR(EX, 10, False)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.MODERATE, False)
                 Return False
             End Try
 
@@ -738,7 +738,7 @@ CTL_SET_FOCUS_END:
 
             Catch EX As Exception
 
-                VAR_REPORT_ERROR(EX, 0, False)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.LOW, False)
                 Throw EX
 
             End Try
@@ -866,7 +866,7 @@ CTL_SET_FOCUS_END:
                 End If
 
             Catch EX As Exception
-                VAR_REPORT_ERROR(EX, 0, False)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.LOW, False)
                 Throw EX
             End Try
 
@@ -938,7 +938,7 @@ CTL_SET_FOCUS_END:
                 End While
 
             Catch EX As Exception
-                VAR_REPORT_ERROR(EX, 0, False)
+                VAR_REPORT_ERROR(EX, eLOG_LEVEL.LOW, False)
                 Throw EX
             End Try
 

@@ -38,7 +38,7 @@ Public Class NETCC
                         HTTP_RESPONSE = CUS_POST(URL, REQUEST_DATA, TIMEOUT_MS)
                         HTTP_MAP_ARRAY = CUS_TO_MAPPED_ARRAY(HTTP_RESPONSE)
                     Catch ex As Exception
-                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                         HTTP_RESPONSE = ""
                         HTTP_ERR = ex
                     End Try
@@ -49,7 +49,7 @@ Public Class NETCC
                             PARENT_FORM.BeginInvoke(CALLBACK, HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY)
                         End If
                     Catch ex As Exception
-                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     End Try
                 End Sub)
         End Sub

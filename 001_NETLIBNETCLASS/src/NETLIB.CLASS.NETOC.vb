@@ -28,7 +28,7 @@ Partial Public Class NETOC
             Catch ex As Exception
                 ' Errors are logged and then thrown again, so callers still see the failure.
                 ' Argument checks placed before a Try throw without being logged.
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -50,7 +50,7 @@ Partial Public Class NETOC
                 Next
                 Return False
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -67,7 +67,7 @@ Partial Public Class NETOC
                 Next
                 Return False
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -136,7 +136,7 @@ Partial Public Class NETOC
                     CHILD_FORM.BringToFront()
                 End If
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -232,7 +232,7 @@ Partial Public Class NETOC
                     Return DS_FORM
                 End If
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -321,7 +321,7 @@ Partial Public Class NETOC
 
                 Return True '//FUNCTION SUCCESSFULL
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -402,7 +402,7 @@ Partial Public Class NETOC
                 DATA_TABLE_READER.Close()
                 Return True '//FUNCTION SUCCESSFULL
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -422,7 +422,7 @@ Partial Public Class NETOC
                 ' table's first row fills the controls.
                 Return CTL_ADD_FROM_QUERY(FORM_OBJECT, DATA_SET.CreateDataReader, CUSTOM_BOOLEAN_VALUE)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -494,7 +494,7 @@ Partial Public Class NETOC
                 Loop
                 Return True '//FUNCTION SUCCESSFULL
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function

@@ -19,7 +19,7 @@ Partial Public Class NETOC
                 'NOT FOUND
                 Return False
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -43,7 +43,7 @@ Partial Public Class NETOC
                 'NOT FOUND
                 Return CTRL_NAME
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -80,7 +80,7 @@ Partial Public Class NETOC
                 End If
                 Return CURRENT_FONT
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -92,7 +92,7 @@ Partial Public Class NETOC
                 ' Nested controls are not searched.
                 Return CONTROL_VAR.Controls.ContainsKey(CONTROL_NAME)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -115,7 +115,7 @@ Partial Public Class NETOC
                 If COMBO_BOX.Items.Count <= 0 Then Exit Sub
                 COMBO_BOX.SelectedIndex = 0
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -148,7 +148,7 @@ Partial Public Class NETOC
                 COMBO_BOX.SelectedIndex = INDEX
                 COMBO_BOX.Enabled = ENABLED_PARAM
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -183,7 +183,7 @@ Partial Public Class NETOC
             Catch ex As Exception
                 ' Unlike the other helpers, this logs and returns Nothing instead of throwing,
                 ' so callers must check for Nothing.
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Return Nothing
             End Try
         End Function
@@ -207,7 +207,7 @@ Partial Public Class NETOC
                 ' Returns the index found even when the selection was put back.
                 Return INDEX
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -227,7 +227,7 @@ Partial Public Class NETOC
                 Loop
                 Return -1
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -241,7 +241,7 @@ Partial Public Class NETOC
                 COMBOBOX_CONTROL.DataSource = Nothing
                 COMBOBOX_CONTROL.Items.Clear()
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -284,7 +284,7 @@ Partial Public Class NETOC
                 COMBOBOX_CONTROL.Enabled = BCONTROL_ENABLE
                 Return True
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -337,7 +337,7 @@ Partial Public Class NETOC
                 End If
                 Return ARRAY_REPORT
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 COMBOBOX_CONTROL.Enabled = COMBOBOX_ENABLED
                 Throw ex
             End Try
@@ -352,7 +352,7 @@ Partial Public Class NETOC
                 ' NextResult, so only the first table of the DataSet is loaded.
                 Return CTL_ADD_FROM_QUERY(COMBOBOX_CONTROL, DATA_SET.CreateDataReader, LIST_KEY_FIELD, LIST_VALUE_FIELD, KEEP_CURRENT_RECORD, BIND_AS_DICTIONARY, APPLY_CFORMAT)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -374,7 +374,7 @@ Partial Public Class NETOC
                 If Len(STR_CTL_TAG) > 0 AndAlso CTL_CONTAINS_VALUE(COMBOBOX_CONTROL, STR_CTL_TAG) = False AndAlso KEEP_SELECTED_ITEM = True Then CTL_ADD(COMBOBOX_CONTROL, STR_CTL_TAG, STR_CTL_DATA, True)
                 CTL_SET_VALUE(COMBOBOX_CONTROL, -1, STR_CTL_TAG)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -407,7 +407,7 @@ Partial Public Class NETOC
                 End If
                 If (COMBOBOX_CONTROL.Items.Count > 0) Then COMBOBOX_CONTROL.SelectedIndex = 0
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -430,7 +430,7 @@ Partial Public Class NETOC
                 Loop
                 Return False
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function

@@ -113,7 +113,7 @@ Partial Public Class NETOC
 
             Catch ex As Exception
                 ' Errors are logged and then passed on to the caller.
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
 
             End Try
@@ -386,7 +386,7 @@ Partial Public Class NETOC
                     Return dgv_dtp
 
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
 
                 End Try
@@ -436,7 +436,7 @@ Partial Public Class NETOC
                     Return CType(DGV_CONTROL(COLUMN_INDEX, ROW_INDEX).Value, String)
 
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
 
                 End Try
@@ -462,7 +462,7 @@ Partial Public Class NETOC
                     Return CTL_VALUE(DGV_CONTROL, DGV_CONTROL.Columns(COLUMN_INDEX).Index, ROW_INDEX, VALUE_TO_SET, ABORT_ON_INVALID_COLUMN)
 
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
 
                 End Try
@@ -489,7 +489,7 @@ Partial Public Class NETOC
                     DGV_CELL.DataGridView.Refresh()
 
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
 
                 End Try
@@ -583,7 +583,7 @@ Partial Public Class NETOC
 
                 Catch ex As Exception
                     ' A failed move is logged and not passed to the caller.
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 100, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.HIGH, False)
 
                 End Try
 
@@ -617,7 +617,7 @@ Partial Public Class NETOC
                     End If
 
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 100, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.HIGH, False)
 
                 End Try
 
@@ -681,7 +681,7 @@ Partial Public Class NETOC
                     Return NEW_INDEX
 
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
 
                 End Try
@@ -724,7 +724,7 @@ Partial Public Class NETOC
                     End If
 
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 100, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.HIGH, False)
 
                 End Try
 
@@ -761,7 +761,7 @@ Partial Public Class NETOC
                     End If
 
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 100, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.HIGH, False)
 
                 End Try
 
@@ -820,7 +820,7 @@ Partial Public Class NETOC
                     Return NEW_INDEX
 
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
 
                 End Try

@@ -100,7 +100,7 @@ EXIT_ERROR:
                     Return False
                 Catch ex As Exception
                     ' Errors are logged and then rethrown to the caller.
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -112,7 +112,7 @@ EXIT_ERROR:
                 Try
                     DGV_CELL.Value = VbConversions.CFORMAT(VbConversions.NVAL(DGV_CELL.Value, ""), 2, "")
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -124,7 +124,7 @@ EXIT_ERROR:
                 Try
                     DGV_CELL.Value = VbConversions.NVAL(DGV_CELL.Value, "")
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -142,7 +142,7 @@ EXIT_ERROR:
                     If DGV_COLUMN.GetType.Name = "DataGridViewImageColumn" Then Return True
                     Return False
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -152,7 +152,7 @@ EXIT_ERROR:
                     If DGV_COLUMN.GetType.Name = "DataGridViewTextBoxColumn" Then Return True
                     Return False
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -162,7 +162,7 @@ EXIT_ERROR:
                     If DGV_COLUMN.GetType.Name = "DataGridViewCheckBoxColumn" Then Return True
                     Return False
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -172,7 +172,7 @@ EXIT_ERROR:
                     If DGV_COLUMN.GetType.Name = "DataGridViewComboBoxColumn" Then Return True
                     Return False
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -186,7 +186,7 @@ EXIT_ERROR:
                     If DGV_COLUMN.GetType.Name = "DataGridViewDateTimePickerColumn" Then Return True
                     Return False
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -204,14 +204,14 @@ EXIT_ERROR:
                         ROW_INDEX += 1
                     Loop
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
             Public Shared Sub CTL_SET_ALIGNMENT(ByVal DGV_COLUMN As DataGridViewColumn, ByVal ASSIGN_ALIGNMENT As DataGridViewContentAlignment)
                 Call ArgumentValidator.VAR_VALIDATE_NULL(DGV_COLUMN, "DGV_COLUMN")
                 Call ArgumentValidator.VAR_VALIDATE_NULL(ASSIGN_ALIGNMENT, "ASSIGN_ALIGNMENT")
-                Try : DGV_COLUMN.DefaultCellStyle.Alignment = ASSIGN_ALIGNMENT : Catch ex As Exception : Call Logger.VAR_REPORT_ERROR(ex, 0, True) : Throw ex : End Try
+                Try : DGV_COLUMN.DefaultCellStyle.Alignment = ASSIGN_ALIGNMENT : Catch ex As Exception : Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, True) : Throw ex : End Try
             End Sub
             ''' <summary>
             ''' Each element goes through the single-column overload, so a null element throws
@@ -226,7 +226,7 @@ EXIT_ERROR:
                         NETOC.DataGridViewHelpers._COLUMNS.CTL_SET_ALIGNMENT(DGV_COLUMN(COL_INDEX), ASSIGN_ALIGNMENT)
                         COL_INDEX += 1
                     Loop
-                Catch ex As Exception : Call Logger.VAR_REPORT_ERROR(ex, 0, True) : Throw ex : End Try
+                Catch ex As Exception : Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, True) : Throw ex : End Try
             End Sub
             ''' <summary>
             ''' An unknown column name makes the lookup return Nothing, which the single-column
@@ -242,7 +242,7 @@ EXIT_ERROR:
                         NETOC.DataGridViewHelpers._COLUMNS.CTL_SET_ALIGNMENT(DGV_CONTROL.Columns(COLUMN_NAMES(COL_INDEX)), ASSIGN_ALIGNMENT)
                         COL_INDEX += 1
                     Loop
-                Catch ex As Exception : Call Logger.VAR_REPORT_ERROR(ex, 0, True) : Throw ex : End Try
+                Catch ex As Exception : Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, True) : Throw ex : End Try
             End Sub
             Public Shared Function CTL_FIND_VALUE(ByVal DGV_COLUMN As DataGridViewColumn, ByVal FIND_TEXT As String,
                                                       Optional ByVal EXCEPTION_ROW As Integer = -1,
@@ -257,7 +257,7 @@ EXIT_ERROR:
                     ' -1 is still returned.
                     If AUTO_SET AndAlso DGV_COLUMN.DataGridView.RowCount > 0 AndAlso DGV_COLUMN.DataGridView.Rows(0).Visible Then NETOC.DataGridViewHelpers.CTL_SET_FOCUS(DGV_COLUMN.DataGridView, -1, 0, True)
                     Return ROW_INDEX
-                Catch ex As Exception : Call Logger.VAR_REPORT_ERROR(ex, 0, True) : Throw ex : End Try
+                Catch ex As Exception : Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, True) : Throw ex : End Try
             End Function
             ''' <summary>
             ''' Same as CTL_FIND_VALUE with AUTO_SET on: hidden rows are skipped and focus
@@ -283,7 +283,7 @@ EXIT_ERROR:
                         If UCase(DGV.Item(COL_INDEX, ROW_INDEX).Value) = UCase(FIND_TEXT) AndAlso Not ROW_INDEX = EXCEPTION_ROW AndAlso (INCLUDE_HIDDEN_ROWS OrElse DGV.Item(COL_INDEX, ROW_INDEX).Visible = True) Then Return ROW_INDEX
                         ROW_INDEX += 1
                     Loop : Return -1
-                Catch ex As Exception : Call Logger.VAR_REPORT_ERROR(ex, 0, True) : Throw ex : End Try
+                Catch ex As Exception : Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, True) : Throw ex : End Try
             End Function
             ''' <summary>
             ''' Uses the same matching as CTL_GET_INDEX but collects every match in row order.
@@ -300,7 +300,7 @@ EXIT_ERROR:
                         If UCase(DGV.Item(COL_INDEX, ROW_INDEX).Value) = UCase(FIND_TEXT) And Not ROW_INDEX = EXCEPTION_ROW AndAlso (INCLUDE_HIDDEN_ROWS Or DGV.Item(COL_INDEX, ROW_INDEX).Visible = True) Then ROW_INDEXES = Toolkit._ARRAY.VAR_PUSH(ROW_INDEXES, ROW_INDEX)
                         ROW_INDEX += 1
                     Loop : Return ROW_INDEXES
-                Catch ex As Exception : Call Logger.VAR_REPORT_ERROR(ex, 0, True) : Throw ex : End Try
+                Catch ex As Exception : Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, True) : Throw ex : End Try
             End Function
         End Class
     End Class

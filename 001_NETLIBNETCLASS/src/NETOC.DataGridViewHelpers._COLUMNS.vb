@@ -48,7 +48,7 @@ Partial Public Class NETOC
                             r += 1
                         End While
                     End With
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Sub
             Public Shared Function CTL_ITEM_EXISTS(ByVal DGV_COLUMN As DataGridViewColumn, ByVal FIND_TEXT As String, Optional ByVal EXCEPTION_ROW As Integer = -1, Optional ByVal INCLUDE_HIDDEN_ROWS As Boolean = True) As Boolean
@@ -72,7 +72,7 @@ Partial Public Class NETOC
                         End While
                         Return False
                     End With
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Function
             ''' <summary>
@@ -94,7 +94,7 @@ Partial Public Class NETOC
                         End While
                         Return False
                     End With
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Function
             Public Shared Function CTL_SUM(ByVal DGV_COLUMN As DataGridViewColumn, Optional ByVal EXCLUDE_HIDDEN_ROWS As Boolean = True) As Double
@@ -114,7 +114,7 @@ Partial Public Class NETOC
                         End While
                         Return NUMBER_SUM
                     End With
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Function
             Public Shared Function CTL_TO_ARRAY(ByVal DGV_COLUMN As DataGridViewColumn) As String()
@@ -132,7 +132,7 @@ Partial Public Class NETOC
                         End While
                     End With
                     Return DGV_CONTROL_ITEMS
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Function
             Public Shared Sub CTL_COLOR_CODING(ByVal DGV_CONTROL As DataGridView, ByVal READ_ONLY_COLOR As Color, ByVal EDITABLE_COLOR As Color, Optional ByVal OPTIONAL_COLOR As Color = Nothing, Optional OPTIONAL_COLUMNS() As DataGridViewColumn = Nothing)
@@ -157,7 +157,7 @@ Partial Public Class NETOC
                         End If
                         x += 1
                     End While
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Sub
             Public Shared Sub CTL_READONLY_AT(ByVal DGV_CONTROL As DataGridView, Optional ByVal LIFT_READ_ONLY_ON_FALSE As Boolean = False, Optional ByVal EXCEMPTED_COLS() As DataGridViewColumn = Nothing)
@@ -176,7 +176,7 @@ Partial Public Class NETOC
                         End If
                         x += 1
                     End While
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Sub
             Public Shared Sub CTL_ROWCOUNT_PRINT(ByVal DGV_COLUMN As DataGridViewColumn, Optional ByVal EXCLUDE_HIDDEN_ROWS As Boolean = True)
@@ -197,7 +197,7 @@ Partial Public Class NETOC
                             r += 1
                         End While
                     End With
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Sub
             Public Shared Sub CTL_FILL_VALUES(ByVal DGV_COLUMN As DataGridViewColumn, ByVal VALUE_TO_FILL As Object)
@@ -210,7 +210,7 @@ Partial Public Class NETOC
                             .Item(Col, x).Value = VALUE_TO_FILL
                         Next
                     End With
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Sub
             Public Shared Function CTL_GET_COLUMN_INDEX(ByVal DGV_CONTROL As DataGridView, ByVal COLUMN_NAME As String) As Integer
@@ -221,7 +221,7 @@ Partial Public Class NETOC
                     End If
                     ' Returns -1 when no column has this name.
                     Return -1
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Function
             Public Shared Function CTL_INDEXES_IS_EXISTS(ByVal DGV_CONTROL As DataGridView, ByVal COLUMN_INDEX() As String) As Boolean
@@ -244,7 +244,7 @@ Partial Public Class NETOC
                         COLUMN_NUMBER += 1
                     End While
                     Return True
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 10, False) : Return False
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False) : Return False
                 End Try
             End Function
             Public Shared Function CTL_UNIQUE_ID(ByVal DGV_COLUMN As DataGridViewColumn) As Long
@@ -264,7 +264,7 @@ Partial Public Class NETOC
                         GeneratedID = CType(Toolkit.NumberHelper.VAR_NUMBER_VALUE(newDateTime.ToString("HHmmssffffff") & Toolkit.NumberHelper.VAR_RANDOM(1, 100, 3), ""), Long)
                     End While
                     Return GeneratedID
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Function
         End Class
@@ -300,7 +300,7 @@ Partial Public Class NETOC
                     Else
                         Return DG_ComboBoxCell.Items.IndexOf(DG_ComboBoxCell.Value)
                     End If
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 10, False) : Return -1
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False) : Return -1
                 End Try
             End Function
             Public Shared Function CTL_SET_SELECTED_INDEX(ByVal DG_ComboBoxCell As DataGridViewComboBoxCell, ByVal SELECTED_INDEX As Integer) As Boolean
@@ -321,13 +321,13 @@ Partial Public Class NETOC
                     ' Errors after the guards are logged and reported as False; only the guards
                     ' above throw.
                     Return True
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 10, False) : Return False
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False) : Return False
                 End Try
             End Function
             Public Shared Function CTL_SELECTED_TEXT(ByVal DG_ComboBoxCell As DataGridViewComboBoxCell) As String
                 Try
                     Return DG_ComboBoxCell.FormattedValue.ToString
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Function
             Public Shared Function CTL_ADD(ByVal DG_ComboBoxColumn As DataGridViewComboBoxColumn, ByVal ITEM_KEY As String, ByVal ITEM_VAL As String, Optional ByVal ADD_AS_DICTIONARY As Boolean = False, Optional ByVal USE_CASHED_DICTIONARY As Boolean = False, Optional ByVal DO_NOT_BIND As Boolean = False) As Boolean
@@ -362,7 +362,7 @@ Partial Public Class NETOC
                         End If
                     End If
                     Return True
-                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Function
         End Class

@@ -107,7 +107,7 @@ Partial Public Class NETOC
                     If _VALIST_COUNT <= 0 Then Return Nothing
                     Return _DATASET
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -144,7 +144,7 @@ Partial Public Class NETOC
                     ' grid with no columns.
                     Return True
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -170,7 +170,7 @@ Partial Public Class NETOC
                         _ROW_COUNTER = _ROW_COUNTER + 1
                     End While
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -192,7 +192,7 @@ Partial Public Class NETOC
                 Try
                     DGV_CONTROL.Rows.RemoveAt(ROW_INDEX)
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -235,7 +235,7 @@ Partial Public Class NETOC
                     ' by the grid.
                     ROW_ARR = Nothing
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -273,7 +273,7 @@ Partial Public Class NETOC
 
                     Return _COUNT
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -294,7 +294,7 @@ Partial Public Class NETOC
                     ' precedence over the row style.
                     DGV_ROW.DefaultCellStyle.BackColor = APPLY_COLOR
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -338,7 +338,7 @@ Partial Public Class NETOC
                     End While
 
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 End Try
             End Sub
 
@@ -392,7 +392,7 @@ Partial Public Class NETOC
 
                     End While
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -432,7 +432,7 @@ Partial Public Class NETOC
                         Else : ROWCOUNT = ROWCOUNT + 1 : End If
                     End While
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -480,7 +480,7 @@ Partial Public Class NETOC
                         ROWCOUNT = ROWCOUNT + 1
                     End While
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -562,7 +562,7 @@ Partial Public Class NETOC
                         ROWCOUNT = ROWCOUNT + 1
                     End While
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -623,7 +623,7 @@ Partial Public Class NETOC
                         ROWCOUNT = ROWCOUNT + 1
                     End While
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -689,7 +689,7 @@ Partial Public Class NETOC
                         ROWCOUNT = ROWCOUNT + 1
                     End While
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub

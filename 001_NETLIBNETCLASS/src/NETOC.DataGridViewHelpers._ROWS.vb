@@ -39,7 +39,7 @@ Partial Public Class NETOC
                     End While
 
                 Catch ex As Exception
-                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -101,7 +101,7 @@ Partial Public Class NETOC
                         Return True
                     End With
                 Catch ex As Exception
-                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -138,7 +138,7 @@ Partial Public Class NETOC
 
 
                 Catch ex As Exception
-                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub

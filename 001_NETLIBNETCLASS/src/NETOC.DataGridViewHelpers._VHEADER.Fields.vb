@@ -79,7 +79,7 @@ Partial Public Class NETOC
                         ' Input adjustments are applied only to field rows.
                         Call CTL_APPLY_INPUT_ADJUSTMENTS(ARRAY_INDEX)
                     End If
-                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 Finally
                 End Try
             End Sub
@@ -107,7 +107,7 @@ Partial Public Class NETOC
                         CACHE_DATAGRIDVIEW_CONTROL.Item(ROW_INDEX, COLUMN_INDEX).Value = FIELD_VALUE
                     End If
                     Return CACHE_DATAGRIDVIEW_CONTROL.Item(ROW_INDEX, COLUMN_INDEX).Value
-                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 Finally
                 End Try
             End Function
@@ -201,7 +201,7 @@ Partial Public Class NETOC
                         End If
                         ARRAY_INDEX += 1
                     Loop
-                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 Finally
                 End Try
             End Sub
@@ -306,7 +306,7 @@ Partial Public Class NETOC
                         Loop
                         COL_INDEX += 1
                     Loop
-                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 Finally
                 End Try
             End Sub
@@ -369,7 +369,7 @@ Partial Public Class NETOC
                     '----------------------------------------------------------------------------------------------------------------------
                     Return DATA_SET
                     '----------------------------------------------------------------------------------------------------------------------
-                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 Finally
                 End Try
             End Function
@@ -388,7 +388,7 @@ Partial Public Class NETOC
                     End If
                     '> CREATE A NEW INSTANCE OF MAPPED ARRAY IF INSTANCE WAS NOT ASSIGNED AS PARAMETER
                     Return NETRC._DATASET.REF_TO_MAPPED_ARRAY(DATA_SET)
-                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 Finally
                 End Try
             End Function
@@ -409,7 +409,7 @@ Partial Public Class NETOC
                         COL_INDEX += 1
                     Loop
                     Throw New Exception(VAR_ARGUMENT_EXCEPTION_ITEM_NOT_FOUND("COLUMN_INDEX(" & COLUMN_INDEX & ")", "CACHE_DATAGRIDVIEW_VALUE_COLUMNS", False))
-                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 Finally
                 End Try
             End Function
@@ -423,7 +423,7 @@ Partial Public Class NETOC
                 '---------------------------------------------------------------------------------------------------------
                 Try
                     Call CTL_APPLY_INPUT_ADJUSTMENTS(e.RowIndex)
-                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, 0, False) : Throw ex
+                Catch ex As Exception : Call VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False) : Throw ex
                 Finally
                 End Try
             End Sub

@@ -48,7 +48,7 @@ Partial Public Class NETOC
                     End While
                 Catch ex As Exception
                     ' The error is logged and then rethrown, so the caller still sees the failure.
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub

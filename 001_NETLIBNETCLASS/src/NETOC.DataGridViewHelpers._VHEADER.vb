@@ -16,7 +16,7 @@ Partial Public Class NETOC
                             Return False
                     End Select
                 Catch ex As Exception
-                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -35,7 +35,7 @@ Partial Public Class NETOC
                             Return False
                     End Select
                 Catch ex As Exception
-                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -50,7 +50,7 @@ Partial Public Class NETOC
                             Return False
                     End Select
                 Catch ex As Exception
-                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -65,7 +65,7 @@ Partial Public Class NETOC
                             Return False
                     End Select
                 Catch ex As Exception
-                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -118,7 +118,7 @@ Partial Public Class NETOC
                     CACHE_DATAGRIDVIEW_CONTROL.Tag = Me 'silly but for simplictiy
 
                 Catch ex As Exception
-                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
 
@@ -192,7 +192,7 @@ Partial Public Class NETOC
                     End While
 
                 Catch ex As Exception
-                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub

@@ -210,7 +210,7 @@ Partial Public Class NETOC
                 End If
                 Return True
             Catch ex As Exception
-                Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 ' Restores the control state so a failed fill does not leave the grid disabled,
                 ' then logs and rethrows.
                 DGV_CONTROL.Enabled = CTL_ENABLED
@@ -246,7 +246,7 @@ Partial Public Class NETOC
                 ' never keeps the cursor and never updates a single row.
                 Return CTL_ADD_FROM_QUERY(DGV_CONTROL, DATA_SOURCE.CreateDataReader(), DGV_COLUMN, QUERY_FIELD, QUERY_DICTIONARY_VALUE, IGNORE_COLUMN_NAME_PREFIX, KEEP_CURRENT_RECORD, APPLY_CFORMAT, QUERY_COUNT_INITIAL_VALUE, CALLBACK_METHOD, CUSTOM_BOOLEAN_VALUE, False, -1)
             Catch ex As Exception
-                Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -318,7 +318,7 @@ Partial Public Class NETOC
             Catch ex As Exception
                 ' The cell context is logged before rethrowing so the failing column and value can
                 ' be identified.
-                Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Call Toolkit.Logger.VAR_COMMENTS("DGV_COLUMN", DGV_COLUMN.Name)
                 Call Toolkit.Logger.VAR_COMMENTS("ROW_INDEX", ROW_INDEX)
                 Call Toolkit.Logger.VAR_COMMENTS("FETCHED_VALUE", FETCHED_VALUE)
@@ -336,7 +336,7 @@ Partial Public Class NETOC
                 If (Toolkit.VariableChecks.VAR_ISSET(CALLBACK_METHOD) = False AndAlso (QUERY_COUNT Mod 30 = 0)) OrElse (Toolkit.VariableChecks.VAR_ISSET(CALLBACK_METHOD) AndAlso (QUERY_COUNT Mod 15 = 0)) Then
                 End If
             Catch ex As Exception
-                Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -371,7 +371,7 @@ Partial Public Class NETOC
                 Loop
                 Return -1
             Catch ex As Exception
-                Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Return -1
             End Try
         End Function
@@ -413,7 +413,7 @@ Partial Public Class NETOC
                     COLUMN_INDEX += 1
                 Loop
             Catch ex As Exception
-                Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub

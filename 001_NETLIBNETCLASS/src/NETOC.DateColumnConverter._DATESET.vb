@@ -19,7 +19,7 @@ Partial Public Class NETOC
 
                 DTP_CONTROL.Value = PROCESS_DATE
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -75,7 +75,7 @@ Partial Public Class NETOC
                     ' an assign triggered by this change is not skipped.
                     COMBOBOX_CONTROL.SelectedValue = FLAG_THIS_WEEK.ToString
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -157,7 +157,7 @@ Partial Public Class NETOC
                     FROM_DTP.Enabled = _FROM_ENABLED
                     TO_DTP.Enabled = _TO_ENABLED
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -179,7 +179,7 @@ Partial Public Class NETOC
                     FROM_DTP.Value = DTM_RANGE(0)
                     TO_DTP.Value = DTM_RANGE(1)
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -198,7 +198,7 @@ Partial Public Class NETOC
                     FROM_DTP.Value = DTM_RANGE(0)
                     TO_DTP.Value = DTM_RANGE(1)
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -217,7 +217,7 @@ Partial Public Class NETOC
                     FROM_DTP.Value = DTM_RANGE(0)
                     TO_DTP.Value = DTM_RANGE(1)
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub

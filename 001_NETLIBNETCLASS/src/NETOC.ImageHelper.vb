@@ -57,7 +57,7 @@ Partial Public Class NETOC
                 ' Control types not listed above yield Nothing rather than an error.
                 Return Nothing
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -87,7 +87,7 @@ Partial Public Class NETOC
                     VAR_NEW_PREVIEW_FORM.ShowDialog(DIALOG_PARENT_FORM)
                 End If
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -115,7 +115,7 @@ Partial Public Class NETOC
                 PICTURE_BOX.Image = VAR_BITMAP_IMAGE
                 Return VAR_BITMAP_IMAGE
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -130,7 +130,7 @@ Partial Public Class NETOC
                     PICTURE_BOX.Image = Nothing
                 End If
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -149,7 +149,7 @@ Partial Public Class NETOC
                 PAINT_E.Graphics.Clear(Color.Transparent)
                 PAINT_E.Graphics.DrawImage(IMAGE_TO_DRAW, COORD_LEFT, COORD_TOP)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -182,7 +182,7 @@ Partial Public Class NETOC
 
                 Return VAR_BITMAP_DATA
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -212,7 +212,7 @@ Partial Public Class NETOC
                 ' unmatched name always ends in an exception.
                 Throw New Exception("System Error")
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -260,7 +260,7 @@ Partial Public Class NETOC
 
                 Return VAR_ARRAY_VALUE
             Catch VAR_EX As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(VAR_EX, 10, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(VAR_EX, eLOG_LEVEL.MODERATE, False)
                 Return Nothing
             End Try
         End Function
@@ -302,7 +302,7 @@ Partial Public Class NETOC
                 NETOC._DICTIONARY.VAR_BIND_DICTIONARY(LISTBOX_CONTROL, VAR_ARRAY_DICTIONARY)
                 Return True
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -334,7 +334,7 @@ Partial Public Class NETOC
                 If Len(SELECTED_TEXT) > 0 Then Exit Sub
                 If LISTBOX_CONTROL.Items.Count > 0 Then LISTBOX_CONTROL.SelectedIndex = 0
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -432,7 +432,7 @@ Partial Public Class NETOC
                     ' on as given.
                     CTL_BIND_CONTROLS(VAR_FIRST_BUTTON, VAR_PREV_BUTTON, VAR_NEXT_BUTTON, VAR_LAST_BUTTON, VAR_PAGE_COMBO, VAR_PAGE_LABEL, PAGED_DGV, SQLPAGE_HANDLE, OMMIT_FROM_COLUMN_NAME_HEADER)
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub

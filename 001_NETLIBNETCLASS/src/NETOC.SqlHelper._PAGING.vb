@@ -29,7 +29,7 @@ Partial Public Class NETOC
                     ' For example, a page count of 5 shows "of 5 pages".
                     PAGING_LBL.Text = "of " & SQLPAGE_HANDLE.REF_GET_PAGING & " pages"
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -55,7 +55,7 @@ Partial Public Class NETOC
                             End Using
                         End Sub
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -75,7 +75,7 @@ Partial Public Class NETOC
                           End Using
                       End Sub
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -116,7 +116,7 @@ Partial Public Class NETOC
                                End Using
                            End Sub
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -136,7 +136,7 @@ Partial Public Class NETOC
                          End Using
                      End Sub
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -156,7 +156,7 @@ Partial Public Class NETOC
                           End Using
                       End Sub
                 Catch ex As Exception
-                    Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -300,7 +300,7 @@ Partial Public Class NETOC
                     End If
                 End If
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub

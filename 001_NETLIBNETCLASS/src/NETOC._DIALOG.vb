@@ -43,7 +43,7 @@ Partial Public Class NETOC
                     End Using
                 Loop
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -78,7 +78,7 @@ Partial Public Class NETOC
                     End Using
                 Loop
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -96,7 +96,7 @@ Partial Public Class NETOC
                     Return ""
                 End Using
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -156,7 +156,7 @@ Partial Public Class NETOC
                     Return FILE_OPEN_DLG.FileName
                 End Using
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -177,7 +177,7 @@ Partial Public Class NETOC
                     Return ""
                 End Using
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -232,7 +232,7 @@ Partial Public Class NETOC
                     BINDED_FORM.Focus()
                 End If
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub

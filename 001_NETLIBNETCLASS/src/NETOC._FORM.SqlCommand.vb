@@ -132,7 +132,7 @@ Partial Public Class NETOC
                 Return True
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Toolkit.Logger.VAR_ERROR("ENCOUNTERED ISSUES ON", Toolkit.VariableChecks.VAR_TYPE(CONTROL_OBJECT))
                 Toolkit.Logger.VAR_ERROR("CONTROL_OBJECT", CONTROL_OBJECT.Name)
                 Toolkit.Logger.VAR_ERROR("FETCHED_VALUE", FETCHED_VALUE)
@@ -242,7 +242,7 @@ Partial Public Class NETOC
                 Next
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -358,7 +358,7 @@ Partial Public Class NETOC
                 Return SQL_COMMAND
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -380,7 +380,7 @@ Partial Public Class NETOC
                 Return True
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -404,7 +404,7 @@ Partial Public Class NETOC
                 Return True
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 

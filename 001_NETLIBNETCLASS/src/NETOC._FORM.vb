@@ -85,7 +85,7 @@ Partial Public Class NETOC
             Catch ex As Exception
                 ' Every method here logs an error and then rethrows it, so callers still receive
                 ' the exception.
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -121,7 +121,7 @@ Partial Public Class NETOC
                 Return VAR_COLOR
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -195,7 +195,7 @@ Partial Public Class NETOC
                 Return LIST_DICTIONARY
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -277,7 +277,7 @@ Partial Public Class NETOC
                 Return True
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -329,7 +329,7 @@ Partial Public Class NETOC
                 End If
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -384,7 +384,7 @@ Partial Public Class NETOC
                 End If
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -540,7 +540,7 @@ Partial Public Class NETOC
                 CLOSE_FORM.Close()
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -567,7 +567,7 @@ Partial Public Class NETOC
                 FORM_CONTROL.TopMost = SET_TO_TOP_MOST
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -606,7 +606,7 @@ Partial Public Class NETOC
                 If AUTO_DISPOSE = True Then NETOC._FORM.CTL_DISPOSE_GRAPHICAL_RESOURCES(FORM_CONTROL, True)
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -651,7 +651,7 @@ Partial Public Class NETOC
                 If FORM_CONTROL.Location.Y < 0 Then FORM_CONTROL.Location = New Point(FORM_CONTROL.Location.X, 0)
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -711,7 +711,7 @@ Partial Public Class NETOC
                 End If
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -742,7 +742,7 @@ Partial Public Class NETOC
                 Return FORM_LIST
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -768,7 +768,7 @@ Partial Public Class NETOC
                 CTL_FIND_CONTROL = FORM_VAR.Controls.Find(CONTROL_NAME, True).FirstOrDefault
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -798,7 +798,7 @@ Partial Public Class NETOC
                 Return False
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -847,7 +847,7 @@ Partial Public Class NETOC
                 Return VAR_LST_FILLABLE_CONTROLS
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -922,7 +922,7 @@ Partial Public Class NETOC
                 Return VAR_LST_CONTROLS
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -970,7 +970,7 @@ Partial Public Class NETOC
                 Return Not CTL_IS_ANY_OPEN(EXCEPTIONS_FORM)
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 

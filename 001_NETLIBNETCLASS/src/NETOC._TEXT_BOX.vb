@@ -237,7 +237,7 @@ ENDPROC_AND_FOCUS:
         If ERROR_PROVIDER IsNot Nothing Then Call ERROR_PROVIDER.SetError(TEXTBOX_CONTROL, NEW_ERROR)
         Return False
       Catch ex As Exception
-        Call Toolkit.Logger.VAR_REPORT_ERROR(ex, 100)
+        Call Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.HIGH)
         Return False
       End Try
     End Function

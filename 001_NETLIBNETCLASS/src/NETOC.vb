@@ -70,7 +70,7 @@ Partial Public Class NETOC
                 ' PERFORM THE UI THREADING REFOKE TO THE NEW ADDRESS WITH NEW INFOPARAMETER
                 NETRC._THREAD.REF_POST_DELAYED(New Action(Of Toolkit._ARRAY.MAPPED_ARRAY)(AddressOf CTL_BLINK_PRCESSING_DGV_COLUMN), BLINK_MAP_ARRAY, 64, Nothing)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -110,7 +110,7 @@ Partial Public Class NETOC
                 BLINK_MAP_ARRAY.VAR_ADD("CURRENT_BLINK_COUNT", 0)
                 NETRC._THREAD.REF_POST_DELAYED(New Action(Of Toolkit._ARRAY.MAPPED_ARRAY)(AddressOf CTL_BLINK_PRCESSING_DGV_ROW), BLINK_MAP_ARRAY, 64, Nothing)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -186,7 +186,7 @@ Partial Public Class NETOC
                 ' PERFORM THE UI THREADING REFOKE TO THE NEW ADDRESS WITH NEW INFOPARAMETER
                 NETRC._THREAD.REF_POST_DELAYED(New Action(Of Toolkit._ARRAY.MAPPED_ARRAY)(AddressOf CTL_BLINK_PRCESSING_DGV_ROW), BLINK_MAP_ARRAY, 64, Nothing)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -232,7 +232,7 @@ Partial Public Class NETOC
                 BLINK_MAP_ARRAY.VAR_ADD("CURRENT_BLINK_COUNT", 0)
                 NETRC._THREAD.REF_POST_DELAYED(New Action(Of Toolkit._ARRAY.MAPPED_ARRAY)(AddressOf CTL_BLINK_BACKCOLOR_PRCESSING), BLINK_MAP_ARRAY, 64, Nothing)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -322,7 +322,7 @@ Partial Public Class NETOC
                 ' PERFORM THE UI THREADING REFOKE TO THE NEW ADDRESS WITH NEW INFOPARAMETER
                 NETRC._THREAD.REF_POST_DELAYED(New Action(Of Toolkit._ARRAY.MAPPED_ARRAY)(AddressOf CTL_BLINK_BACKCOLOR_PRCESSING), BLINK_MAP_ARRAY, 64, Nothing)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -374,7 +374,7 @@ Partial Public Class NETOC
                 Return ABSOLUTE_POSITION_X
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 100, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.HIGH, False)
                 Return 0
             End Try
         End Function
@@ -412,7 +412,7 @@ Partial Public Class NETOC
                 Return ABSOLUTE_POSITION_Y
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 100, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.HIGH, False)
                 Return 0
             End Try
         End Function
@@ -457,7 +457,7 @@ Partial Public Class NETOC
 
                 Return CONTROL_ARRAY
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -475,7 +475,7 @@ Partial Public Class NETOC
                 End If
                 Return False
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -529,7 +529,7 @@ Partial Public Class NETOC
                 End While
 
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -555,7 +555,7 @@ Partial Public Class NETOC
 
                 TABLE_LAYOUT.ColumnStyles(COLUMN_INDEX).Width = COLUMN_SIZE
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub

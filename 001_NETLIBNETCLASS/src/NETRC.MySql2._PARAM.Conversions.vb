@@ -68,7 +68,7 @@ Partial Public Class NETRC
                 Catch ex As Exception
                     ' Every method in this class logs the exception and then throws it again, so
                     ' callers still get the failure.
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -90,7 +90,7 @@ Partial Public Class NETRC
                     If SQL_PARAMETER.Contains(PARAM_NAME) Then Return True
                     Return False
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -141,7 +141,7 @@ Partial Public Class NETRC
                         Throw New Exception(_ERROR.VAR_ARGUMENT_EXCEPTION_UNSUPPORTED_TYPE("MySqlDbType : " & STR_DB_TYPE, False))
                     End If
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -212,7 +212,7 @@ Partial Public Class NETRC
                         Return "Unknown Type : " & SQL_DB_TYPE
                     End If
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -243,7 +243,7 @@ Partial Public Class NETRC
 
                     Return eans_Result
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -268,7 +268,7 @@ Partial Public Class NETRC
 
                     Return eans_Result
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -318,7 +318,7 @@ Partial Public Class NETRC
 
                     Return eans_Error
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 10, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                     Throw ex
                 End Try
             End Function
@@ -350,7 +350,7 @@ Partial Public Class NETRC
                     Return True
 
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -381,7 +381,7 @@ Partial Public Class NETRC
 
                     Return False
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 10, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                     Throw ex
                 End Try
             End Function
@@ -421,7 +421,7 @@ Partial Public Class NETRC
 
                     Return Nothing
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -489,7 +489,7 @@ Partial Public Class NETRC
                     End Using
 
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 10, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                     Throw ex
                 End Try
             End Function

@@ -170,7 +170,7 @@ Partial Public Class NETRC
                 Catch ex As Exception
                     ' LOGS THE ERROR AND THE PARAMETER NAME, THEN RETHROWS SO THE CALLER STILL
                     ' SEES THE FAILURE.
-                    VAR_REPORT_ERROR(ex, 0, True)
+                    VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, True)
                     VAR_COMMENTS("", "PARAM_NAME: " & PARAM_NAME)
                     VAR_BR()
                     Throw ex
@@ -245,7 +245,7 @@ Partial Public Class NETRC
                     REF_ADD(SQL_PARAMETER, PARAM_NAME, PARAM_TYPE, NULL_FLAG_VALUE, PARAM_DIRECTION, PARAM_SIZE, PARAM_PRECISION, PARAM_SCALE, AUTO_TRIM)
 
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, True)
+                    VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, True)
                     Throw ex
                 End Try
 
@@ -384,7 +384,7 @@ Partial Public Class NETRC
                     End If
 
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, False)
+                    VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -406,7 +406,7 @@ Partial Public Class NETRC
                     If Not SQL_PARAMETER.Contains(PARAM_NAME) Then Return Nothing
                     Return SQL_PARAMETER.Item(PARAM_NAME)
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, False)
+                    VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -435,7 +435,7 @@ Partial Public Class NETRC
                         Return SQL_PARAMETER.Item(PARAM_NAME).Value.ToString
                     End If
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, False)
+                    VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function

@@ -79,7 +79,7 @@ Partial Public Class NETRC
                     If SQL_TRANSACTION IsNot Nothing Then eans_Command.Transaction = SQL_TRANSACTION
                     Return eans_Command
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function

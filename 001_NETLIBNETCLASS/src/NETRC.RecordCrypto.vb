@@ -30,7 +30,7 @@ Partial Public Class NETRC
                     End Using
                 End Using
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 If RAISE_ERROR Then Throw ex
                 Return ""
             End Try

@@ -113,7 +113,7 @@ Partial Public Class NETRC
                     If SQL_TRANSACTION IsNot Nothing Then eans_Command.Transaction = SQL_TRANSACTION
                     Return eans_Command
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, False)
+                    VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -264,7 +264,7 @@ Partial Public Class NETRC
 
                     Return SQL_PARAMETER
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, True)
+                    VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, True)
                     VAR_COMMENTS("", "PARAM_NAME: " & PARAM_NAME)
                     VAR_BR()
                     Throw ex
@@ -312,7 +312,7 @@ Partial Public Class NETRC
                     ' ALL CHECKS OF REF_ADD APPLY TO THE PLACEHOLDER TOO.
                     REF_ADD(SQL_PARAMETER, PARAM_NAME, PARAM_TYPE, NULL_FLAG_VALUE, PARAM_DIRECTION, PARAM_SIZE, PARAM_PRECISION, PARAM_SCALE, AUTO_TRIM)
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, True)
+                    VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, True)
                     Throw ex
                 End Try
             End Sub
@@ -342,7 +342,7 @@ Partial Public Class NETRC
                     ' A NAME THAT MATCHES NONE IS AN ERROR, NOT A DEFAULT TYPE.
                     Throw New Exception(VAR_ARGUMENT_EXCEPTION_UNSUPPORTED_TYPE("SqlDbType : " & STR_DB_TYPE, False))
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, False)
+                    VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -381,7 +381,7 @@ Partial Public Class NETRC
                         End With
                     End Using
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 10, False)
+                    VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                     Throw ex
                 End Try
             End Function
@@ -436,7 +436,7 @@ Partial Public Class NETRC
                         End Using
                     End Using
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, False)
+                    VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -478,7 +478,7 @@ Partial Public Class NETRC
                         Return eans_Page
                     End Using
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, False)
+                    VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function

@@ -26,7 +26,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -118,7 +118,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -172,7 +172,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex

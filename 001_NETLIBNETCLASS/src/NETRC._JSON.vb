@@ -66,7 +66,7 @@ Partial Public Class NETRC
                 Next
                 Return FIELD_VALUES.ToArray()
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function

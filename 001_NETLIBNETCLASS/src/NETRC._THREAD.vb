@@ -17,7 +17,7 @@ Partial Public Class NETRC
                     Try
                         CALLBACK_METHOD()
                     Catch ex As Exception
-                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     End Try
                 End Sub
             Task.Delay(DELAY_IN_MILLISECONDS).ContinueWith(
@@ -32,7 +32,7 @@ Partial Public Class NETRC
                             RUN_CALLBACK(Nothing)
                         End If
                     Catch ex As Exception
-                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     End Try
                 End Sub)
         End Sub

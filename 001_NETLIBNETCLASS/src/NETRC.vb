@@ -53,7 +53,7 @@ Partial Public Class NETRC
                 Catch ex As Exception
 
                     ' The error is logged here and still rethrown, so callers must handle it too.
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -172,7 +172,7 @@ Partial Public Class NETRC
                     ' Failures are logged and rethrown at every level. A query failure reached
                     ' through REF_AVAILABILITY_TO_STRING is logged three times: here, in
                     ' REF_AVAILABILITY and in REF_AVAILABILITY_TO_STRING.
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -198,7 +198,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -220,7 +220,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -244,7 +244,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -267,7 +267,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -289,7 +289,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -312,7 +312,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -332,7 +332,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -352,7 +352,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -376,7 +376,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -399,7 +399,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -419,7 +419,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -443,7 +443,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -466,7 +466,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -486,7 +486,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -506,7 +506,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -530,7 +530,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -552,7 +552,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -620,7 +620,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -643,7 +643,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -663,7 +663,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -683,7 +683,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -703,7 +703,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -723,7 +723,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -746,7 +746,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -767,7 +767,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -787,7 +787,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -807,7 +807,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -835,7 +835,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -888,7 +888,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex
@@ -911,7 +911,7 @@ Partial Public Class NETRC
 
                 Catch ex As Exception
 
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
                     Throw ex

@@ -31,7 +31,7 @@ Partial Public Class Toolkit
             Try
                 Return VAR_NUMBER_VALUE(VALUE_TO_CONVERT, "") <> 0
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -43,7 +43,7 @@ Partial Public Class Toolkit
             Try
                 Return CStr(VAR_NUMBER_VALUE(NUMERIC_VAL, "")).Count(Function(c) Char.IsDigit(c))
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function

@@ -261,7 +261,7 @@ Partial Public Class Toolkit
             If Not DO_NOT_BREAK_LINE Then VAR_BR()
 
             'POPUP WARNING WHEN NOT BACKGROUND REPORT ONLY
-            If Not ERROR_LEVEL >= 100 OrElse NETSET.BACKGROUND_MODE Then Return
+            If Not ERROR_LEVEL >= eLOG_LEVEL.HIGH OrElse NETSET.BACKGROUND_MODE Then Return
             If Not NETSET.DEBUG_MODE Then
                 MsgBox("Encountered an error: " & vbNewLine & ERR_SOURCE, vbExclamation + vbOKOnly, "Error")
             Else
@@ -335,7 +335,7 @@ Partial Public Class Toolkit
                 End If
                 Return False
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -368,7 +368,7 @@ Partial Public Class Toolkit
 
                 Return STRING_VAL
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function

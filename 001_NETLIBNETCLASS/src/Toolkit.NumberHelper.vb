@@ -25,7 +25,7 @@ Partial Public Class Toolkit
 
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Logger.VAR_COMMENTS("INPUT_VAL", INPUT_VAL.ToString)
                 Logger.VAR_COMMENTS("CURRENCY_CODE", CURRENCY_CODE)
                 Throw ex
@@ -93,7 +93,7 @@ Partial Public Class Toolkit
                 Return y
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Logger.VAR_COMMENTS("INPUT_VAL", X)
                 Logger.VAR_COMMENTS("CURRENCY_CODE", CURRENCY_CODE)
                 Throw ex
@@ -112,7 +112,7 @@ Partial Public Class Toolkit
                     Return CType(X, Long)
                 End If
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Logger.VAR_COMMENTS("TEXT_TO_CONVERT", CStr(TEXT_TO_CONVERT))
                 Logger.VAR_COMMENTS("CURRENCY_CODE", CURRENCY_CODE)
                 Throw ex
@@ -131,7 +131,7 @@ Partial Public Class Toolkit
                     Return CType(X, Integer)
                 End If
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Logger.VAR_COMMENTS("TEXT_TO_CONVERT", CStr(TEXT_TO_CONVERT))
                 Logger.VAR_COMMENTS("CURRENCY_CODE", CURRENCY_CODE)
                 Throw ex
@@ -151,7 +151,7 @@ Partial Public Class Toolkit
                     Return CInt(X)
                 End If
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Logger.VAR_COMMENTS("TEXT_TO_CONVERT", CStr(TEXT_TO_CONVERT))
                 Logger.VAR_COMMENTS("CURRENCY_CODE", CURRENCY_CODE)
                 Throw ex
@@ -165,7 +165,7 @@ Partial Public Class Toolkit
             Try
                 Return Format(VAR_NUMBER_VALUE(INPUT_VALUE), "#,##0.00")
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -173,7 +173,7 @@ Partial Public Class Toolkit
             Try
                 Return Format(VAR_NUMBER_VALUE(INPUT_VALUE), "#,##0")
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -210,7 +210,7 @@ Partial Public Class Toolkit
                 Return ALPHA32_RESULT
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -237,7 +237,7 @@ Partial Public Class Toolkit
                 Return ALPHA32_RESULT
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -267,7 +267,7 @@ Partial Public Class Toolkit
                 Return ALPHA64_RESULT
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -288,7 +288,7 @@ Partial Public Class Toolkit
                 Return ALPHA64_RESULT
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -338,7 +338,7 @@ Partial Public Class Toolkit
                 Return result
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -370,7 +370,7 @@ Partial Public Class Toolkit
                 End If
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -431,7 +431,7 @@ Partial Public Class Toolkit
                 End If
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -456,7 +456,7 @@ Partial Public Class Toolkit
                 Return CURRENCY_CODE & result
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Logger.VAR_COMMENTS("INPUT_VALUE", INPUT_VALUE.ToString)
                 Logger.VAR_COMMENTS("DECIMAL_SIZE", CStr(DECIMAL_SIZE))
                 Logger.VAR_COMMENTS("CURRENCY_CODE", CURRENCY_CODE)

@@ -37,7 +37,7 @@ Partial Public Class Toolkit
             Catch ex As Exception
                 ' Errors are logged, not rethrown, and the caller gets the input back unchanged,
                 ' so the result can still hold these characters.
-                Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Return SOURCE_STRING
             End Try
         End Function
@@ -119,7 +119,7 @@ Partial Public Class Toolkit
                 Return VAR_STRING
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -181,7 +181,7 @@ Partial Public Class Toolkit
                 Return VAR_STRING
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -202,7 +202,7 @@ Partial Public Class Toolkit
                 Array.Reverse(charArray)
                 Return New String(charArray)
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -224,7 +224,7 @@ Partial Public Class Toolkit
                 Loop
                 Return VAR_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -246,7 +246,7 @@ Partial Public Class Toolkit
                 Loop
                 Return VAR_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -268,7 +268,7 @@ Partial Public Class Toolkit
 
                 Return False
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -317,7 +317,7 @@ Partial Public Class Toolkit
                 'return the result.
                 Return ESCAPED_STRING
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function

@@ -26,7 +26,7 @@ Partial Public Class Toolkit
                 Loop
                 Return (STRING_VAR)
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw (ex)
             End Try
         End Function
@@ -77,7 +77,7 @@ Partial Public Class Toolkit
                 End If
                 Return (STRING_VAR)
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw (ex)
             End Try
         End Function
@@ -95,7 +95,7 @@ Partial Public Class Toolkit
                 ' not overlap, so "aaa" counting "aa" gives (3 - 1) / 2 = 1.
                 Return (((Len(SOURCE_STRING) - Len(FIXED_STRING)) / Len(FIND_STRING)))
             Catch ex As System.Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
             End Try
             Return (0)
         End Function
@@ -151,7 +151,7 @@ Partial Public Class Toolkit
                 Loop
                 Return (SET_WORDS)
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw (ex)
             End Try
         End Function
@@ -177,7 +177,7 @@ Partial Public Class Toolkit
                 Loop
                 Return (SET_STRING)
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw (ex)
             End Try
         End Function
@@ -217,7 +217,7 @@ Partial Public Class Toolkit
                 End If
                 Return (SET_LINES)
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw (ex)
             End Try
         End Function
@@ -247,7 +247,7 @@ Partial Public Class Toolkit
                 ' does not round-trip. On failure this logs and returns "".
                 Return (Convert.ToBase64String(Encoding.ASCII.GetBytes(SOURCE_STRING)))
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
             End Try
             Return ("")
         End Function
@@ -271,7 +271,7 @@ Partial Public Class Toolkit
                 Loop
                 Return (SET_STRING)
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw (ex)
             End Try
         End Function
@@ -285,7 +285,7 @@ Partial Public Class Toolkit
                 ' same as empty input. Bytes above 127 become '?'.
                 Return (Encoding.ASCII.GetString(Convert.FromBase64String(BASE64_ENCODED_STRING)))
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 10, True)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, True)
                 Call Logger.VAR_COMMENTS(System.Reflection.MethodBase.GetCurrentMethod().Name, BASE64_ENCODED_STRING)
                 Call Logger.VAR_BR()
             End Try
@@ -355,7 +355,7 @@ Partial Public Class Toolkit
                 STRING_VAR = Replace(STRING_VAR, "?", "")
                 Return (STRING_VAR)
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw (ex)
             End Try
         End Function
@@ -366,7 +366,7 @@ Partial Public Class Toolkit
                 SET_STRING = _ARRAY.VAR_SHUFFLE(SET_STRING)
                 Return (VAR_ARRAY_TO_STR(SET_STRING, "", False))
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
             End Try
             ' Any failure returns the input unshuffled.
             Return (SOURCE_STRING)
@@ -378,7 +378,7 @@ Partial Public Class Toolkit
             Try
                 Return (SOURCE_DATA.ToString())
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Throw (ex)
             End Try
         End Function
@@ -398,7 +398,7 @@ Partial Public Class Toolkit
                 Loop
                 Return (SET_ARRAY)
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
             End Try
             Return (New String() {})
         End Function
@@ -422,7 +422,7 @@ Partial Public Class Toolkit
                 Loop
                 Return (SET_STRING)
             Catch ex As Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
             End Try
             Return ("")
         End Function
@@ -455,7 +455,7 @@ Partial Public Class Toolkit
                 SET_STRING = Replace(SET_STRING, vbCr, "<br />")
                 Return (SET_STRING)
             Catch ex As System.Exception
-                Call Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
             End Try
             Return (SOURCE_STRING)
         End Function

@@ -42,7 +42,7 @@ Partial Public Class Toolkit
 
                 Return Nothing
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -81,7 +81,7 @@ Partial Public Class Toolkit
 
                 Return Nothing
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -98,7 +98,7 @@ Partial Public Class Toolkit
                 If VariableChecks.VAR_ISSET(TEMP_RETURN) = True Then Return TEMP_RETURN(0)
                 Return Nothing
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -134,7 +134,7 @@ Partial Public Class Toolkit
 
                 Return _RETURN
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -169,7 +169,7 @@ Partial Public Class Toolkit
 
                 Return _RETURN
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -197,7 +197,7 @@ Partial Public Class Toolkit
 
                 Return TEMP_STRING
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -242,7 +242,7 @@ Partial Public Class Toolkit
 
                 Return STRING_SET.Substring(0, POSTION) & REPLACE_STRING & STRING_SET.Substring(POSTION + FIND_STRING.Length)
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -257,7 +257,7 @@ Partial Public Class Toolkit
                 ' matched while ignoring case is still replaced, as with "ABCdef" and "abc".
                 Return REPLACE_STRING & VAR_DLEFT(STRING_SET, Len(FIND_STRING))
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -272,7 +272,7 @@ Partial Public Class Toolkit
                 ' still replaced.
                 Return VAR_DRIGHT(STRING_SET, Len(FIND_STRING)) & REPLACE_STRING
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -291,7 +291,7 @@ Partial Public Class Toolkit
 
                 Return BEGINNING_STRING
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -309,7 +309,7 @@ Partial Public Class Toolkit
 
                 Return MIDDLE_STRING
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -327,7 +327,7 @@ Partial Public Class Toolkit
 
                 Return END_STRING
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -336,7 +336,7 @@ Partial Public Class Toolkit
             Try
                 Return BEGINNING_STRING & MIDDLE_STRING & END_STRING
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -352,7 +352,7 @@ Partial Public Class Toolkit
                 If CASE_SENSITIVE = False AndAlso Replace(UCase(SET_TEXT), UCase(FIND_STRING), "") <> UCase(SET_TEXT) Then Return True
                 Return False
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -375,7 +375,7 @@ Partial Public Class Toolkit
                 If CHECK_FOR_COMPLETE_MATCH = True AndAlso FIND_STRING.Count > 0 Then Return True
                 Return False
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -390,7 +390,7 @@ Partial Public Class Toolkit
                 If Len(SET_TEXT) >= Len(FIND_STRING) AndAlso CASE_SENSITIVE = False AndAlso Left(UCase(SET_TEXT), Len(FIND_STRING)) = UCase(FIND_STRING) Then Return True
                 Return False
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -401,7 +401,7 @@ Partial Public Class Toolkit
                 If Len(SET_TEXT) >= Len(FIND_STRING) AndAlso CASE_SENSITIVE = False AndAlso Right(UCase(SET_TEXT), Len(FIND_STRING)) = UCase(FIND_STRING) Then Return True
                 Return False
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -431,7 +431,7 @@ Partial Public Class Toolkit
                 If VAR_IS_BLANK(STRING_SET, False) = True Then Return False
                 Return True
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -451,7 +451,7 @@ Partial Public Class Toolkit
 
                 Return SET_TEXT
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -463,7 +463,7 @@ Partial Public Class Toolkit
 
                 Return STRING_VAR
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -488,7 +488,7 @@ Partial Public Class Toolkit
 
                 Return STRING_VAR
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -512,7 +512,7 @@ Partial Public Class Toolkit
 
                 Return STRING_VAR
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function

@@ -48,7 +48,7 @@ Partial Public Class Toolkit
             Catch ex As Exception
                 ' Errors are reported to the logger and then thrown again, so callers still
                 ' see the failure.
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -100,7 +100,7 @@ Partial Public Class Toolkit
 
                 Return OUTPUT_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -128,7 +128,7 @@ Partial Public Class Toolkit
 
                 Return VAR_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -185,7 +185,7 @@ Partial Public Class Toolkit
                 If X >= ADD_LINE_BREAKS_IF_GREATER_THAN Then Logger.VAR_BR()
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
 
@@ -213,7 +213,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -235,7 +235,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -256,7 +256,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -277,7 +277,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -299,7 +299,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -320,7 +320,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -351,7 +351,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -381,7 +381,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -404,7 +404,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -424,7 +424,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -444,7 +444,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -464,7 +464,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -490,7 +490,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -510,7 +510,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -530,7 +530,7 @@ Partial Public Class Toolkit
 
                 Return O_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -568,7 +568,7 @@ Partial Public Class Toolkit
                 Return BIND_ARRAY
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -611,7 +611,7 @@ Partial Public Class Toolkit
                     BINDED_MAPPED_ARRAY(0, 1) = MAPPED_ARRAY_NAME
 
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -622,7 +622,7 @@ Partial Public Class Toolkit
                 Try
                     Return BINDED_MAPPED_ARRAY(0, 1).ToString
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function

@@ -55,7 +55,7 @@ Partial Public Class Toolkit
 					' 2, a one-entry map gets no break.
 					If COUNTER >= ADD_LINE_BREAKS_IF_GREATER_THAN Then Toolkit.Logger.VAR_BR()
 				Catch ex As Exception
-					Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+					Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 					Throw ex
 				End Try
 			End Sub
@@ -72,7 +72,7 @@ Partial Public Class Toolkit
 						Return LOG_TITLE
 					End If
 				Catch ex As Exception
-					Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+					Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 					Throw ex
 				End Try
 			End Function
@@ -89,7 +89,7 @@ Partial Public Class Toolkit
 						Return LOG_MESSAGE
 					End If
 				Catch ex As Exception
-					Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+					Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 					Throw ex
 				End Try
 			End Function
@@ -127,7 +127,7 @@ Partial Public Class Toolkit
 					End While
 					Return DATA_SET_HOLDER
 				Catch ex As Exception
-					Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+					Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 					Throw ex
 				End Try
 			End Function
@@ -168,7 +168,7 @@ Partial Public Class Toolkit
 						COUNTER += 1
 					End While
 				Catch ex As Exception
-					Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+					Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 					Throw ex
 				End Try
 			End Sub
@@ -180,7 +180,7 @@ Partial Public Class Toolkit
 					Dim DATASET As DataSet = NETOC._FORM.CTL_TO_DATASET(FORM_CONTROL, CUSTOM_BOOLEAN_VALUE)
 					VAR_ADD_FROM_QUERY(DATASET, IGNORE_MAPPED_ARRAY_EXTENSION)
 				Catch ex As Exception
-					Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+					Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 					Throw ex
 				End Try
 			End Sub
@@ -193,7 +193,7 @@ Partial Public Class Toolkit
 					Dim DATASET As DataSet = NETOC.DataGridViewHelpers._ROWS.CTL_TO_DATASET(DATAGRIDVIEW_ROW, IGNORE_COLUMN_EXTENSION, CUSTOM_BOOLEAN_VALUE)
 					VAR_ADD_FROM_QUERY(DATASET, IGNORE_MAPPED_ARRAY_EXTENSION)
 				Catch ex As Exception
-					Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+					Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 					Throw ex
 				End Try
 			End Sub
@@ -224,7 +224,7 @@ Partial Public Class Toolkit
 						End While
 						Return OUT_PARAMETER
 					Catch ex As Exception
-						Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+						Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 						Throw ex
 					End Try
 				End Function
@@ -248,7 +248,7 @@ Partial Public Class Toolkit
 						End While
 						Return OUT_PARAMETER
 					Catch ex As Exception
-						Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+						Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 						Throw ex
 					End Try
 				End Function
@@ -269,7 +269,7 @@ Partial Public Class Toolkit
 						End While
 						Return OUT_PARAMETER
 					Catch ex As Exception
-						Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+						Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 						Throw ex
 					End Try
 				End Function
@@ -287,7 +287,7 @@ Partial Public Class Toolkit
 						End While
 						Return OUT_PARAMETER
 					Catch ex As Exception
-						Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+						Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 						Throw ex
 					End Try
 				End Function
@@ -305,7 +305,7 @@ Partial Public Class Toolkit
 						End While
 						Return OUT_PARAMETER
 					Catch ex As Exception
-						Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+						Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 						Throw ex
 					End Try
 				End Function
@@ -322,7 +322,7 @@ Partial Public Class Toolkit
 						End While
 						Return OUT_PARAMETER
 					Catch ex As Exception
-						Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+						Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 						Throw ex
 					End Try
 				End Function
@@ -351,7 +351,7 @@ Partial Public Class Toolkit
 						End While
 						Return OUT_PARAMETER
 					Catch ex As Exception
-						Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+						Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 						Throw ex
 					End Try
 				End Function
@@ -371,7 +371,7 @@ Partial Public Class Toolkit
 						End While
 						Return OUT_PARAMETER
 					Catch ex As Exception
-						Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+						Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 						Throw ex
 					End Try
 				End Function
@@ -409,7 +409,7 @@ Partial Public Class Toolkit
 					End While
 					Return CONTENT_HOLDER
 				Catch ex As Exception
-					Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+					Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 					Throw ex
 				End Try
 			End Function
@@ -445,7 +445,7 @@ Partial Public Class Toolkit
 					End While
 					Return MAP_ARRAY_DATA
 				Catch ex As Exception
-					Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+					Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 					Throw ex
 				End Try
 			End Function
@@ -465,7 +465,7 @@ Partial Public Class Toolkit
 						Return False
 					End If
 				Catch ex As Exception
-					Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+					Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 					Throw ex
 				End Try
 			End Function
@@ -486,7 +486,7 @@ Partial Public Class Toolkit
 					End While
 					Return -1
 				Catch ex As Exception
-					Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+					Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 					Throw ex
 				End Try
 			End Function

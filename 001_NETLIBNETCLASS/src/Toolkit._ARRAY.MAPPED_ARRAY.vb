@@ -66,7 +66,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     ' Throw ex reports the stack trace from this line onward; the error is
                     ' logged before it is rethrown.
                     Throw ex
@@ -111,7 +111,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -148,7 +148,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -173,7 +173,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -206,7 +206,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -231,7 +231,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -260,7 +260,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -332,7 +332,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Sub
@@ -361,7 +361,7 @@ Partial Public Class Toolkit
                     Return BINDED_MAPPED_ARRAY
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -399,7 +399,7 @@ Partial Public Class Toolkit
                     Return -1
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -415,7 +415,7 @@ Partial Public Class Toolkit
                     Return True
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -442,7 +442,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -461,7 +461,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -475,7 +475,7 @@ Partial Public Class Toolkit
                     Return Me.VAR_KEYS().Length
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -504,7 +504,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -525,7 +525,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -581,7 +581,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -673,7 +673,7 @@ NEXT_PARAMETER:
 
                 Catch ex As Exception
                     'EXCEPTION : VALIDATION / FUNCTION EXECUTION
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function

@@ -148,7 +148,7 @@ Partial Public Class Toolkit
 
                 Catch ex As Exception
                     ' The error is logged and then rethrown, so the caller still sees the failure.
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
 
@@ -187,7 +187,7 @@ Partial Public Class Toolkit
 
                     Return ds
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -217,7 +217,7 @@ Partial Public Class Toolkit
                     Loop
                     Return VAR_ARRAY
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -240,7 +240,7 @@ Partial Public Class Toolkit
                     Loop
                     Return VAR_ARRAY
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -263,7 +263,7 @@ Partial Public Class Toolkit
                     Loop
                     Return VAR_ARRAY
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -286,7 +286,7 @@ Partial Public Class Toolkit
                     Loop
                     Return VAR_ARRAY
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -309,7 +309,7 @@ Partial Public Class Toolkit
                     Loop
                     Return VAR_ARRAY
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -332,7 +332,7 @@ Partial Public Class Toolkit
                     Loop
                     Return VAR_ARRAY
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -348,7 +348,7 @@ Partial Public Class Toolkit
             Try
                 Return Toolkit._IMAGE._PXFORMAT.VAR_IS_INDEXED(IMAGE_DATA.PixelFormat)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -381,7 +381,7 @@ Partial Public Class Toolkit
                 'CAST >> COPY OF SOURCE IMAGE AS BITMAP
                 Return TEMP_IMAGE
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Toolkit.Logger.VAR_ERROR("", "IMAGE_PATH : [" & IMAGE_PATH & "]")
                 Throw ex
             End Try
@@ -438,7 +438,7 @@ Partial Public Class Toolkit
                     If ms IsNot Nothing Then DirectCast(ms, IDisposable).Dispose()
                 End Try
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -457,7 +457,7 @@ Partial Public Class Toolkit
                 'COMPUTE DIMENSION
                 Return Toolkit._IMAGE.VAR_COMPUTE_MAX_DIMENSION(CURRENT_WIDTH, CURRENT_HEIGHT, MAX_SIZE)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -497,7 +497,7 @@ Partial Public Class Toolkit
                 End If
                 Return VAR_DIMENSION
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function

@@ -63,7 +63,7 @@ Partial Public Class Toolkit
                     End If
 
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     Throw ex
                 End Try
@@ -76,7 +76,7 @@ Partial Public Class Toolkit
                     Return VAR_TO_STRING(IMAGE_DATA.PixelFormat)
 
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     Throw ex
                 End Try
@@ -133,7 +133,7 @@ Partial Public Class Toolkit
                     End If
 
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     Throw ex
                 End Try
@@ -182,7 +182,7 @@ Partial Public Class Toolkit
                 Return RES_COLOR
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                 Throw ex
             End Try
@@ -202,7 +202,7 @@ Partial Public Class Toolkit
             Try
                 Return Color.FromArgb(CInt(R), CInt(G), CInt(B))
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -213,7 +213,7 @@ Partial Public Class Toolkit
                 ' &HFFFF0000 is opaque red.
                 Return Color.FromArgb(ALPHA_RGB_VALUE)
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -243,7 +243,7 @@ Partial Public Class Toolkit
                 Return ColorTranslator.FromHtml(COLOR_HEX_STRING)
 
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                 Throw ex
             End Try

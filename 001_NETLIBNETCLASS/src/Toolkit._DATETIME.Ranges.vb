@@ -9,7 +9,7 @@ Partial Public Class Toolkit
 				' form.
 				Return String.Format("#{0:X2}{1:X2}{2:X2}", COLOR_VAL.R, COLOR_VAL.G, COLOR_VAL.B)
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 				Throw ex
 			End Try
 
@@ -95,7 +95,7 @@ Partial Public Class Toolkit
 					Throw New Exception(_ERROR.VAR_ARGUMENT_EXCEPTION_UNSUPPORTED_TYPE("DATE_INTERVAL : " & DATE_INTERVAL, False))
 				End If
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 				Throw ex
 			End Try
 		End Function
@@ -108,7 +108,7 @@ Partial Public Class Toolkit
 				' the result becomes the start of today.
 				Return VAR_BEGIN_OF_DAY(VAR_DATE_VAL(DATE_VAL))
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 				Throw ex
 			End Try
 		End Function
@@ -121,7 +121,7 @@ Partial Public Class Toolkit
 				' reset to midnight.
 				VAR_BEGIN_OF_DAY = CDate(Format(DATE_VAL, "yyyy-MM-dd") & " 00:00:00.000000")
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 				Throw ex
 			End Try
 		End Function
@@ -133,7 +133,7 @@ Partial Public Class Toolkit
 				' Unparseable text falls back to now, so the result becomes the end of today.
 				Return VAR_END_OF_DAY(VAR_DATE_VAL(DATE_VAL))
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 				Throw ex
 			End Try
 		End Function
@@ -144,7 +144,7 @@ Partial Public Class Toolkit
 			Try
 				VAR_END_OF_DAY = CDate(Format(DATE_VAL, "yyyy-MM-dd") & " 23:59:59.999999")
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 				Throw ex
 			End Try
 		End Function
@@ -155,7 +155,7 @@ Partial Public Class Toolkit
 			Try
 				Return New DateTime(DATE_VAL.Year, DATE_VAL.Month, 1, 0, 0, 0, 0)
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 				Throw ex
 			End Try
 		End Function
@@ -170,7 +170,7 @@ Partial Public Class Toolkit
 				Dim MID_DATE As New DateTime(DATE_VAL.Year, DATE_VAL.Month, 1, 23, 59, 59, 999)
 				Return MID_DATE.AddMonths(1).AddDays(-1)
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 				Throw ex
 			End Try
 		End Function
@@ -186,7 +186,7 @@ Partial Public Class Toolkit
 				' time text, and then parsed with the current culture.
 				Return CDate(DATE_VAL.Year & "-" & DATE_VAL.Month & "-" & DATE_VAL.Day & " " & TIME_VAL)
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 				Throw ex
 			End Try
 		End Function
@@ -208,7 +208,7 @@ Partial Public Class Toolkit
 
 				Return {DATETIME_BEGIN, DATETIME_END}
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 				Throw ex
 			End Try
 		End Function
@@ -229,7 +229,7 @@ Partial Public Class Toolkit
 				Dim DATETIME_END As DateTime = CDate(DATETIME_TEMP.Date & " 23:59:59.9999999")
 				Return {DATETIME_BEGIN, DATETIME_END}
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 				Throw ex
 			End Try
 		End Function
@@ -254,7 +254,7 @@ Partial Public Class Toolkit
 				Dim DATETIME_END As DateTime = CDate(MID_TEMP.Date & " 23:59:59.9999999")
 				Return {DATETIME_BEGIN, DATETIME_END}
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 0, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 				Throw ex
 			End Try
 		End Function
@@ -299,7 +299,7 @@ Partial Public Class Toolkit
 			Catch ex As InvalidCastException
 				VAR_DATE_VAL = SET_DATE_IF_FAILED
 			Catch ex As Exception
-				Call Logger.VAR_REPORT_ERROR(ex, 10, False)
+				Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
 				VAR_DATE_VAL = SET_DATE_IF_FAILED
 			End Try
 		End Function

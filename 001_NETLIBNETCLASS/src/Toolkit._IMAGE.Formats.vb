@@ -33,7 +33,7 @@ Partial Public Class Toolkit
                     IMAGE_TO_SAVE.Save(FILE_PATH & FILE_NAME, IMAGE_FORMAT)
                 End If
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 ' The path and dimensions are logged before rethrowing, to help diagnose failed
                 ' saves.
                 Logger.VAR_INFO("", "Save Path [" & FILE_PATH & FILE_NAME & "]")
@@ -62,7 +62,7 @@ Partial Public Class Toolkit
                 End Using
                 Return B64
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -79,7 +79,7 @@ Partial Public Class Toolkit
                     Return Convert.ToBase64String(SOURCE_BYTE_ARRAY)
                 End If
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -106,7 +106,7 @@ Partial Public Class Toolkit
                 NETRC.FileStorage._FILE.REF_DELETE(RETURN_STRING, FILE_NAME)
                 Return IMG_NAME
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Try
                     ' Cleanup runs only once both parts of the path have been set and the file
                     ' exists. This way a failure before the save never tries to delete anything.
@@ -116,7 +116,7 @@ Partial Public Class Toolkit
                         NETRC.FileStorage._FILE.REF_DELETE(RETURN_STRING & FILE_NAME)
                     End If
                 Catch ex1 As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 End Try
                 Throw ex
             End Try
@@ -141,7 +141,7 @@ Partial Public Class Toolkit
                     OrElse FILE_EXTENSION = ".TIFF" OrElse FILE_EXTENSION = ".TIF" Then Return True
                     Return False
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -180,7 +180,7 @@ Partial Public Class Toolkit
                     g.DrawImage(IMAGE_DATA, New Rectangle(0, 0, TBITMAP.Width, TBITMAP.Height), 0, 0, IMAGE_DATA.Width, IMAGE_DATA.Height, GraphicsUnit.Pixel, TATTRIBUTES)
                     Return TBITMAP
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -214,7 +214,7 @@ Partial Public Class Toolkit
                     End If
                     Return RET_ICON
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -226,7 +226,7 @@ Partial Public Class Toolkit
                     End Using
                     Return ICON_BMP
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -252,7 +252,7 @@ Partial Public Class Toolkit
                     If IMAGE_FORMAT = UCase("ImageFormat.Wmf") OrElse IMAGE_FORMAT = "WMF" OrElse IMAGE_FORMAT = ".WMF" Then Return ImageFormat.Wmf
                     Throw New Exception(Toolkit._ERROR.VAR_ARGUMENT_EXCEPTION_UNSUPPORTED_TYPE("IMAGE_FORMAT : [" & IMAGE_FORMAT & "]", False))
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -279,7 +279,7 @@ Partial Public Class Toolkit
                     If IMAGE_FORMAT.Equals(ImageFormat.Wmf) Then Return "WMF"
                     Throw New Exception(Toolkit._ERROR.VAR_ARGUMENT_EXCEPTION_UNSUPPORTED_TYPE("IMAGE_FORMAT : [" & IMAGE_FORMAT.ToString & "]", False))
                 Catch ex As Exception
-                    Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -299,7 +299,7 @@ Partial Public Class Toolkit
                      OrElse PIXEL_FORMAT = System.Drawing.Imaging.PixelFormat.Format8bppIndexed Then Return True
                     Return False
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function
@@ -317,7 +317,7 @@ Partial Public Class Toolkit
                     End Using
                     Return IMGBMP
                 Catch ex As Exception
-                    Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                    Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
                 End Try
             End Function

@@ -57,7 +57,7 @@ Partial Public Class Toolkit
             Catch e As Exception
                 ' THE BASE64 OVERLOAD ALSO LOGS AND RETHROWS, SO ONE FAILURE REACHED THROUGH IT IS
                 ' REPORTED TWICE.
-                VAR_REPORT_ERROR(e, 0, False)
+                VAR_REPORT_ERROR(e, eLOG_LEVEL.LOW, False)
                 Throw e
             End Try
         End Function
@@ -106,7 +106,7 @@ Partial Public Class Toolkit
                 VAR_TO_BITMAP = VAR_TO_BITMAP(bByte, PixelFormat.Undefined)
             Catch e As Exception
                 ' LOG ERROR.
-                VAR_REPORT_ERROR(e, 0, False)
+                VAR_REPORT_ERROR(e, eLOG_LEVEL.LOW, False)
 
                 ' DELETE FILE IF THERE ARE ANY.
                 Try
@@ -119,7 +119,7 @@ Partial Public Class Toolkit
                         NETRC.FileStorage._FILE.REF_DELETE(sPath & sName)
                     End If
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(e, 0, False)
+                    VAR_REPORT_ERROR(e, eLOG_LEVEL.LOW, False)
                 End Try
 
                 ' RE-THROW ERROR.
@@ -230,7 +230,7 @@ Partial Public Class Toolkit
                 ' RETURN BITMAP.
                 Return oReturnBitmap
             Catch e As Exception
-                VAR_REPORT_ERROR(e, 0, False)
+                VAR_REPORT_ERROR(e, eLOG_LEVEL.LOW, False)
                 Throw e
             End Try
         End Function
@@ -312,7 +312,7 @@ Partial Public Class Toolkit
                 ' DOES THE DRAWING, SO THIS METHOD IS NOT ENTERED AGAIN.
                 Return VAR_RESIZE(SOURCE_BITMAP, IMAGE_WIDTH, IMAGE_HEIGHT)
             Catch e As Exception
-                VAR_REPORT_ERROR(e, 0, False)
+                VAR_REPORT_ERROR(e, eLOG_LEVEL.LOW, False)
                 Throw e
             End Try
         End Function
@@ -352,7 +352,7 @@ Partial Public Class Toolkit
                 ' RETURN BITMAP.
                 Return oReturnBitmap
             Catch e As Exception
-                VAR_REPORT_ERROR(e, 0, False)
+                VAR_REPORT_ERROR(e, eLOG_LEVEL.LOW, False)
                 Throw e
             End Try
         End Function
@@ -370,7 +370,7 @@ Partial Public Class Toolkit
                 ' OVERLOAD.
                 VAR_SAVE(IMAGE_TO_SAVE, NETRC.FileStorage._FILE.REF_FILENAME(FILE_PATH, False), NETRC.FileStorage._DIRECTORY.REF_PATH(FILE_PATH), IMAGE_FORMAT, IMAGE_QUALITY)
             Catch e As Exception
-                VAR_REPORT_ERROR(e, 0, False)
+                VAR_REPORT_ERROR(e, eLOG_LEVEL.LOW, False)
                 Throw e
             End Try
         End Sub
@@ -388,7 +388,7 @@ Partial Public Class Toolkit
                     VAR_SAVE(oBitmap, NETRC.FileStorage._FILE.REF_FILENAME(FILE_PATH, False), NETRC.FileStorage._DIRECTORY.REF_PATH(FILE_PATH), IMAGE_FORMAT, IMAGE_QUALITY)
                 End Using
             Catch e As Exception
-                VAR_REPORT_ERROR(e, 0, False)
+                VAR_REPORT_ERROR(e, eLOG_LEVEL.LOW, False)
                 Throw e
             End Try
         End Sub
@@ -405,7 +405,7 @@ Partial Public Class Toolkit
                     VAR_SAVE(oBitmap, FILE_NAME, FILE_PATH, IMAGE_FORMAT, IMAGE_QUALITY)
                 End Using
             Catch e As Exception
-                VAR_REPORT_ERROR(e, 0, False)
+                VAR_REPORT_ERROR(e, eLOG_LEVEL.LOW, False)
                 Throw e
             End Try
         End Sub

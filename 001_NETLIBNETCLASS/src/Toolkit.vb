@@ -32,7 +32,7 @@ Partial Public Class Toolkit
 
                 Return VAR_ARRAY                                                                                'Return Extended Array
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Return VAR_ARRAY
             End Try
         End Function
@@ -67,7 +67,7 @@ Partial Public Class Toolkit
 
                 Return VAR_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Throw ex
             End Try
 
@@ -103,7 +103,7 @@ Partial Public Class Toolkit
 
                 Return VAR_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Return VAR_ARRAY
             End Try
         End Function
@@ -125,7 +125,7 @@ Partial Public Class Toolkit
 
                 Return VAR_POP(VAR_ARRAY, ITEMS_TO_SHIFT)
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Throw ex
             End Try
         End Function
@@ -137,7 +137,7 @@ Partial Public Class Toolkit
                 ' which is logged and rethrown.
                 Return VAR_ARRAY.Distinct.ToArray
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -164,7 +164,7 @@ Partial Public Class Toolkit
 
                 Return VAR_NEW_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Return VAR_ARRAY
             End Try
         End Function
@@ -207,7 +207,7 @@ Partial Public Class Toolkit
 
                 Return VAR_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Return VAR_ARRAY
             End Try
         End Function
@@ -236,7 +236,7 @@ Partial Public Class Toolkit
 
                 Return True
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Return False
             End Try
         End Function
@@ -262,7 +262,7 @@ Partial Public Class Toolkit
 
                 Return VAR_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Return VAR_ARRAY
             End Try
         End Function
@@ -284,7 +284,7 @@ Partial Public Class Toolkit
 
                 Return STRING_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Return STRING_ARRAY
             End Try
         End Function
@@ -314,7 +314,7 @@ Partial Public Class Toolkit
 
                 Return VAR_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 100, True)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.HIGH, True)
                 If VAR_ARRAY Is Nothing Then
                     Logger.VAR_COMMENTS("BASE_ARRAY SIZE:", "Nothing")
                 Else
@@ -363,7 +363,7 @@ Partial Public Class Toolkit
                     Return False
                 End If
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, True)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, True)
                 Throw ex
             End Try
         End Function
@@ -393,7 +393,7 @@ Partial Public Class Toolkit
 
                 Return False
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -413,7 +413,7 @@ Partial Public Class Toolkit
                     Return False
                 End If
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -439,7 +439,7 @@ Partial Public Class Toolkit
 
                 Return VAR_FINAL_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -464,7 +464,7 @@ Partial Public Class Toolkit
 
                 Return VAR_1D_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -480,7 +480,7 @@ Partial Public Class Toolkit
 
                 Return VAR_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -503,7 +503,7 @@ Partial Public Class Toolkit
 
                 Return RETURN_ARRAY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -535,7 +535,7 @@ Partial Public Class Toolkit
 
                 Return -1
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 ' -1 means not found, and is also returned after a logged error, so callers
                 ' cannot tell the two apart.
                 Return -1
@@ -559,7 +559,7 @@ Partial Public Class Toolkit
 
                 Return True
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -585,7 +585,7 @@ Partial Public Class Toolkit
 
                 Return True
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function

@@ -170,7 +170,7 @@ Partial Public Class Toolkit
                 End If
             Catch ex As System.Exception
                 ' Errors are logged and then rethrown to the caller.
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -226,7 +226,7 @@ Partial Public Class Toolkit
                 End While
                 Return VAR_DATE_HOLD
             Catch ex As System.Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -250,7 +250,7 @@ Partial Public Class Toolkit
                 End While
                 Return VAR_DATE_HOLD
             Catch ex As System.Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -291,7 +291,7 @@ Partial Public Class Toolkit
                 ' depends on each converted part.
                 Return VAR_DATE_TRIM + VAR_TIME_TRIM
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function

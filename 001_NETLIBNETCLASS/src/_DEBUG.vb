@@ -20,7 +20,7 @@ Partial Public Class Toolkit
                 NETSET.DEBUG_MODE = DEBUG_MODE_ENABLED
                 Return True
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Throw ex
             End Try
         End Function

@@ -25,7 +25,7 @@ Partial Public Class Toolkit
                 ITEM_DICTIONARY.Add(ITEM_KEY, ITEM_VALUE)
                 Return ITEM_DICTIONARY
             Catch ex As System.Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -53,7 +53,7 @@ Partial Public Class Toolkit
                 End While
                 Return VAR_DICTIONARY
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -71,7 +71,7 @@ Partial Public Class Toolkit
                 Dim VAR_KEY_PAIR As KeyValuePair(Of String, String) = LIST_ITEM
                 Return VAR_KEY_PAIR.Key
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -104,7 +104,7 @@ Partial Public Class Toolkit
                 End While
                 Return VAR_KEY_PAIR_ITEM
             Catch ex As Exception
-                Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function

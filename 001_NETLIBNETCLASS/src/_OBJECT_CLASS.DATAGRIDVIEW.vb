@@ -66,7 +66,7 @@ Partial Public Class DataGridViewHelpers
                 Return True
             Catch ex As Exception
                 ' Exceptions are logged and reported as False, not rethrown.
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
                 Return False
             End Try
         End Function
@@ -134,7 +134,7 @@ Partial Public Class DataGridViewHelpers
                 Next
                 Return A_Return
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -166,7 +166,7 @@ Partial Public Class DataGridViewHelpers
                 End If
                 Return True
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function
@@ -195,7 +195,7 @@ Partial Public Class DataGridViewHelpers
                 DGV_CMB_COLUMN.DataSource = Nothing
                 DGV_CMB_COLUMN.Items.Clear()
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
             End Try
 
         End Sub
@@ -330,7 +330,7 @@ Partial Public Class DataGridViewHelpers
                 DGV_CMB_COLUMN.DataGridView.Enabled = IS_ENABLED
                 Return A_CMB_ITEMS
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 DGV_CMB_COLUMN.DataGridView.Enabled = IS_ENABLED
                 Throw ex
             End Try
@@ -461,7 +461,7 @@ Partial Public Class DataGridViewHelpers
                     DGV.CommitEdit(DataGridViewDataErrorContexts.Commit)
                 End If
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -511,7 +511,7 @@ Partial Public Class DataGridViewHelpers
                                    "UNRECOGNIZED VALUE TYPE, MUST SET `DG_GRID.columns('column').valueType = GetType(DATA_TYPE)` FOR THE TARGET COLUMN")
                 End If
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 10, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
             End Try
         End Sub
 #End Region
@@ -618,7 +618,7 @@ Partial Public Class DataGridViewHelpers
                     End If
                 End If
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -664,7 +664,7 @@ Partial Public Class DataGridViewHelpers
                     Then DirectCast(DGV_CONTROL.EditingControl, DateTimePicker).Show()
                 End If
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -689,7 +689,7 @@ Partial Public Class DataGridViewHelpers
                 DGV_CONTROL.BeginEdit(False)
                 DGV_CONTROL.EndEdit()
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -711,7 +711,7 @@ Partial Public Class DataGridViewHelpers
                                      DGV_CONTROL.Columns(COLUMN_NAME).Index,
                                      ROW_INDEX)
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Sub
@@ -739,7 +739,7 @@ Partial Public Class DataGridViewHelpers
                 End While
                 Return False
             Catch ex As Exception
-                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
             End Try
         End Function

@@ -123,7 +123,7 @@ Partial Public Class NETCUS
                                                         ' the next-page signal.
                                                         MODULE_TRANSACTION.Rollback()
                                                         '
-                                                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                                                        Toolkit.Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                                                         PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                                                         ACTION_STATE = False
                                                     End Try
@@ -135,7 +135,7 @@ Partial Public Class NETCUS
                             Catch ex As Exception
                                 ' Catches transport errors and any failure outside the transaction
                                 ' block. Logs it, shows it, then retries through FAILED_ACTION.
-                                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                                Toolkit.Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                                 PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                                 FAILED_ACTION.Invoke()
                             End Try
@@ -148,7 +148,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' Reached only if something fails before or while handing off the request.
                         ' It retries the same page.
-                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        Toolkit.Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                         PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                         FAILED_ACTION.Invoke()
                     End Try
@@ -234,7 +234,7 @@ Partial Public Class NETCUS
                                                         ' retry and no next-page signal.
                                                         MODULE_TRANSACTION.Rollback()
                                                         '
-                                                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                                                        Toolkit.Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                                                         PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                                                         ACTION_STATE = False
                                                     End Try
@@ -244,7 +244,7 @@ Partial Public Class NETCUS
                                     End If
                                 End If
                             Catch ex As Exception
-                                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                                Toolkit.Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                                 PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                                 ' Transport or other failures outside the transaction retry the
                                 ' same page.
@@ -256,7 +256,7 @@ Partial Public Class NETCUS
                             End If
                         End Sub, PARENT_FORM, 20000)
                     Catch ex As Exception
-                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        Toolkit.Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                         PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                         FAILED_ACTION.Invoke()
                     End Try
@@ -337,7 +337,7 @@ Partial Public Class NETCUS
                                                         ' retry and no next-page signal.
                                                         MODULE_TRANSACTION.Rollback()
                                                         '
-                                                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                                                        Toolkit.Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                                                         PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                                                         ACTION_STATE = False
                                                     End Try
@@ -347,7 +347,7 @@ Partial Public Class NETCUS
                                     End If
                                 End If
                             Catch ex As Exception
-                                Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                                Toolkit.Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                                 PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                                 ' Failures outside the transaction retry the same page.
                                 FAILED_ACTION.Invoke()
@@ -358,7 +358,7 @@ Partial Public Class NETCUS
                             End If
                         End Sub, PARENT_FORM, 20000)
                     Catch ex As Exception
-                        Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        Toolkit.Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                         PROGRESS_HANDLER.Invoke(PROCESS_NAME, ex.Message, Now)
                         FAILED_ACTION.Invoke()
                     End Try

@@ -150,7 +150,7 @@ Partial Public Class NETCUS
                         '---
                     Catch ex As Exception
                         '
-                        VAR_REPORT_ERROR(ex, 0, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                         ' The exception text is shown to the calling screen as the progress
                         ' message before the retry starts.
                         PROGRESS_HANDLER(EntityName, ex.Message, Now)
@@ -232,7 +232,7 @@ Partial Public Class NETCUS
                         '---
                     Catch ex As Exception
                         '
-                        VAR_REPORT_ERROR(ex, 0, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                         PROGRESS_HANDLER(EntityName, ex.Message, Now)
                         '
                         RetryAction()

@@ -141,7 +141,7 @@ Partial Public Class NETCUS
                         ' This Catch only covers failures while building or sending the
                         ' request. Errors during the database save are handled by the
                         ' callback's own Catch.
-                        VAR_REPORT_ERROR(EX, 0, False)
+                        VAR_REPORT_ERROR(EX, Toolkit.eLOG_LEVEL.LOW, False)
                         '--------------------------------------------------------
                         PROGRESS_HANDLER(RC_TITLE, EX.Message, Now)
                         ' Reporting and progress run before the retry, so the user sees the
@@ -233,7 +233,7 @@ Partial Public Class NETCUS
                     Catch EX As Exception
                         ' Only errors raised before or while sending the request lead to the
                         ' retry below.
-                        VAR_REPORT_ERROR(EX, 0, False)
+                        VAR_REPORT_ERROR(EX, Toolkit.eLOG_LEVEL.LOW, False)
                         '--------------------------------------------------------
                         PROGRESS_HANDLER(RC_TITLE, EX.Message, Now)
                         CUS_RETRY_PROCEDURE()
@@ -326,7 +326,7 @@ Partial Public Class NETCUS
                     Catch EX As Exception
                         ' This Catch and the retry cover only request building and sending,
                         ' not the database save.
-                        VAR_REPORT_ERROR(EX, 0, False)
+                        VAR_REPORT_ERROR(EX, Toolkit.eLOG_LEVEL.LOW, False)
                         '--------------------------------------------------------
                         PROGRESS_HANDLER(RC_TITLE, EX.Message, Now)
                         CUS_RETRY_PROCEDURE()

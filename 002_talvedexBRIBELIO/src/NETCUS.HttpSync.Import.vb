@@ -39,7 +39,7 @@ Partial Public Class NETCUS
                 Try
                     Return NETRC.AppConfig._SQL_CONNECTION_STRING
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, False)
+                    VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                     If Not ERROR_HANDLER Is Nothing Then ERROR_HANDLER(ex)
                     Return ""
                 End Try
@@ -92,14 +92,14 @@ Partial Public Class NETCUS
                                     PROGRESS_HANDLER(PROGRESS_LABEL, "Record saved.", Now())
                                 Catch ex As Exception
                                     MODULE_TRANSACTION.Rollback()
-                                    VAR_REPORT_ERROR(ex, 0, False)
+                                    VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                                     PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now())
                                 End Try
                             End Using
                         End Using
                     End If
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, False)
+                    VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                     PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now())
                     RETRY_HANDLER()
                 End Try
@@ -115,7 +115,7 @@ Partial Public Class NETCUS
                                                      ByVal CALLBACK_HANDLER As Action(Of Exception), ByVal PROGRESS_HANDLER As Action(Of String, String, Date),
                                                      ByVal PROGRESS_LABEL As String, ByVal RETRY_HANDLER As Action) As String()
                 If HTTP_ERR IsNot Nothing Then
-                    VAR_REPORT_ERROR(HTTP_ERR, 0, False)
+                    VAR_REPORT_ERROR(HTTP_ERR, Toolkit.eLOG_LEVEL.LOW, False)
                     PROGRESS_HANDLER(PROGRESS_LABEL, HTTP_ERR.Message, Now)
                     RETRY_HANDLER()
                     Return Nothing

@@ -206,7 +206,7 @@ Partial Public Class NETCUS
                         STATE.BuildReturnParams()
                         NETCC._HTTP_BRIDGE.CUS_SEND_REQUEST(NETSET.SERVER_URL & "/Category/return/sync", "", STATE.ParamString, AddressOf STATE.HandleResponse, PARENT_FORM, 20000)
                     Catch ex As Exception
-                        Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                         PROGRESS_HANDLER(STATE.Endpoint, ex.Message, Now)
                         STATE.RetryOnFailure()
                     End Try

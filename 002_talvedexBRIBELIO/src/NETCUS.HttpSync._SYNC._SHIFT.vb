@@ -22,7 +22,7 @@ Partial Public Class NETCUS
                                 CUS_SYNC_RESULT(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf STATE.NotifyShiftSynchronized, CALLBACK_HANDLER, PROGRESS_HANDLER, STATE.Endpoint2, AddressOf STATE.RetryFailedSync)
                             End Sub, PARENT_FORM, 20000)
                     Catch ex As Exception
-                        NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                         PROGRESS_HANDLER(STATE.Endpoint2, ex.Message, Now)
                         STATE.RetryFailedSync()
                     End Try

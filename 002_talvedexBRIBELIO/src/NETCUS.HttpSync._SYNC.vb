@@ -96,7 +96,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' The error is reported and shown in the progress display before the
                         ' delayed retry is scheduled.
-                        VAR_REPORT_ERROR(ex, 0, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                         PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
                         FAILURE_RETRY_HANDLER()
                     End Try
@@ -146,7 +146,7 @@ Partial Public Class NETCUS
                     PROGRESS_HANDLER(PROGRESS_LABEL, "Records synchronized.", Now)
                     CALLBACK_HANDLER(Nothing)
                 Catch ex As Exception
-                    VAR_REPORT_ERROR(ex, 0, False)
+                    VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                     PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
                     RETRY_ACTION()
                 End Try
@@ -245,7 +245,7 @@ Partial Public Class NETCUS
                                    PARENT_FORM, 20000)
 
                     Catch ex As Exception
-                        VAR_REPORT_ERROR(ex, 0, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                         PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
                         FAILURE_RETRY_HANDLER()
                     End Try
@@ -295,7 +295,7 @@ Partial Public Class NETCUS
                         STATE.BuildProductParams()
                         CUS_SEND_REQUEST(HTTP_URL, "", STATE.ParamString, AddressOf STATE.HandleResponse, PARENT_FORM, 20000)
                     Catch ex As Exception
-                        VAR_REPORT_ERROR(ex, 0, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                         PROGRESS_HANDLER(PROGRESS_LABEL, ex.Message, Now)
                         FAILURE_RETRY_HANDLER()
                     End Try

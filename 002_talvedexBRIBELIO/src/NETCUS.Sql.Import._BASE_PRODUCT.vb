@@ -200,7 +200,7 @@ Partial Public Class NETCUS
                         ' Extraction errors and procedure errors both land here. They are reported
                         ' and then thrown on, so the caller still sees the failure and can decide
                         ' what happens to its transaction.
-                        VAR_REPORT_ERROR(EX, 10, False)
+                        VAR_REPORT_ERROR(EX, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw EX
                     End Try
 
@@ -267,7 +267,7 @@ Partial Public Class NETCUS
 
                     Catch ex As Exception
                         ' Reported and thrown on, so the caller can roll back.
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Sub
@@ -351,7 +351,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' Reported and thrown on, so the caller's transaction handling sees the
                         ' failure.
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Sub

@@ -57,7 +57,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' The error is logged and then rethrown so the caller can roll back the
                         ' transaction it passed in.
-                        Logger.VAR_REPORT_ERROR(ex, 10, False)
+                        Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Sub
@@ -101,7 +101,7 @@ Partial Public Class NETCUS
                             End Using
                         Next
                     Catch ex As Exception
-                        Logger.VAR_REPORT_ERROR(ex, 10, False)
+                        Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Sub
@@ -161,7 +161,7 @@ Partial Public Class NETCUS
                             End Using
                         Next
                     Catch ex As Exception
-                        Logger.VAR_REPORT_ERROR(ex, 10, False)
+                        Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Sub
@@ -207,7 +207,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' This outer handler receives failures from opening the connection or
                         ' beginning the transaction.
-                        Logger.VAR_REPORT_ERROR(ex, 10, False)
+                        Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Sub
@@ -247,7 +247,7 @@ Partial Public Class NETCUS
                             End Using
                         End Using
                     Catch ex As Exception
-                        Logger.VAR_REPORT_ERROR(ex, 10, False)
+                        Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Sub
@@ -304,7 +304,7 @@ Partial Public Class NETCUS
                             End Using
                         Next
                     Catch ex As Exception
-                        Logger.VAR_REPORT_ERROR(ex, 10, False)
+                        Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Sub

@@ -33,7 +33,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' The error is reported here and then rethrown, so callers still receive
                         ' the exception.
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Function
@@ -56,7 +56,7 @@ Partial Public Class NETCUS
                             REF_EXECUTE_NON_QUERY(SQL_COMMAND, Nothing, 0, True, False, True)
                         End Using
                     Catch ex As Exception
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Sub
@@ -77,7 +77,7 @@ Partial Public Class NETCUS
                             Return REF_EXECUTE_DATA_SET(SQL_COMMAND, Nothing, 0, True, False, False)
                         End Using
                     Catch ex As Exception
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Function
@@ -93,7 +93,7 @@ Partial Public Class NETCUS
                             REF_EXECUTE_NON_QUERY(SQL_COMMAND, Nothing, 0, True, False, True)
                         End Using
                     Catch ex As Exception
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Sub
@@ -113,7 +113,7 @@ Partial Public Class NETCUS
                             Return REF_EXECUTE_DATA_SET(SQL_COMMAND, Nothing, 0, True, False, False)
                         End Using
                     Catch ex As Exception
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Function
@@ -132,7 +132,7 @@ Partial Public Class NETCUS
                             REF_EXECUTE_NON_QUERY(SQL_COMMAND, Nothing, 0, True, False, True)
                         End Using
                     Catch ex As Exception
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Sub

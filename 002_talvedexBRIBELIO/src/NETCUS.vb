@@ -103,7 +103,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' The error is logged and shown in the progress output before the retry is
                         ' scheduled, so each failed attempt leaves its own entries.
-                        NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                         PROGRESS_HANDLER(PROGRESS_FUNCTION, ex.Message, Now())
                         RETRY_OP_HANDLER()
                     End Try
@@ -171,7 +171,7 @@ Partial Public Class NETCUS
         Await CUS_SAVE_PAGE(HTTP_RESPONSE, HTTP_ERR, HTTP_MAP_ARRAY, AddressOf NETCUS.Sql.Import._BASE_PRICING_SCHEME.CUS_SAVE, CALLBACK_HANDLER, PROGRESS_HANDLER, PROGRESS_FUNCTION, RETRY_OP_HANDLER)
                                                                             End Sub, PARENT_FORM, 20000L)
                     Catch ex As Exception
-                        NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, 0, False)
+                        NETLIB.NETCLASS.Toolkit.Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.LOW, False)
                         PROGRESS_HANDLER(PROGRESS_FUNCTION, ex.Message, Now())
                         RETRY_OP_HANDLER()
                     End Try

@@ -255,7 +255,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' The error is reported and then rethrown. Rows saved before the failure
                         ' stay saved unless the caller rolls back its transaction.
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
 
@@ -299,7 +299,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' The error is reported and then rethrown. Rows saved earlier are only
                         ' undone if the caller rolls back its transaction.
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
                 End Sub

@@ -50,7 +50,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' Rows sent before a failure are not undone here. Only a caller-supplied
                         ' transaction can roll them back.
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
 

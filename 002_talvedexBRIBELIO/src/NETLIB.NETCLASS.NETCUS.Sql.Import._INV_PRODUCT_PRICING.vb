@@ -48,7 +48,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' This method does no rollback. Rows already saved stay unless the
                         ' caller's transaction is rolled back.
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
 

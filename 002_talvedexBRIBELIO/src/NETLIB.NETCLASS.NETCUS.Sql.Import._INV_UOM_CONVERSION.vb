@@ -53,7 +53,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' Rows already sent are not undone here. Only a caller-supplied
                         ' transaction can roll them back.
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
 

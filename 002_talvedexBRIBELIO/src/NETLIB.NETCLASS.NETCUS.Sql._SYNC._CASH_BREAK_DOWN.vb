@@ -35,7 +35,7 @@ Partial Public Class NETCUS
                     Catch ex As Exception
                         ' The error is reported and then rethrown, so callers still see the
                         ' failure.
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
 
@@ -68,7 +68,7 @@ Partial Public Class NETCUS
                             End With
                         End Using
                     Catch ex As Exception
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
 

@@ -33,7 +33,7 @@ Partial Public Class NETCUS
                             End With
                         End Using
                     Catch ex As Exception
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
 
@@ -75,7 +75,7 @@ Partial Public Class NETCUS
                         End Using
                     Catch ex As Exception
                         ' The error is reported and then rethrown.
-                        VAR_REPORT_ERROR(ex, 10, False)
+                        VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
 
