@@ -721,7 +721,7 @@ CTL_SET_FOCUS_END:
 
                         Else
 
-                            NEW_TABLE.Tables(0).Rows(SET_DATA_TABLE_ROW).Item(CELL_COL_INDEX) = DATA_GRID_VIEW.Item(CELL_COL_INDEX, CELL_ROW_INDEX).Value
+                            NEW_TABLE.Tables(0).Rows(SET_DATA_TABLE_ROW).Item(CELL_COL_INDEX) = If(DATA_GRID_VIEW.Item(CELL_COL_INDEX, CELL_ROW_INDEX).Value, DBNull.Value)
 
                         End If
 
@@ -785,6 +785,7 @@ CTL_SET_FOCUS_END:
 
                 '-- code commits only if there a column ended with TRANSACTION_COLUMN_EXTENSION
                 Dim COL_INDEX As Integer = 0
+                Dim EDITED_ROWS As New HashSet(Of Integer)
                 Dim COL_NAME As String = ""
                 Dim TARGET_COLUMN_NAME As String = ""
                 Dim ROW_INDEX As Integer = 0
@@ -841,6 +842,7 @@ CTL_SET_FOCUS_END:
 
                             '-- empty the value of the editing column
                             DATA_GRID_VIEW.Item(COL_NAME, ROW_INDEX).Value = ""
+                            EDITED_ROWS.Add(ROW_INDEX)
 
                         End If
 
@@ -861,7 +863,9 @@ CTL_SET_FOCUS_END:
                     If Not DATA_GRID_VIEW.Columns.Contains(IS_EDITED_COLUMN) Then VAR_VALIDATE_ITEM_NOT_EXISTS(IS_EDITED_COLUMN, NameOf(IS_EDITED_COLUMN), DATA_GRID_VIEW.Name)
 
                     '-- fill column value
-                    DataGridViewHelpers._COLUMNS.CTL_FILL_VALUES(DATA_GRID_VIEW.Columns(IS_EDITED_COLUMN), 1)
+                    For Each EDITED_ROW As Integer In EDITED_ROWS
+                        DATA_GRID_VIEW.Item(IS_EDITED_COLUMN, EDITED_ROW).Value = 1
+                    Next
 
                 End If
 

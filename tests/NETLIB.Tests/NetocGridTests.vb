@@ -224,7 +224,7 @@ Public Class NetocGridTests
         DGH.CTL_COMMIT_TRANSATION(g, "_PENDING", True, "IS_EDITED")
         Assert.Equal({"5", "2"}, Col(g, "QTY"))
         Assert.Equal({"", ""}, Col(g, "QTY_PENDING"))
-        Assert.Equal({1, 1}, (From r As DataGridViewRow In g.Rows Select CInt(r.Cells("IS_EDITED").Value)).ToArray())
+        Assert.Equal({1, 0}, (From r As DataGridViewRow In g.Rows Select CInt(r.Cells("IS_EDITED").Value)).ToArray())
         g("QTY_PENDING", 1).Value = "9"
         DGH.CTL_ROLLBACK_TRANSACTION(g, "_PENDING")
         Assert.Equal({"5", "2", "", ""}, Col(g, "QTY").Concat(Col(g, "QTY_PENDING")).ToArray())
