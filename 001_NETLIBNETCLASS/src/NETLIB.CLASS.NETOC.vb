@@ -20,7 +20,7 @@ Partial Public Class NETOC
                             FORMS(CNT_FRM).Close()
                             ' Resources are released only after Close, so the form's own closing
                             ' handlers still run against live controls.
-                            CTL_DISPOSE_GRAPHICAL_RESOURCES(FORMS(CNT_FRM), True)
+                            If Not CTL_IS_OPEN(FORMS(CNT_FRM)) Then CTL_DISPOSE_GRAPHICAL_RESOURCES(FORMS(CNT_FRM), True)
                         End If
                     End If
                     CNT_FRM = CNT_FRM + 1
@@ -312,7 +312,7 @@ Partial Public Class NETOC
 
                 CNT_FNC = 0
                 Do While MATCHING_NAME.Length > CNT_FNC
-                    FNC_VALUE = CStr(DVW_DATA(MATCHING_NAME(CNT_FNC), DATA_GRID_VIEW_ROW.Index).Value)
+                    FNC_VALUE = If(IsDBNull(DVW_DATA(MATCHING_NAME(CNT_FNC), DATA_GRID_VIEW_ROW.Index).Value), "", CStr(DVW_DATA(MATCHING_NAME(CNT_FNC), DATA_GRID_VIEW_ROW.Index).Value))
                     FNC_NAME = ""
                     ' The grid path passes no description and no custom boolean values.
                     CTL_ADD_FROM_QUERY_INSERT_DATA(MATCHING_CTL(CNT_FNC), FNC_VALUE, FNC_NAME, Nothing)
@@ -420,7 +420,9 @@ Partial Public Class NETOC
             Try
                 ' CreateDataReader starts a new reader at the first table of the set, so only that
                 ' table's first row fills the controls.
-                Return CTL_ADD_FROM_QUERY(FORM_OBJECT, DATA_SET.CreateDataReader, CUSTOM_BOOLEAN_VALUE)
+                Using DATA_READER As DataTableReader = DATA_SET.CreateDataReader
+                    Return CTL_ADD_FROM_QUERY(FORM_OBJECT, DATA_READER, CUSTOM_BOOLEAN_VALUE)
+                End Using
             Catch ex As Exception
                 Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                 Throw ex
