@@ -8,6 +8,16 @@ Partial Public Class NETOC
     Partial Public Class SqlHelper
 #Region "PAGING"
         Partial Public Class _PAGING
+            ' The handler last attached to each paging control, so that binding again
+            ' replaces it instead of adding another one.
+            Private Shared ReadOnly BOUND_HANDLERS As New System.Runtime.CompilerServices.ConditionalWeakTable(Of Control, EventHandler)
+
+            Private Shared Function CTL_TAKE_HANDLER(ByVal BOUND_CONTROL As Control) As EventHandler
+                Dim OLD_HANDLER As EventHandler = Nothing
+                If BOUND_HANDLERS.TryGetValue(BOUND_CONTROL, OLD_HANDLER) Then BOUND_HANDLERS.Remove(BOUND_CONTROL)
+                Return OLD_HANDLER
+            End Function
+
             Public Shared Sub CTL_BIND_CONTROLS(ByVal FIRST_BUTTON As Button, ByVal PREV_BUTTON As Button, ByVal NEXT_BUTTON As Button, ByVal LAST_BUTTON As Button, ByVal PAGING_CMB As ComboBox, ByVal PAGING_LBL As Label, ByVal PAGED_DGV As DataGridView, ByVal SQLPAGE_HANDLE As NETRC.SqlHelpers._PAGING, Optional ByVal OMMIT_FROM_COLUMN_NAME_HEADER As String = "")
                 ' All arguments are checked before any handler is attached, so a missing
                 ' control throws with nothing wired.
@@ -36,7 +46,8 @@ Partial Public Class NETOC
 
             Private Shared Sub CTL_SET_FIRST_BUTTON(ByVal FIRST_BUTTON As Button, ByVal PAGING_CMB As ComboBox, ByVal PAGED_DGV As DataGridView, ByVal SQLPAGE_HANDLE As NETRC.SqlHelpers._PAGING, Optional ByVal OMMIT_FROM_COLUMN_NAME_HEADER As String = "")
                 Try
-                    AddHandler FIRST_BUTTON.Click,
+                    RemoveHandler FIRST_BUTTON.Click, CTL_TAKE_HANDLER(FIRST_BUTTON)
+                    Dim CLICK_HANDLER As EventHandler =
                         Sub(sender As Object, e As EventArgs)
                             ' The statement returned by the move is disposed once the grid is
                             ' filled. A Nothing result leaves both the grid and the combo as
@@ -54,6 +65,8 @@ Partial Public Class NETOC
                                 End If
                             End Using
                         End Sub
+                    BOUND_HANDLERS.Add(FIRST_BUTTON, CLICK_HANDLER)
+                    AddHandler FIRST_BUTTON.Click, CLICK_HANDLER
                 Catch ex As Exception
                     Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
@@ -62,7 +75,8 @@ Partial Public Class NETOC
 
             Private Shared Sub CTL_SET_PREV_BUTTON(ByVal PREV_BUTTON As Button, ByVal PAGING_CMB As ComboBox, ByVal PAGED_DGV As DataGridView, ByVal SQLPAGE_HANDLE As NETRC.SqlHelpers._PAGING, Optional ByVal OMMIT_FROM_COLUMN_NAME_HEADER As String = "")
                 Try
-                    AddHandler PREV_BUTTON.Click,
+                    RemoveHandler PREV_BUTTON.Click, CTL_TAKE_HANDLER(PREV_BUTTON)
+                    Dim CLICK_HANDLER As EventHandler =
                       Sub(sender As Object, e As EventArgs)
                           Using SETUP_STATEMENT = SQLPAGE_HANDLE.REF_MOVE_PREV
                               If SETUP_STATEMENT IsNot Nothing Then
@@ -74,6 +88,8 @@ Partial Public Class NETOC
                               End If
                           End Using
                       End Sub
+                    BOUND_HANDLERS.Add(PREV_BUTTON, CLICK_HANDLER)
+                    AddHandler PREV_BUTTON.Click, CLICK_HANDLER
                 Catch ex As Exception
                     Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
@@ -82,6 +98,8 @@ Partial Public Class NETOC
 
             Private Shared Sub CTL_SET_AT_COMBO(ByVal PAGING_CMB As ComboBox, ByVal PAGED_DGV As DataGridView, ByVal SQLPAGE_HANDLE As NETRC.SqlHelpers._PAGING, Optional ByVal OMMIT_FROM_COLUMN_NAME_HEADER As String = "")
                 Try
+                    RemoveHandler PAGING_CMB.SelectedIndexChanged, CTL_TAKE_HANDLER(PAGING_CMB)
+
                     ' The data source and bindings are cleared before Items.Clear, because
                     ' WinForms does not allow Items to be changed while DataSource is set.
                     PAGING_CMB.DataSource = Nothing
@@ -101,7 +119,7 @@ Partial Public Class NETOC
                         PAGE_INDEX += 1
                     End While
 
-                    AddHandler PAGING_CMB.SelectedIndexChanged,
+                    Dim INDEX_HANDLER As EventHandler =
                            Sub(sender As Object, e As EventArgs)
                                ' The button handlers disable the combo while they set its
                                ' value. This guard makes those updates skip the query, and
@@ -115,6 +133,8 @@ Partial Public Class NETOC
                                    End If
                                End Using
                            End Sub
+                    BOUND_HANDLERS.Add(PAGING_CMB, INDEX_HANDLER)
+                    AddHandler PAGING_CMB.SelectedIndexChanged, INDEX_HANDLER
                 Catch ex As Exception
                     Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
@@ -123,7 +143,8 @@ Partial Public Class NETOC
 
             Private Shared Sub CTL_SET_NEXT_BUTTON(ByVal NEXT_BUTTON As Button, ByVal PAGING_CMB As ComboBox, ByVal PAGED_DGV As DataGridView, ByVal SQLPAGE_HANDLE As NETRC.SqlHelpers._PAGING, Optional ByVal OMMIT_FROM_COLUMN_NAME_HEADER As String = "")
                 Try
-                    AddHandler NEXT_BUTTON.Click,
+                    RemoveHandler NEXT_BUTTON.Click, CTL_TAKE_HANDLER(NEXT_BUTTON)
+                    Dim CLICK_HANDLER As EventHandler =
                      Sub(sender As Object, e As EventArgs)
                          Using SETUP_STATEMENT = SQLPAGE_HANDLE.REF_MOVE_NEXT
                              If SETUP_STATEMENT IsNot Nothing Then
@@ -135,6 +156,8 @@ Partial Public Class NETOC
                              End If
                          End Using
                      End Sub
+                    BOUND_HANDLERS.Add(NEXT_BUTTON, CLICK_HANDLER)
+                    AddHandler NEXT_BUTTON.Click, CLICK_HANDLER
                 Catch ex As Exception
                     Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
@@ -143,7 +166,8 @@ Partial Public Class NETOC
 
             Private Shared Sub CTL_SET_LAST_BUTTON(ByVal LAST_BUTTON As Button, ByVal PAGING_CMB As ComboBox, ByVal PAGED_DGV As DataGridView, ByVal SQLPAGE_HANDLE As NETRC.SqlHelpers._PAGING, Optional ByVal OMMIT_FROM_COLUMN_NAME_HEADER As String = "")
                 Try
-                    AddHandler LAST_BUTTON.Click,
+                    RemoveHandler LAST_BUTTON.Click, CTL_TAKE_HANDLER(LAST_BUTTON)
+                    Dim CLICK_HANDLER As EventHandler =
                       Sub(sender As Object, e As EventArgs)
                           Using SETUP_STATEMENT = SQLPAGE_HANDLE.REF_MOVE_LAST
                               If SETUP_STATEMENT IsNot Nothing Then
@@ -155,6 +179,8 @@ Partial Public Class NETOC
                               End If
                           End Using
                       End Sub
+                    BOUND_HANDLERS.Add(LAST_BUTTON, CLICK_HANDLER)
+                    AddHandler LAST_BUTTON.Click, CLICK_HANDLER
                 Catch ex As Exception
                     Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
@@ -252,7 +278,8 @@ Partial Public Class NETOC
 
                 If SRC_CONTROL_INDEX >= FORM_CONTROLS_COUNT Then
                     SRC_CONTROL_INDEX = 0
-                ElseIf SCR_CONTROL Is FORM_CONTROLS(SRC_CONTROL_INDEX) Then
+                End If
+                If SCR_CONTROL Is FORM_CONTROLS(SRC_CONTROL_INDEX) Then
                     Call Logger.VAR_REPORT_ERROR("TabIndex: " & SRC_FORM_CONTROL.Name & " failed" & vbNewLine & "There's no available controls to focus", eLOG_LEVEL.MODERATE, False)
                     Exit Sub
                 End If
@@ -278,10 +305,11 @@ Partial Public Class NETOC
                 If SET_VISIBLE Then
                     If STORE_PAGE_INDEX_TO_TAG Then
                         ' The Tag holds the position the page had when it was hidden, so
-                        ' showing it puts it back in the same place. This path does not clamp
-                        ' to TabCount.
+                        ' showing it puts it back in the same place, or at the end when fewer
+                        ' pages remain.
                         TAB_INDEX = TAB_PAGE.Tag
-                    ElseIf TAB_INDEX > TAB_CONTROL.TabCount Then
+                    End If
+                    If TAB_INDEX > TAB_CONTROL.TabCount Then
                         TAB_INDEX = TAB_CONTROL.TabCount
                     End If
 
