@@ -64,12 +64,12 @@ Partial Public Class NETOC
                             If IGNORE_HIDDEN_FIELDS = True AndAlso DGV_CONTROL.Columns(INT_COL).Visible = False Then
                                 INT_COL += 1
                             ElseIf Toolkit.StringHelper.VAR_CONTAINS_RIGHT(STR_CSV, vbNewLine, False) Then
-                                ' Each value is read with ToString, so a cell whose Value is
-                                ' Nothing throws. That exception is logged and rethrown below.
-                                STR_CSV = STR_CSV & """" & DGV_CONTROL(INT_COL, INT_ROW).Value.ToString & """"
+                                ' Each value is read with Convert.ToString, so a cell whose Value
+                                ' is Nothing gives an empty field. Quotes inside a value are doubled.
+                                STR_CSV = STR_CSV & """" & System.Convert.ToString(DGV_CONTROL(INT_COL, INT_ROW).Value).Replace("""", """""") & """"
                                 INT_COL += 1
                             Else
-                                STR_CSV = STR_CSV & "," & """" & DGV_CONTROL(INT_COL, INT_ROW).Value.ToString & """"
+                                STR_CSV = STR_CSV & "," & """" & System.Convert.ToString(DGV_CONTROL(INT_COL, INT_ROW).Value).Replace("""", """""") & """"
                                 INT_COL += 1
                             End If
 
@@ -365,6 +365,7 @@ Partial Public Class NETOC
                     bak_name = DGV_COLUMN.Name
 
                     dgv_dtp.HeaderText = DGV_COLUMN.HeaderText
+                    dgv_dtp.DataPropertyName = DGV_COLUMN.DataPropertyName
                     dgv_dtp.ReadOnly = DGV_COLUMN.ReadOnly
                     dgv_dtp.Visible = DGV_COLUMN.Visible
                     dgv_dtp.DefaultCellStyle = DGV_COLUMN.DefaultCellStyle

@@ -93,6 +93,9 @@ Public Class NetocGridTests
         Assert.Equal({"x", "h", "N"}, t.Rows(0).ItemArray.Take(2).Concat({t.Rows(1)("CHK")}).Select(Function(o) CStr(o)).ToArray())
         Assert.Equal("y", DGH.CTL_TO_DATASET(g.Rows(1)).Tables(0).Rows(0)("A"))
         Assert.Throws(Of ArgumentException)(Sub() DGH.CTL_TO_DATASET(g, 0, 1, {"Y"}))
+        ' The new-row placeholder gives empty fields, and quotes in a value are doubled.
+        g.AllowUserToAddRows = True : g("A", 1).Value = "say ""hi"""
+        Assert.EndsWith("""say """"hi"""""",""False""" & vbNewLine & """"",""""" & vbNewLine, DGH.CTL_TO_CSV(g))
         Dim r = DGH._ROWS.CTL_TO_DATASET(g.Rows(0), Nothing, {"Y", "N"}).Tables("DGVROW_DATA")
         Assert.Equal({"x", "h", "Y"}, r.Rows(0).ItemArray.Select(Function(o) CStr(o)).ToArray())
         ' The column extension is stripped from the exported names.
