@@ -40,12 +40,13 @@ Partial Public Class NETOC
                 Try
                     Dim DGV As DataGridView = DGV_CELL.DataGridView
                     Dim ERROR_TEXT As String = ""
-                    ' The value is read before the trim below, and every later check compares
+                    ' The value is read again after the trim below, and every later check compares
                     ' against this copy. Len of a cell holding Nothing is 0.
                     Dim DGV_CELL_VALUE As String = DGV_CELL.Value
                     Dim COL_INDEX As Integer = 0
                     Dim ROW_INDEX As Integer = 0
                     If AUTO_TRIM Then DGV_CELL.Value = StringHelper.VAR_FIX(DGV_CELL.Value, Nothing, -1, -1, "0", False)
+                    If AUTO_TRIM Then DGV_CELL_VALUE = DGV_CELL.Value
                     ' Only the first failing rule is reported. When one length bound is unset,
                     ' the message fills it in. MIN_LENGTH 3 with no maximum reports 3 to
                     ' 32000, and MAX_LENGTH 10 with no minimum reports 0 to 10.
