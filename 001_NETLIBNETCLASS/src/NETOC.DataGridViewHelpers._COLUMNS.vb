@@ -235,7 +235,8 @@ Partial Public Class NETOC
                         ' column count, and other entries as column names. With 3 columns, "2"
                         ' passes and "3" fails.
                         If Toolkit.NumberHelper.VAR_IS_NUMERIC(COLUMN_INDEX(COLUMN_NUMBER)) = True Then
-                            If Toolkit.NumberHelper.VAR_NUMBER_VALUE(COLUMN_INDEX(COLUMN_NUMBER), "") >= DGV_CONTROL.Columns.Count Then Return False
+                            Dim INDEX_VALUE As Double = Toolkit.NumberHelper.VAR_NUMBER_VALUE(COLUMN_INDEX(COLUMN_NUMBER), "")
+                            If INDEX_VALUE < 0 OrElse INDEX_VALUE <> Math.Floor(INDEX_VALUE) OrElse INDEX_VALUE >= DGV_CONTROL.Columns.Count Then Return False
                         Else
                             If DGV_CONTROL.Columns.Contains(COLUMN_INDEX(COLUMN_NUMBER)) = False Then
                                 Return False
