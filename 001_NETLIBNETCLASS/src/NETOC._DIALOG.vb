@@ -119,7 +119,7 @@ Partial Public Class NETOC
                             ' Each entry gets a leading "*" if it has none, and the entries are
                             ' rejoined with ";" between them. For example, "*.jpg;.png" becomes
                             ' "*.jpg;*.png".
-                            SPLIT_FILTERS = FILTER_EXTENSION.Split(";"c)
+                            SPLIT_FILTERS = Array.ConvertAll(FILTER_EXTENSION.Split(";"c), Function(SPLIT_ITEM As String) SPLIT_ITEM.Trim())
                             FILTER_EXTENSION = ""
 
                             ' start looping soluction
@@ -206,6 +206,7 @@ Partial Public Class NETOC
                         ' process delayed
                         NETRC._THREAD.REF_POST_DELAYED(New Action(
                                                        Sub()
+                                                           If CACHE_LOADING_SPINNER_FRM Is Nothing Then Return
                                                            CACHE_LOADING_SPINNER_FRM.Visible = True
                                                            BINDED_FORM.Update()
                                                            Application.DoEvents()
