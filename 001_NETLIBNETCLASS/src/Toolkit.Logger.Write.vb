@@ -278,9 +278,9 @@ Partial Public Class Toolkit
                 ' returns -1.
                 Dim OSERR = CType(ERR, System.ComponentModel.Win32Exception)
                 If OSERR Is Nothing Then Return -1
-                ' ErrorCode is the HRESULT inherited from ExternalException, not
-                ' NativeErrorCode.
-                ERR_NUM = OSERR.ErrorCode
+                ' NativeErrorCode is the Win32 error number, not the HRESULT inherited from
+                ' ExternalException.
+                ERR_NUM = OSERR.NativeErrorCode
                 Return ERR_NUM
             Catch ex As Exception
                 Return -1
