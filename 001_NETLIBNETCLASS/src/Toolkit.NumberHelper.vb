@@ -10,7 +10,7 @@ Partial Public Class Toolkit
 
                 'IF ALREADY A NUMBER RETURN THE DOUBLE FORMAT'
                 If TypeOf (INPUT_VAL) Is Byte OrElse TypeOf (INPUT_VAL) Is Short OrElse TypeOf (INPUT_VAL) Is Integer OrElse
-                        TypeOf (INPUT_VAL) Is Long OrElse TypeOf (INPUT_VAL) Is Double OrElse
+                        TypeOf (INPUT_VAL) Is Long OrElse TypeOf (INPUT_VAL) Is Single OrElse TypeOf (INPUT_VAL) Is Double OrElse
                             TypeOf (INPUT_VAL) Is Decimal Then
                     Return CDbl(INPUT_VAL)
                 ElseIf TypeOf (INPUT_VAL) Is Boolean Then
