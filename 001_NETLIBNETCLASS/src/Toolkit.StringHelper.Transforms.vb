@@ -52,7 +52,7 @@ Partial Public Class Toolkit
                 Throw Toolkit._ERROR.VAR_RAISERROR(Of ArgumentException)(New ArgumentException(Toolkit._ERROR.VAR_ARGUMENT_EXCEPTION_NULL("FILL_VALUE", False)))
             End If
             Try
-                Dim STRING_VAR As String = SET_TEXT.Trim()
+                Dim STRING_VAR As String = If(SET_TEXT, "").Trim()
                 STRING_VAR = VAR_LTRIM(STRING_VAR)
                 STRING_VAR = VAR_RTRIM(STRING_VAR)
                 Dim INDEX As Integer = 0
@@ -405,22 +405,22 @@ Partial Public Class Toolkit
 
         Public Shared Function VAR_ARRAY_TO_STR(Of T)(STRING_ARRAY As T(), Optional SEPARATOR_STRING As String = ",", Optional IGNORE_NULLS As Boolean = False) As String
             Try
-                Dim SET_STRING As String = ""
+                Dim SET_STRING As String = Nothing
                 ' Walks from the last element and prepends each one, so the output keeps array
                 ' order.
                 Do While (STRING_ARRAY.Length > 0)
                     ' With IGNORE_NULLS, elements whose Len is 0, such as Nothing or "", are
                     ' skipped.
                     If ((Not IGNORE_NULLS) OrElse (Len(CObj(STRING_ARRAY((STRING_ARRAY.Length - 1)))) > 0)) Then
-                        If (VAR_IS_BLANK(SET_STRING)) Then
-                            SET_STRING = STRING_ARRAY((STRING_ARRAY.Length - 1)).ToString()
+                        If (SET_STRING Is Nothing) Then
+                            SET_STRING = Convert.ToString(STRING_ARRAY((STRING_ARRAY.Length - 1)))
                         Else
-                            SET_STRING = (STRING_ARRAY((STRING_ARRAY.Length - 1)).ToString() & SEPARATOR_STRING & SET_STRING)
+                            SET_STRING = (Convert.ToString(STRING_ARRAY((STRING_ARRAY.Length - 1))) & SEPARATOR_STRING & SET_STRING)
                         End If
                     End If
                     STRING_ARRAY = _ARRAY.VAR_POP(STRING_ARRAY, 1)
                 Loop
-                Return (SET_STRING)
+                Return (If(SET_STRING, ""))
             Catch ex As Exception
                 Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.MODERATE, False)
             End Try
