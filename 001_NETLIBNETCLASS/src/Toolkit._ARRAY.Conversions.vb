@@ -63,17 +63,19 @@ Partial Public Class Toolkit
                 If (VAR_ARRAY IsNot Nothing AndAlso VAR_ARRAY.Count > 0) = False Then Return VAR_ARRAY
 
                 Dim MINI_STORAGE As T = Nothing, MI As Integer = 0, MJ As Integer = 0
+                Dim DUPLICATE_FLAGS(VAR_ARRAY.Count - 1) As Boolean
                 Do While VAR_ARRAY.Count > MI
                     MINI_STORAGE = VAR_ARRAY(MI)
-                    ' The slot is blanked before the Contains test, so the search only finds a
-                    ' match at another index, never the item itself.
+                    ' The search starts after the current index, so it only finds a match at
+                    ' another index, never the item itself.
                     VAR_ARRAY(MI) = Nothing
 
                     ' Because the later copy is still present, an earlier occurrence is
                     ' cleared and counted. The last occurrence of each value is the one kept.
                     ' Example: {"a","b","a"} gives MJ = 1 and the output {"b","a"}.
-                    If VAR_ARRAY.Contains(MINI_STORAGE) Then
+                    If MINI_STORAGE Is Nothing OrElse Array.IndexOf(VAR_ARRAY, MINI_STORAGE, MI + 1) >= 0 Then
                         VAR_ARRAY(MI) = Nothing
+                        DUPLICATE_FLAGS(MI) = True
                         MJ += 1
                     Else
                         VAR_ARRAY(MI) = MINI_STORAGE
@@ -89,9 +91,9 @@ Partial Public Class Toolkit
                 Dim OUTPUT_ARRAY(VAR_ARRAY.Count - MJ - 1) As T
                 MI = 0 : MJ = 0
                 Do While VAR_ARRAY.Count > MI
-                    ' Only slots that pass VAR_ISSET are copied, which skips the cleared
+                    ' Only slots not flagged above are copied, which skips the cleared
                     ' duplicates.
-                    If VariableChecks.VAR_ISSET(VAR_ARRAY(MI)) Then
+                    If DUPLICATE_FLAGS(MI) = False Then
                         OUTPUT_ARRAY(MJ) = VAR_ARRAY(MI)
                         MJ += 1
                     End If

@@ -11,6 +11,8 @@ Public Class ToolkitArrayTests
         Assert.Equal(New Integer() {1, 2}, _ARRAY.VAR_POP(A))
         Assert.Equal(New Integer() {2, 3}, _ARRAY.VAR_SHIFT(A))
         Assert.Equal(New Integer() {1, 3, 2}, _ARRAY.VAR_REMOVE_DUPLICATES(New Integer() {1, 2, 1, 3, 2}))
+        ' A zero is a value like any other, not an emptied slot.
+        Assert.Equal(New Integer() {1, 0}, _ARRAY.VAR_REMOVE_DUPLICATES(New Integer() {0, 1, 0}))
         Assert.True(_ARRAY.VAR_EMPTY(New String() {Nothing, Nothing}))
         ' The case-insensitive search no longer pops a debug message per item.
         Assert.Equal(2L, _ARRAY.VAR_INDEX_OF(New String() {"a", "b", "C"}, "c"))
