@@ -53,7 +53,7 @@ Partial Public Class Toolkit
                         ' goes through ToString, so numbers stored as text sort as text: "10"
                         ' comes before "9".
                         Do Until (MAP_ARRAY_DATA.Count <= i) = True
-                            STR_ARRAY_EXISTING = Toolkit._ARRAY.VAR_PUSH(Of String)(STR_ARRAY_EXISTING, MAP_ARRAY_DATA(i).VAR_READ(KEY_NAME).ToString())
+                            STR_ARRAY_EXISTING = Toolkit._ARRAY.VAR_PUSH(Of String)(STR_ARRAY_EXISTING, Convert.ToString(MAP_ARRAY_DATA(i).VAR_READ(KEY_NAME)))
                             i += 1
                         Loop
 
@@ -105,11 +105,11 @@ Partial Public Class Toolkit
                     If STR_ARRAY_EXISTING.Count > 0 Then
                         Do Until MAP_ARRAY_DATA.Count() <= 0
 
-                            idx = Toolkit._ARRAY.VAR_INDEX_OF(STR_ARRAY_EXISTING, MAP_ARRAY_DATA(0).VAR_READ(KEY_NAME).ToString(), False)
+                            idx = Toolkit._ARRAY.VAR_INDEX_OF(STR_ARRAY_EXISTING, Convert.ToString(MAP_ARRAY_DATA(0).VAR_READ(KEY_NAME)), False)
 
                             ' A value missing from the sorted list stops the sort rather than
                             ' leaving an empty slot in the result.
-                            If idx < 0 Then Throw New Exception("Sort Failed. Unable to retrieve Value [" & MAP_ARRAY_DATA(0).VAR_READ(KEY_NAME).ToString() & "]")
+                            If idx < 0 Then Throw New Exception("Sort Failed. Unable to retrieve Value [" & Convert.ToString(MAP_ARRAY_DATA(0).VAR_READ(KEY_NAME)) & "]")
 
                             MAP_ARRAY_RESULT(idx) = MAP_ARRAY_DATA(0)
 
@@ -212,7 +212,7 @@ Partial Public Class Toolkit
                     ReDim VAR_ARRAY(MAP_ARRAY_VAR.Count() - 1)
 
                     Do Until (MAP_ARRAY_VAR.Count <= idx) = True
-                        VAR_ARRAY(idx) = MAP_ARRAY_VAR(idx).VAR_READ(FIELD_KEY).ToString()
+                        VAR_ARRAY(idx) = Convert.ToString(MAP_ARRAY_VAR(idx).VAR_READ(FIELD_KEY))
                         idx += 1
                     Loop
                     Return VAR_ARRAY
