@@ -176,6 +176,7 @@ Partial Public Class Toolkit
             If (CROP_LEFT < 0) Then Throw VAR_RAISERROR(Of ArgumentException)(New ArgumentException(VAR_ARGUMENT_EXCEPTION_INVALID_VALUE("CROP_LEFT: " & CROP_LEFT, Nothing, False)))
             If (CROP_TOP < 0) Then Throw VAR_RAISERROR(Of ArgumentException)(New ArgumentException(VAR_ARGUMENT_EXCEPTION_INVALID_VALUE("CROP_TOP: " & CROP_TOP, Nothing, False)))
             If (CROP_CENTER AndAlso (CROP_LEFT > 0 OrElse CROP_TOP > 0)) Then Throw VAR_RAISERROR(Of ArgumentException)(New ArgumentException("Cannot process CROP CENTER with fixed CROP position"))
+            Dim oSourceBitmap As Bitmap = SOURCE_BITMAP
             Try
                 ' EXAMPLE: SOURCE 1000X2000, MAX 500, CENTER. THE SOURCE IS FIRST SCALED TO
                 ' 500X1000, THEN THE HEIGHT IS CLAMPED TO 500, GIVING A 500X500 CROP AT TOP 250.
@@ -203,6 +204,10 @@ Partial Public Class Toolkit
                         End If
                     End If
                 End If
+
+                ' A SIDE THAT WAS NOT GIVEN TAKES THE REST OF THE SOURCE FROM ITS OFFSET.
+                If (IMAGE_WIDTH <= 0) Then IMAGE_WIDTH = SOURCE_BITMAP.Width - CROP_LEFT
+                If (IMAGE_HEIGHT <= 0) Then IMAGE_HEIGHT = SOURCE_BITMAP.Height - CROP_TOP
 
                 ' COMPUTE POSITION.
                 If (CROP_CENTER) Then
@@ -232,6 +237,9 @@ Partial Public Class Toolkit
             Catch e As Exception
                 VAR_REPORT_ERROR(e, eLOG_LEVEL.LOW, False)
                 Throw e
+            Finally
+                ' RELEASE THE INTERMEDIATE BITMAP SCALED FOR A CENTER CROP.
+                If (SOURCE_BITMAP IsNot oSourceBitmap) Then SOURCE_BITMAP.Dispose()
             End Try
         End Function
         Public Shared Function VAR_RESIZE(ByVal SOURCE_BITMAP As Bitmap, Optional ByVal IMAGE_WIDTH As Integer = -1, Optional ByVal IMAGE_HEIGHT As Integer = -1, Optional ByVal IMAGE_PERCENTAGE As Integer = -1, Optional ByVal IMAGE_MAX_SIZE As Integer = -1, Optional ByVal KEEP_RATIO As Boolean = True) As Bitmap
@@ -295,9 +303,11 @@ Partial Public Class Toolkit
                             IMAGE_WIDTH = SOURCE_BITMAP.Width - (SOURCE_BITMAP.Width * ((SOURCE_BITMAP.Height - IMAGE_HEIGHT) / SOURCE_BITMAP.Height))
                         ElseIf (IMAGE_HEIGHT > 0 AndAlso SOURCE_BITMAP.Height < IMAGE_HEIGHT) Then
                             IMAGE_WIDTH = SOURCE_BITMAP.Width + (SOURCE_BITMAP.Width * ((IMAGE_HEIGHT - SOURCE_BITMAP.Height) / SOURCE_BITMAP.Height))
+                        ElseIf (IMAGE_WIDTH > 0 OrElse IMAGE_HEIGHT > 0) Then
+                            IMAGE_WIDTH = SOURCE_BITMAP.Width
+                            IMAGE_HEIGHT = SOURCE_BITMAP.Height
                         Else
-                            ' A REQUESTED SIDE EQUAL TO THE SOURCE SIDE MATCHES NO BRANCH ABOVE
-                            ' AND ENDS HERE.
+                            ' ONLY REACHED WHEN NO REQUESTED SIDE WAS GIVEN.
                             Throw New Exception("Failed to compute image size into the correct ratio.")
                         End If
                     Else
@@ -323,9 +333,9 @@ Partial Public Class Toolkit
             Try
                 ' INSTANCE VARIABLES.
                 Dim oSize As Object = New System.Drawing.Rectangle(0, 0, IMAGE_WIDTH, IMAGE_HEIGHT)
-                ' THE SOURCE PIXEL FORMAT IS KEPT, SO AN INDEXED SOURCE MAKES GRAPHICS.FROMIMAGE
-                ' THROW BELOW.
-                Dim oReturnBitmap As Object = New Bitmap(IMAGE_WIDTH, IMAGE_HEIGHT, SOURCE_BITMAP.PixelFormat)
+                ' THE SOURCE PIXEL FORMAT IS KEPT, EXCEPT AN INDEXED ONE, WHICH FALLS BACK TO THE
+                ' DEFAULT 32BPP ARGB BITMAP BECAUSE GRAPHICS.FROMIMAGE CANNOT DRAW ON IT.
+                Dim oReturnBitmap As Object = If(_PXFORMAT.VAR_IS_INDEXED(SOURCE_BITMAP.PixelFormat), New Bitmap(IMAGE_WIDTH, IMAGE_HEIGHT), New Bitmap(IMAGE_WIDTH, IMAGE_HEIGHT, SOURCE_BITMAP.PixelFormat))
                 ' THE SOURCE DPI IS COPIED, SO THE RESULT KEEPS THE SAME DOTS PER INCH AS THE
                 ' ORIGINAL. MONO GIVES A BITMAP MADE IN CODE NO DPI, WHICH SETRESOLUTION REFUSES.
                 If SOURCE_BITMAP.HorizontalResolution > 0 Then oReturnBitmap.SetResolution(SOURCE_BITMAP.HorizontalResolution, SOURCE_BITMAP.VerticalResolution)
