@@ -120,9 +120,9 @@ Partial Public Class DataGridViewHelpers
                     CMB_KEY = Toolkit._DICTIONARY.VAR_GET_KEY(CMB_ITEMS(iLoopIndex))
                     If Len(CMB_KEY) > 0 Then
                         A_Return(iLoopIndex, 0) = CMB_KEY
-                        ' Replace removes every occurrence of the key followed by ", ", not just
-                        ' the first one. For example, key "7" turns "[7, Red]" into "[Red]".
-                        A_Return(iLoopIndex, 1) = Replace(A_Return(iLoopIndex, 1), CMB_KEY & ", ", "")
+                        ' Replace removes only the first occurrence of the key followed by ", ".
+                        ' For example, key "7" turns "[7, Red]" into "[Red]".
+                        A_Return(iLoopIndex, 1) = Replace(A_Return(iLoopIndex, 1), CMB_KEY & ", ", "", 1, 1)
                     End If
 
                     A_Return(iLoopIndex, 1) = Toolkit.StringHelper.VAR_FIX(A_Return(iLoopIndex, 1), New String() {"[]", "[", "]"}, -1, -1, "0", False)
@@ -159,9 +159,8 @@ Partial Public Class DataGridViewHelpers
                     Return False
                 End If
 
-                ' The key and the value are checked separately. The value may belong to a
-                ' different key and still pass.
-                If Len(DICTIONARY_VALUE) <> 0 AndAlso BINDED_DICTIONARY.ContainsValue(DICTIONARY_VALUE) = False Then
+                ' When a value is given, it must be the value stored under the key.
+                If Len(DICTIONARY_VALUE) <> 0 AndAlso BINDED_DICTIONARY(DICTIONARY_KEY) <> DICTIONARY_VALUE Then
                     Return False
                 End If
                 Return True
@@ -343,6 +342,10 @@ Partial Public Class DataGridViewHelpers
         Private Shared CACHE_CTL_KEY_PRESS_SEARCH_KEYPRESS_LAST_DGV As String = ""
         Private Shared CACHE_CTL_KEY_PRESS_SEARCH_KEYPRESS_CACHE_CHAR As String = ""
         Private Shared CACHE_CTL_KEY_PRESS_SEARCH_KEYPRESS_LAST_TIMESTAMP As Date = Nothing
+        Private Shared Function CELL_TEXT(ByVal VALUE As Object) As String
+            If TypeOf VALUE Is DBNull Then Return Nothing
+            Return CStr(VALUE)
+        End Function
 #Region " CTL_KEY_PRESS_SEARCH : 1.0.0.2 : 02-8-2020 "
         '''
         '''  IF KEY PRESS ON ANY ROW COLUMN MATCH CACHED CHARACTER 
@@ -388,7 +391,8 @@ Partial Public Class DataGridViewHelpers
                 ' The delay is counted from whole Hour, Minute and Second fields, so fractions are
                 ' dropped. Keys at 10:15:30.9 and 10:15:31.0 give 1, and keys at 10:15:29.1 and
                 ' 10:15:31.0 give 2.
-                DELAY = ((Now().Hour * 60 * 60) + (Now().Minute * 60) + Now().Second) -
+                DELAY = ((Now().Date - CACHE_CTL_KEY_PRESS_SEARCH_KEYPRESS_LAST_TIMESTAMP.Date).Days * 24 * 60 * 60) +
+                        ((Now().Hour * 60 * 60) + (Now().Minute * 60) + Now().Second) -
                              ((CACHE_CTL_KEY_PRESS_SEARCH_KEYPRESS_LAST_TIMESTAMP.Hour * 60 * 60) + (CACHE_CTL_KEY_PRESS_SEARCH_KEYPRESS_LAST_TIMESTAMP.Minute * 60) + CACHE_CTL_KEY_PRESS_SEARCH_KEYPRESS_LAST_TIMESTAMP.Second)
 
                 ' Within the window, the new key is appended to the cached text. "A" then "D"
@@ -406,7 +410,7 @@ Partial Public Class DataGridViewHelpers
             ' rather than the current row. The first match gets focus and ends the search.
             While (ROWCOUNT > X)
                 If Toolkit.StringHelper.VAR_CONTAINS_LEFT(
-                            CStr(DGV.Item(COLUMN_NAME, X).Value),
+                            CELL_TEXT(DGV.Item(COLUMN_NAME, X).Value),
                             KEY_PRESS, False) _
                 Then
                     CTL_SET_FOCUS(DGV, -1, X, True)
@@ -419,7 +423,7 @@ Partial Public Class DataGridViewHelpers
             ' text anywhere in the cell.
             While (ROWCOUNT > X)
                 If Toolkit.StringHelper.VAR_CONTAINS(
-                            CStr(DGV.Item(COLUMN_NAME, X).Value), "_" & KEY_PRESS, False) _
+                            CELL_TEXT(DGV.Item(COLUMN_NAME, X).Value), "_" & KEY_PRESS, False) _
                     Then
                     CTL_SET_FOCUS(DGV, -1, X, True)
                     Return
@@ -559,7 +563,7 @@ Partial Public Class DataGridViewHelpers
 
                 ' A new row is added only when the required column in the current row is not blank
                 ' and no visible row lies below it. Hidden rows below do not block the add.
-                If ADD_ROW AndAlso Not Toolkit.StringHelper.VAR_IS_BLANK(CStr(DATAGRID.Item(REQUIRED_COLUMN.Index, ROWINDEX).Value), False) Then
+                If ADD_ROW AndAlso Not Toolkit.StringHelper.VAR_IS_BLANK(CELL_TEXT(DATAGRID.Item(REQUIRED_COLUMN.Index, ROWINDEX).Value), False) Then
                     While (DATAGRID.Rows.Count > NEXT_ROW_INDEX)
                         If DATAGRID.Rows.Item(NEXT_ROW_INDEX).Visible _
                         Then

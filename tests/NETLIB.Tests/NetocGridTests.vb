@@ -259,7 +259,7 @@ Public Class NetocGridTests
         ' A second column starts from its own items, not the first column's.
         DGH.ComboBoxColumns.CTL_ADD_WITH_ARRAY(g.Columns("UNIT"), {"KG", "G"}, {"KG", "G"}, True)
         Assert.Equal({"KG", "G"}, NETOC._DICTIONARY.VAR_GET_BINDED_DICTIONARY(g.Columns("UNIT")).Keys)
-        Assert.True(DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "2") And DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "1", "Two"))
+        Assert.True(DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "2") And DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "1", "One") And Not DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "1", "Two"))
         Assert.False(DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "3"))
         Assert.Equal({"3", "4"}, DGH.ComboBoxColumns.CTL_ADD_FROM_QUERY(m, Table("K,V", {"3", "Three"}, {"4", "Four"}), "K", "V", False, True))
         Dim a = DGH.ComboBoxColumns.CTL_TO_ARRAY(m)
