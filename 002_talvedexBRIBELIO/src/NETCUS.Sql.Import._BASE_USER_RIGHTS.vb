@@ -201,12 +201,13 @@ Partial Public Class NETCUS
                                     ' The rollback undoes whatever the procedure changed before it
                                     ' failed.
                                     _SQL_TRANSACTION.Rollback()
+                                    Throw
                                 End Try
                             End Using
                         End Using
                     Catch ex As Exception
-                        ' This outer handler receives failures from opening the connection or
-                        ' beginning the transaction.
+                        ' This outer handler receives failures from opening the connection,
+                        ' beginning the transaction or running the procedure.
                         Logger.VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
                         Throw ex
                     End Try
@@ -243,6 +244,7 @@ Partial Public Class NETCUS
                                     _SQL_TRANSACTION.Commit()
                                 Catch ex As Exception
                                     _SQL_TRANSACTION.Rollback()
+                                    Throw
                                 End Try
                             End Using
                         End Using

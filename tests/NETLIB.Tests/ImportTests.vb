@@ -214,6 +214,8 @@ Public Class ImportTests
         Assert.True(Has("CAT_PRODBUNDLE", "CAT_PRODBUNDLE_ID") AndAlso Not Has("REC_UROLE", "REC_UROLE_ID"))
         NETCUS.Sql.Import._COMMON.CUS_REPLACE(3)
         Assert.True(Has("REC_UROLE", "REC_UROLE_ID"))
+        ' A replace that does not run is reported to the caller.
+        Assert.ThrowsAny(Of Exception)(Sub() NETCUS.Sql.Import._COMMON.CUS_REPLACE(4))
         NETCUS.Sql.Import._COMMON.CUS_TRUNCATE()
         Assert.Empty(SQL("SELECT 1 FROM IMP_CAT_UOM UNION ALL SELECT 1 FROM IMP_CAT_PRODBUNDLE UNION ALL SELECT 1 FROM IMP_REC_UROLE").Rows)
         Assert.True(Has("CAT_UOM", "CAT_UOM_ID"))
