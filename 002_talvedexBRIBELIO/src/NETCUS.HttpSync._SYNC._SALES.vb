@@ -107,6 +107,7 @@ Partial Public Class NETCUS
                         ' started from a form this message box shows on the UI thread; query
                         ' failures land here too.
                         MsgBox(ex.Message)
+                        CALLBACK_HANDLER?.Invoke(ex)
                     End Try
                 End Sub
             End Class
