@@ -126,7 +126,7 @@ Partial Public Class NETCUS
                                                                   '
                                                                   ' check for parsing errors
                                                                   '
-                                                                  If (Not (VAR_CONTAINS_LEFT(HTTP_RESPONSE, "{") OrElse VAR_CONTAINS_LEFT(HTTP_RESPONSE, "[**::") OrElse VAR_CONTAINS_RIGHT(HTTP_RESPONSE, "}"))) Then
+                                                                  If (Not ((VAR_CONTAINS_LEFT(HTTP_RESPONSE, "{") OrElse VAR_CONTAINS_LEFT(HTTP_RESPONSE, "[**::")) AndAlso VAR_CONTAINS_RIGHT(HTTP_RESPONSE, "}"))) Then
                                                                       CUS_TRANSACTION_RESULT(LinkerId, HTTP_RESPONSE, HTTP_RESPONSE, CODE_INTERNAL, CODE_PHOENIX, CODE_BILLER, PRICE_TOTAL, PRICE_DEBIT, WALLET_POINT)
                                                                   End If
                                                                   '
@@ -194,7 +194,9 @@ Partial Public Class NETCUS
                     End Using
                     '
                 Catch ex As Exception
-                    'skip errors
+                    ' report the error and end the run
+                    VAR_REPORT_ERROR(ex, Toolkit.eLOG_LEVEL.MODERATE, False)
+                    End
                 End Try
             End Sub
         End Class
