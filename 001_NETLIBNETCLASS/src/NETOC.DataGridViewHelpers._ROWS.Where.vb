@@ -67,7 +67,7 @@ Partial Public Class NETOC
                         _DATASET.Tables(0).Columns.Add(_COLUMNTEXT)
 
                         If _TYPE.CTL_IS_COMBOBOX(_DATAGRIDVIEW.Columns(_COLUMN_INDEX)) Then
-                            _DATASET.Tables(0).Rows(0).Item(_VALIST_COUNT) = _DATAGRIDVIEW.Item(_COLUMN_INDEX, _ROWINDEX).Value
+                            _DATASET.Tables(0).Rows(0).Item(_VALIST_COUNT) = If(_DATAGRIDVIEW.Item(_COLUMN_INDEX, _ROWINDEX).Value, DBNull.Value)
                         End If
 
                         If _TYPE.CTL_IS_CHECKBOX(_DATAGRIDVIEW.Columns(_COLUMN_INDEX)) Then
@@ -82,12 +82,12 @@ Partial Public Class NETOC
                                     _DATASET.Tables(0).Rows(0).Item(_VALIST_COUNT) = CUSTOM_BOOLEAN_VALUE(1)
                                 End If
                             Else
-                                _DATASET.Tables(0).Rows(0).Item(_VALIST_COUNT) = _DATAGRIDVIEW.Item(_COLUMN_INDEX, _ROWINDEX).Value
+                                _DATASET.Tables(0).Rows(0).Item(_VALIST_COUNT) = If(_DATAGRIDVIEW.Item(_COLUMN_INDEX, _ROWINDEX).Value, DBNull.Value)
                             End If
                         End If
 
                         If _TYPE.CTL_IS_TEXTBOX(_DATAGRIDVIEW.Columns(_COLUMN_INDEX)) Then
-                            _DATASET.Tables(0).Rows(0).Item(_VALIST_COUNT) = _DATAGRIDVIEW.Item(_COLUMN_INDEX, _ROWINDEX).Value
+                            _DATASET.Tables(0).Rows(0).Item(_VALIST_COUNT) = If(_DATAGRIDVIEW.Item(_COLUMN_INDEX, _ROWINDEX).Value, DBNull.Value)
                         End If
 
                         ' _VALIST_COUNT is the position in the dataset, not in the grid, and
@@ -132,7 +132,7 @@ Partial Public Class NETOC
                         ' makes the row non-blank.
                         If (VISIBLE_COLUMN_ONLY AndAlso _DGV_VAR.Columns.Item(LOOP_INDEX).Visible = False) _
                             OrElse (NON_READONLY_COLUMNS_ONLY AndAlso _DGV_VAR.Columns.Item(LOOP_INDEX).ReadOnly) _
-                            OrElse Toolkit.StringHelper.VAR_IS_BLANK(CStr(_DGV_VAR.Item(LOOP_INDEX, DGV_ROW.Index).Value), False) = True Then
+                            OrElse Toolkit.StringHelper.VAR_IS_BLANK(CELL_TEXT(_DGV_VAR.Item(LOOP_INDEX, DGV_ROW.Index).Value), False) = True Then
                             LOOP_INDEX = LOOP_INDEX + 1
                             Continue While
                         End If

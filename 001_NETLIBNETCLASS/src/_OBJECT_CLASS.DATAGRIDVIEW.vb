@@ -5,6 +5,13 @@ Imports System.Runtime.CompilerServices
 Imports System.Reflection
 Partial Public Class NETOC
 Partial Public Class DataGridViewHelpers
+    ''' <summary>
+    ''' A cell value as text, with a database null read as Nothing, like an empty cell.
+    ''' </summary>
+    Friend Shared Function CELL_TEXT(ByVal VALUE As Object) As String
+        If TypeOf VALUE Is DBNull Then Return Nothing
+        Return CStr(VALUE)
+    End Function
     Partial Public Class ComboBoxColumns
 #Region " CTL_COLUMN_COMBOBOX : 1.0.0.0 : 2020-01-07 "
 
@@ -342,10 +349,6 @@ Partial Public Class DataGridViewHelpers
         Private Shared CACHE_CTL_KEY_PRESS_SEARCH_KEYPRESS_LAST_DGV As String = ""
         Private Shared CACHE_CTL_KEY_PRESS_SEARCH_KEYPRESS_CACHE_CHAR As String = ""
         Private Shared CACHE_CTL_KEY_PRESS_SEARCH_KEYPRESS_LAST_TIMESTAMP As Date = Nothing
-        Private Shared Function CELL_TEXT(ByVal VALUE As Object) As String
-            If TypeOf VALUE Is DBNull Then Return Nothing
-            Return CStr(VALUE)
-        End Function
 #Region " CTL_KEY_PRESS_SEARCH : 1.0.0.2 : 02-8-2020 "
         '''
         '''  IF KEY PRESS ON ANY ROW COLUMN MATCH CACHED CHARACTER 
