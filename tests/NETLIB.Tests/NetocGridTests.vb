@@ -93,6 +93,9 @@ Public Class NetocGridTests
         Assert.Equal({"x", "h", "N"}, t.Rows(0).ItemArray.Take(2).Concat({t.Rows(1)("CHK")}).Select(Function(o) CStr(o)).ToArray())
         Assert.Equal("y", DGH.CTL_TO_DATASET(g.Rows(1)).Tables(0).Rows(0)("A"))
         Assert.Throws(Of ArgumentException)(Sub() DGH.CTL_TO_DATASET(g, 0, 1, {"Y"}))
+        ' The new-row placeholder gives empty fields, and quotes in a value are doubled.
+        g.AllowUserToAddRows = True : g("A", 1).Value = "say ""hi"""
+        Assert.EndsWith("""say """"hi"""""",""False""" & vbNewLine & """"",""""" & vbNewLine, DGH.CTL_TO_CSV(g))
         Dim r = DGH._ROWS.CTL_TO_DATASET(g.Rows(0), Nothing, {"Y", "N"}).Tables("DGVROW_DATA")
         Assert.Equal({"x", "h", "Y"}, r.Rows(0).ItemArray.Select(Function(o) CStr(o)).ToArray())
         ' The column extension is stripped from the exported names.
@@ -224,7 +227,7 @@ Public Class NetocGridTests
         DGH.CTL_COMMIT_TRANSATION(g, "_PENDING", True, "IS_EDITED")
         Assert.Equal({"5", "2"}, Col(g, "QTY"))
         Assert.Equal({"", ""}, Col(g, "QTY_PENDING"))
-        Assert.Equal({1, 1}, (From r As DataGridViewRow In g.Rows Select CInt(r.Cells("IS_EDITED").Value)).ToArray())
+        Assert.Equal({1, 0}, (From r As DataGridViewRow In g.Rows Select CInt(r.Cells("IS_EDITED").Value)).ToArray())
         g("QTY_PENDING", 1).Value = "9"
         DGH.CTL_ROLLBACK_TRANSACTION(g, "_PENDING")
         Assert.Equal({"5", "2", "", ""}, Col(g, "QTY").Concat(Col(g, "QTY_PENDING")).ToArray())
@@ -256,7 +259,7 @@ Public Class NetocGridTests
         ' A second column starts from its own items, not the first column's.
         DGH.ComboBoxColumns.CTL_ADD_WITH_ARRAY(g.Columns("UNIT"), {"KG", "G"}, {"KG", "G"}, True)
         Assert.Equal({"KG", "G"}, NETOC._DICTIONARY.VAR_GET_BINDED_DICTIONARY(g.Columns("UNIT")).Keys)
-        Assert.True(DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "2") And DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "1", "Two"))
+        Assert.True(DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "2") And DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "1", "One") And Not DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "1", "Two"))
         Assert.False(DGH.ComboBoxColumns.CTL_DICTIONARY_EXISTS(m, "3"))
         Assert.Equal({"3", "4"}, DGH.ComboBoxColumns.CTL_ADD_FROM_QUERY(m, Table("K,V", {"3", "Three"}, {"4", "Four"}), "K", "V", False, True))
         Dim a = DGH.ComboBoxColumns.CTL_TO_ARRAY(m)
