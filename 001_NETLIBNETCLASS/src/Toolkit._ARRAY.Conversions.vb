@@ -68,8 +68,6 @@ Partial Public Class Toolkit
                     MINI_STORAGE = VAR_ARRAY(MI)
                     ' The search starts after the current index, so it only finds a match at
                     ' another index, never the item itself.
-                    VAR_ARRAY(MI) = Nothing
-
                     ' Because the later copy is still present, an earlier occurrence is
                     ' cleared and counted. The last occurrence of each value is the one kept.
                     ' Example: {"a","b","a"} gives MJ = 1 and the output {"b","a"}.
@@ -77,9 +75,6 @@ Partial Public Class Toolkit
                         VAR_ARRAY(MI) = Nothing
                         DUPLICATE_FLAGS(MI) = True
                         MJ += 1
-                    Else
-                        VAR_ARRAY(MI) = MINI_STORAGE
-                        MINI_STORAGE = Nothing
                     End If
 
                     MI += 1
