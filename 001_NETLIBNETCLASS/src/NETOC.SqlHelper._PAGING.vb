@@ -18,6 +18,12 @@ Partial Public Class NETOC
                 Return OLD_HANDLER
             End Function
 
+            Private Shared Sub CTL_BIND_CLICK(ByVal BOUND_BUTTON As Button, ByVal CLICK_HANDLER As EventHandler)
+                RemoveHandler BOUND_BUTTON.Click, CTL_TAKE_HANDLER(BOUND_BUTTON)
+                BOUND_HANDLERS.Add(BOUND_BUTTON, CLICK_HANDLER)
+                AddHandler BOUND_BUTTON.Click, CLICK_HANDLER
+            End Sub
+
             Public Shared Sub CTL_BIND_CONTROLS(ByVal FIRST_BUTTON As Button, ByVal PREV_BUTTON As Button, ByVal NEXT_BUTTON As Button, ByVal LAST_BUTTON As Button, ByVal PAGING_CMB As ComboBox, ByVal PAGING_LBL As Label, ByVal PAGED_DGV As DataGridView, ByVal SQLPAGE_HANDLE As NETRC.SqlHelpers._PAGING, Optional ByVal OMMIT_FROM_COLUMN_NAME_HEADER As String = "")
                 ' All arguments are checked before any handler is attached, so a missing
                 ' control throws with nothing wired.
@@ -46,8 +52,7 @@ Partial Public Class NETOC
 
             Private Shared Sub CTL_SET_FIRST_BUTTON(ByVal FIRST_BUTTON As Button, ByVal PAGING_CMB As ComboBox, ByVal PAGED_DGV As DataGridView, ByVal SQLPAGE_HANDLE As NETRC.SqlHelpers._PAGING, Optional ByVal OMMIT_FROM_COLUMN_NAME_HEADER As String = "")
                 Try
-                    RemoveHandler FIRST_BUTTON.Click, CTL_TAKE_HANDLER(FIRST_BUTTON)
-                    Dim CLICK_HANDLER As EventHandler =
+                    CTL_BIND_CLICK(FIRST_BUTTON,
                         Sub(sender As Object, e As EventArgs)
                             ' The statement returned by the move is disposed once the grid is
                             ' filled. A Nothing result leaves both the grid and the combo as
@@ -64,9 +69,7 @@ Partial Public Class NETOC
                                     PAGING_CMB.Enabled = True
                                 End If
                             End Using
-                        End Sub
-                    BOUND_HANDLERS.Add(FIRST_BUTTON, CLICK_HANDLER)
-                    AddHandler FIRST_BUTTON.Click, CLICK_HANDLER
+                        End Sub)
                 Catch ex As Exception
                     Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
@@ -75,8 +78,7 @@ Partial Public Class NETOC
 
             Private Shared Sub CTL_SET_PREV_BUTTON(ByVal PREV_BUTTON As Button, ByVal PAGING_CMB As ComboBox, ByVal PAGED_DGV As DataGridView, ByVal SQLPAGE_HANDLE As NETRC.SqlHelpers._PAGING, Optional ByVal OMMIT_FROM_COLUMN_NAME_HEADER As String = "")
                 Try
-                    RemoveHandler PREV_BUTTON.Click, CTL_TAKE_HANDLER(PREV_BUTTON)
-                    Dim CLICK_HANDLER As EventHandler =
+                    CTL_BIND_CLICK(PREV_BUTTON,
                       Sub(sender As Object, e As EventArgs)
                           Using SETUP_STATEMENT = SQLPAGE_HANDLE.REF_MOVE_PREV
                               If SETUP_STATEMENT IsNot Nothing Then
@@ -87,9 +89,7 @@ Partial Public Class NETOC
                                   PAGING_CMB.Enabled = True
                               End If
                           End Using
-                      End Sub
-                    BOUND_HANDLERS.Add(PREV_BUTTON, CLICK_HANDLER)
-                    AddHandler PREV_BUTTON.Click, CLICK_HANDLER
+                      End Sub)
                 Catch ex As Exception
                     Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
@@ -143,8 +143,7 @@ Partial Public Class NETOC
 
             Private Shared Sub CTL_SET_NEXT_BUTTON(ByVal NEXT_BUTTON As Button, ByVal PAGING_CMB As ComboBox, ByVal PAGED_DGV As DataGridView, ByVal SQLPAGE_HANDLE As NETRC.SqlHelpers._PAGING, Optional ByVal OMMIT_FROM_COLUMN_NAME_HEADER As String = "")
                 Try
-                    RemoveHandler NEXT_BUTTON.Click, CTL_TAKE_HANDLER(NEXT_BUTTON)
-                    Dim CLICK_HANDLER As EventHandler =
+                    CTL_BIND_CLICK(NEXT_BUTTON,
                      Sub(sender As Object, e As EventArgs)
                          Using SETUP_STATEMENT = SQLPAGE_HANDLE.REF_MOVE_NEXT
                              If SETUP_STATEMENT IsNot Nothing Then
@@ -155,9 +154,7 @@ Partial Public Class NETOC
                                  PAGING_CMB.Enabled = True
                              End If
                          End Using
-                     End Sub
-                    BOUND_HANDLERS.Add(NEXT_BUTTON, CLICK_HANDLER)
-                    AddHandler NEXT_BUTTON.Click, CLICK_HANDLER
+                     End Sub)
                 Catch ex As Exception
                     Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
@@ -166,8 +163,7 @@ Partial Public Class NETOC
 
             Private Shared Sub CTL_SET_LAST_BUTTON(ByVal LAST_BUTTON As Button, ByVal PAGING_CMB As ComboBox, ByVal PAGED_DGV As DataGridView, ByVal SQLPAGE_HANDLE As NETRC.SqlHelpers._PAGING, Optional ByVal OMMIT_FROM_COLUMN_NAME_HEADER As String = "")
                 Try
-                    RemoveHandler LAST_BUTTON.Click, CTL_TAKE_HANDLER(LAST_BUTTON)
-                    Dim CLICK_HANDLER As EventHandler =
+                    CTL_BIND_CLICK(LAST_BUTTON,
                       Sub(sender As Object, e As EventArgs)
                           Using SETUP_STATEMENT = SQLPAGE_HANDLE.REF_MOVE_LAST
                               If SETUP_STATEMENT IsNot Nothing Then
@@ -178,9 +174,7 @@ Partial Public Class NETOC
                                   PAGING_CMB.Enabled = True
                               End If
                           End Using
-                      End Sub
-                    BOUND_HANDLERS.Add(LAST_BUTTON, CLICK_HANDLER)
-                    AddHandler LAST_BUTTON.Click, CLICK_HANDLER
+                      End Sub)
                 Catch ex As Exception
                     Call Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
                     Throw ex
