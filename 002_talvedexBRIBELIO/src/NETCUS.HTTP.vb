@@ -108,11 +108,11 @@ Partial Public Class NETCUS
                                                                            ' finishes, because the Using blocks dispose them
                                                                            ' only after that.
                                                                            NETCUS.Sql.Import._BASE_USER.CUS_SAVE(MAP_ARRAY, LOCAL_SQL, MODULE_TRANSACTION)
-                                                                           ' PAGE_INDEX is advanced before Commit. A retry
+                                                                           ' PAGE_INDEX is advanced after Commit. A retry
                                                                            ' built from FAILED_ACTION after this point would
                                                                            ' therefore ask for the following page.
-                                                                           PAGE_INDEX += 1
                                                                            MODULE_TRANSACTION.Commit()
+                                                                           PAGE_INDEX += 1
                                                                        End Sub)
                                                         '
                                                         ACTION_STATE = True
@@ -221,10 +221,10 @@ Partial Public Class NETCUS
                                                         Await Task.Run(Sub()
                                                                            ' The save and the commit share one transaction, so
                                                                            ' a page is all or nothing. PAGE_INDEX is advanced
-                                                                           ' before Commit.
+                                                                           ' after Commit.
                                                                            NETCUS.Sql.Import._BASE_USER_RIGHTS.CUS_SAVE(MAP_ARRAY, LOCAL_SQL, MODULE_TRANSACTION)
-                                                                           PAGE_INDEX += 1
                                                                            MODULE_TRANSACTION.Commit()
+                                                                           PAGE_INDEX += 1
                                                                        End Sub)
                                                         '
                                                         ACTION_STATE = True
@@ -324,10 +324,10 @@ Partial Public Class NETCUS
                                                         '
                                                         Await Task.Run(Sub()
                                                                            ' The save and the commit share one transaction.
-                                                                           ' PAGE_INDEX is advanced before Commit.
+                                                                           ' PAGE_INDEX is advanced after Commit.
                                                                            NETCUS.Sql.Import._BASE_USER_ROLE.CUS_SAVE(MAP_ARRAY, LOCAL_SQL, MODULE_TRANSACTION)
-                                                                           PAGE_INDEX += 1
                                                                            MODULE_TRANSACTION.Commit()
+                                                                           PAGE_INDEX += 1
                                                                        End Sub)
                                                         '
                                                         ACTION_STATE = True
