@@ -43,10 +43,9 @@ Partial Public Class NETOC
                     Dim COUNTER As Integer = 0
                     Dim _COUNT As Long = 0
                     Dim ARRAY_INDEX As Integer = 0
-                    Call CACHE_DATAGRIDVIEW_CONTROL.Rows.Add()
-                    ' The row just added is taken to be the last row. Its header cell receives
-                    ' HEADER_VALUE.
-                    ARRAY_INDEX = CACHE_DATAGRIDVIEW_CONTROL.RowCount - 1
+                    ' Add returns the new row's index, above any new-row placeholder. Its header
+                    ' cell receives HEADER_VALUE.
+                    ARRAY_INDEX = CACHE_DATAGRIDVIEW_CONTROL.Rows.Add()
                     CACHE_DATAGRIDVIEW_CONTROL.Item(CACHE_DATAGRIDVIEW_HEADER_COLUMN.Index, ARRAY_INDEX).Value = HEADER_VALUE
                     ' A blank tooltip leaves tooltips untouched. Otherwise every cell in the row
                     ' gets the same text.
@@ -261,11 +260,11 @@ Partial Public Class NETOC
                     Loop
                     '----------------------------------------------------------------------------------------------------------------------
                     COL_INDEX = 0
-                    Do While DATA_GRID_VIEW.ColumnCount < COL_INDEX
+                    Do While COLUMN_NAME_FIELD_TAG.Count > COL_INDEX
                         DATA_GRID_COLUMN = DATA_GRID_VIEW.Columns(COLUMN_NAME_FIELD_TAG(COL_INDEX))
                         ROW_INDEX = 0
-                        Do While DATA_GRID_VIEW.RowCount < ROW_INDEX
-                            DATA_GRID_COLUMN = DATA_GRID_VIEW.Columns(COLUMN_NAME_FIELD_TAG(COL_INDEX))
+                        Do While DATA_GRID_VIEW.RowCount > ROW_INDEX
+                            FIELD_NAME = CELL_TEXT(DATA_GRID_VIEW.Item(DATA_GRID_COLUMN.Index, ROW_INDEX).Value)
                             If VAR_IS_BLANK(FIELD_NAME, False) = False AndAlso NETRC._DATASET._READER.REF_IS_FIELD_EXISTS(DATA_SET, FIELD_NAME) = True Then
                                 DATA_GRID_ROW = DATA_GRID_VIEW.Item(COLUMN_NAME_FIELD_VALUE(COL_INDEX), ROW_INDEX)
                                 FIELD_VALUE = NETRC._DATASET._READER.REF_FETCH(DATA_SET, DATA_GRID_VIEW.Item(DATA_GRID_COLUMN.Index, ROW_INDEX).Value)
@@ -290,7 +289,7 @@ Partial Public Class NETOC
                                 End If
                                 If FIELD_NAMES(COL_INDEX) = "TXT" Then
                                     If VAR_IS_NUMERIC(FIELD_VALUE) = True AndAlso APPLY_CFORMAT = True Then
-                                        DATA_GRID_ROW.Value = VbConversions.CFORMAT(VbConversions.NVALL(FIELD_VALUE, ""), 2, "")
+                                        DATA_GRID_ROW.Value = VbConversions.CFORMAT(VbConversions.NVAL(FIELD_VALUE, ""), 2, "")
                                         ROW_INDEX += 1
                                         Continue Do
                                     ElseIf VAR_DATE_IS_VALID(FIELD_VALUE, False) = True Then

@@ -113,9 +113,9 @@ Partial Public Class NETOC
                                 QUERY_DICTIONARY_VALUE = Toolkit._ARRAY.VAR_PUSH(Of String)(QUERY_DICTIONARY_VALUE, "")
                             End If
                             ' When appending, numbering continues from the ROW_COUNT cell of the
-                            ' last existing row. With a last row of 12 and a start value of 1, the
-                            ' first new row gets 13.
-                            If KEEP_CURRENT_RECORD AndAlso UCase(QUERY_COLUMN_NAME) = "ROW_COUNT" AndAlso DGV_CONTROL.RowCount > 0 Then QUERY_COUNT_INITIAL_ROW_INCREMENTAL_VALUE = VbConversions.NVALL(DGV_CONTROL.Item(DGV_CONTROL.Columns(CTL_DEFAULT_INDEX).Index, DGV_CONTROL.RowCount - 1).Value, "")
+                            ' last existing row, the one above any new-row placeholder. With a last
+                            ' row of 12 and a start value of 1, the first new row gets 13.
+                            If KEEP_CURRENT_RECORD AndAlso UCase(QUERY_COLUMN_NAME) = "ROW_COUNT" AndAlso DGV_CONTROL.RowCount > If(DGV_CONTROL.AllowUserToAddRows, 1, 0) Then QUERY_COUNT_INITIAL_ROW_INCREMENTAL_VALUE = VbConversions.NVALL(DGV_CONTROL.Item(DGV_CONTROL.Columns(CTL_DEFAULT_INDEX).Index, DGV_CONTROL.RowCount - If(DGV_CONTROL.AllowUserToAddRows, 2, 1)).Value, "")
                         End If
                         CTL_DEFAULT_INDEX += 1
                     Loop
@@ -169,9 +169,9 @@ Partial Public Class NETOC
                     ' *      Description:    Add New Callback Function/Handlers
                     ' *      Example:        Function will be called after each record have been added.
                     ' */
-                    DGV_CONTROL.Rows.Add()
-                    ' The row just added is taken as the last row of the collection.
-                    TARGET_ROW_INDEX = DGV_CONTROL.Rows.Count - 1
+                    ' Add returns the new row's index, which stays above the new-row placeholder
+                    ' of a grid that lets the user add rows.
+                    TARGET_ROW_INDEX = DGV_CONTROL.Rows.Add()
                     CTL_DEFAULT_INDEX = 0
                     Do While CTL_DEFAULT_INDEX < DGV_COLUMN.Count AndAlso (UPDATE_SELECTED_ROW_INDEX < 0 OrElse UPDATE_SELECTED_ROW_INDEX = TARGET_ROW_INDEX)
                         If UCase(QUERY_FIELD(CTL_DEFAULT_INDEX)) <> "ROW_COUNT" AndAlso UCase(QUERY_FIELD(CTL_DEFAULT_INDEX)) <> "ROW_UNIQUE_ID" Then

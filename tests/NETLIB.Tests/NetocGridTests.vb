@@ -63,11 +63,13 @@ Public Class NetocGridTests
         Assert.Equal("Eight", NETOC._DICTIONARY.VAR_GET_BINDED_DICTIONARY(g.Columns("CAT_ID"))("8"))
         Assert.Equal({1, 2, 3}, seen.ToArray())
         Assert.Equal(3, Col(g, "ROW_UNIQUE_ID").Distinct().Count(Function(v) CLng(v) > 0))
-        ' Appending continues the row numbers; a row update writes one record into an existing row.
+        ' Appending continues the row numbers, above the placeholder of a grid that lets the user
+        ' add rows; a row update writes one record into an existing row.
+        g.AllowUserToAddRows = True
         DGH.CTL_ADD_FROM_QUERY(g, Table("NAME", {"Dee"}))
         Assert.Equal("4", g("ROW_COUNT", 3).Value)
         DGH.CTL_ADD_FROM_QUERY(g, Table("NAME", {"Eve"}).CreateDataReader(), UPDATE_SELECTED_ROW_INDEX:=1)
-        Assert.Equal({"Ann", "Eve", "Cy", "Dee"}, Col(g, "NAME"))
+        Assert.Equal({"Ann", "Eve", "Cy", "Dee", Nothing}, Col(g, "NAME"))
     End Sub
 
     <Fact> Public Sub FillKeepsCursorRowAndEmptyReaderClears()
@@ -285,7 +287,7 @@ Public Class NetocGridTests
     End Sub
 
     <Fact> Public Sub VerticalHeaderGridFillsExportsAndClears()
-        g = ShowGrid("LABEL", "SPARE", "AMOUNT")
+        g = ShowGrid("LABEL", "SPARE", "AMOUNT") : g.AllowUserToAddRows = True
         Dim vh As New DGH._VHEADER(g, g.Columns("LABEL"), {g.Columns("AMOUNT")}, {"CURRENCY"})
         vh.CTL_ADD_FIELD("Totals", Nothing, IS_HEADER:=True)
         vh.CTL_ADD_FIELD("Price", {"PRICE"}) : vh.CTL_ADD_FIELD("Tax", {"TAX"})
@@ -297,7 +299,7 @@ Public Class NetocGridTests
         Assert.Equal({"1234.5", "7"}, {CStr(t.Rows(0)("PRICE")), CStr(t.Rows(0)("TAX"))})
         Assert.Equal("7", CStr(vh.CTL_TO_MAPPED_ARRAY().VAR_READ("TAX")))
         NETOC._FORM.CTL_CLEAR_INPUTS(g.FindForm())
-        Assert.Equal({"", "0.00", "0.00"}, Col(g, "AMOUNT"))
+        Assert.Equal({"", "0.00", "0.00", Nothing}, Col(g, "AMOUNT"))
         vh.CTL_DISPOSE()
         Assert.Null(g.Tag)
         Assert.ThrowsAny(Of ObjectDisposedException)(Sub() vh.CTL_VALUE("TAX"))
