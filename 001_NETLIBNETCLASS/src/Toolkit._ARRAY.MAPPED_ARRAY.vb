@@ -54,10 +54,9 @@ Partial Public Class Toolkit
                     'COMPARE EACH KEY AND VALUE
                     While THIS_KEYS.Count > KEY_INDEX
                         If Not THIS_KEYS(KEY_INDEX) = OTHER_KEYS(KEY_INDEX) Then Return False
-                        ' Values are compared with Equals on this map's value. A key created
-                        ' without a value holds Nothing here, and the call then raises an
-                        ' exception that is logged and rethrown.
-                        If Not Me.VAR_READ(THIS_KEYS(KEY_INDEX)).Equals(MAPPED_ARRAY_VARIABLE.VAR_READ(OTHER_KEYS(KEY_INDEX))) Then Return False
+                        ' Values are compared with Object.Equals, so a key created without a
+                        ' value, which holds Nothing, equals only another such key.
+                        If Not Object.Equals(Me.VAR_READ(THIS_KEYS(KEY_INDEX)), MAPPED_ARRAY_VARIABLE.VAR_READ(OTHER_KEYS(KEY_INDEX))) Then Return False
                         KEY_INDEX = KEY_INDEX + 1
                     End While
 

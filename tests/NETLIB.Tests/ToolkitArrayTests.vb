@@ -59,6 +59,12 @@ Public Class ToolkitArrayTests
         REC.VAR_REMOVE("color")
         REC.VAR_ADD_FROM_QUERY(Table("sku,qty", {"Z-9", "55"}))
         Assert.Equal({"Z-9", "55"}, {REC.VAR_READ_AS_STRING("sku"), REC.VAR_READ_AS_STRING("qty")})
+        ' A key created without a value is compared, not dereferenced.
+        Dim X As New _ARRAY.MAPPED_ARRAY("x", 10) : X.VAR_CREATE_KEY("k")
+        Dim Y As New _ARRAY.MAPPED_ARRAY("x", 10) : Y.VAR_CREATE_KEY("k")
+        Assert.True(X.VAR_EQUALS(Y))
+        Y.VAR_SET("k", 1)
+        Assert.False(X.VAR_EQUALS(Y))
     End Sub
 
     <Fact>
