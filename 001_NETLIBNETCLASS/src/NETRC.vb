@@ -106,12 +106,13 @@ Partial Public Class NETRC
                     ' The searcher is disposed when the block ends, even if a read throws partway
                     ' through.
                     Using MOTHERBD As New System.Management.ManagementObjectSearcher("SELECT * FROM Win32_MotherboardDevice")
+                        'make new array, before the loop, so a query that returns no device
+                        'still fills the cache and a getter reports the missing key
+                        MOTHERBD_DEVICE_INFO = New Toolkit._ARRAY.MAPPED_ARRAY("MOTHERBD", 300)
+
                         ' Only the first motherboard device returned is read; the Exit For at the
                         ' end of the body skips any further instances.
                         For Each MO As System.Management.ManagementObject In MOTHERBD.Get()
-
-                            'make new array
-                            MOTHERBD_DEVICE_INFO = New Toolkit._ARRAY.MAPPED_ARRAY("MOTHERBD", 300)
 
                             'read device information
                             'http://msdn.microsoft.com/en-us/library/windows/desktop/aa394075(v=vs.90).aspx
@@ -171,7 +172,9 @@ Partial Public Class NETRC
 
                     ' Failures are logged and rethrown at every level. A query failure reached
                     ' through REF_AVAILABILITY_TO_STRING is logged three times: here, in
-                    ' REF_AVAILABILITY and in REF_AVAILABILITY_TO_STRING.
+                    ' REF_AVAILABILITY and in REF_AVAILABILITY_TO_STRING. A failed query leaves
+                    ' no cache, so the next call queries again.
+                    MOTHERBD_DEVICE_INFO = Nothing
                     Toolkit.Logger.VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)
 
                     'return
