@@ -115,7 +115,7 @@ Partial Public Class NETOC
                             ' When appending, numbering continues from the ROW_COUNT cell of the
                             ' last existing row, the one above any new-row placeholder. With a last
                             ' row of 12 and a start value of 1, the first new row gets 13.
-                            If KEEP_CURRENT_RECORD AndAlso UCase(QUERY_COLUMN_NAME) = "ROW_COUNT" AndAlso DGV_CONTROL.RowCount > If(DGV_CONTROL.AllowUserToAddRows, 1, 0) Then QUERY_COUNT_INITIAL_ROW_INCREMENTAL_VALUE = VbConversions.NVALL(DGV_CONTROL.Item(DGV_CONTROL.Columns(CTL_DEFAULT_INDEX).Index, DGV_CONTROL.RowCount - If(DGV_CONTROL.AllowUserToAddRows, 2, 1)).Value, "")
+                            If KEEP_CURRENT_RECORD AndAlso UCase(QUERY_COLUMN_NAME) = "ROW_COUNT" AndAlso DGV_CONTROL.RowCount > If(DGV_CONTROL.NewRowIndex < 0, 0, 1) Then QUERY_COUNT_INITIAL_ROW_INCREMENTAL_VALUE = VbConversions.NVALL(DGV_CONTROL.Item(DGV_CONTROL.Columns(CTL_DEFAULT_INDEX).Index, DGV_CONTROL.RowCount - If(DGV_CONTROL.NewRowIndex < 0, 1, 2)).Value, "")
                         End If
                         CTL_DEFAULT_INDEX += 1
                     Loop
