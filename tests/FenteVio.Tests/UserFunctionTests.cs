@@ -68,14 +68,16 @@ namespace FenteVio.Tests
                     Assert.Equal(expected.ToString("N2"), label.Text);
                 }
 
-                // A value that does not parse stops at that row; earlier rows keep their totals.
+                // A value that does not parse, and the empty new row, are left out; the rows after them go on.
                 var bad = Grid("colId", "colA", "colB", "colTotal");
                 bad.Rows.Add(1, "2", "3", null);
                 bad.Rows.Add(2, "x", "3", null);
+                bad.Rows.Add(3, "4", "1", null);
                 uf.ComputeTotal(bad, 1, 2, 3, 0, "+", label);
                 Assert.Equal("5.00", bad.Rows[0].Cells[3].Value);
                 Assert.Null(bad.Rows[1].Cells[3].Value);
-                Assert.Equal("5.00", label.Text);
+                Assert.Equal("5.00", bad.Rows[2].Cells[3].Value);
+                Assert.Equal("10.00", label.Text);
             }
             finally { Thread.CurrentThread.CurrentCulture = saved; }
         }

@@ -40,16 +40,16 @@ namespace FenteVio.Functions
         }
         /// <summary>
         /// Rows with a null identifier cell are not recomputed, but their total cell is still added
-        /// to the grand total. An exception stops processing at that row, and earlier rows keep
-        /// their results.
+        /// to the grand total. A row whose values do not compute, such as a blank or non-numeric
+        /// cell, the empty new row or a zero divisor, is left out, and the rows after it go on.
         /// </summary>
         public void ComputeTotal(DataGridView dg, int colValue1, int colValue2, int colTotal, int colIdentifier, string Operator, Control lblTotal = null )
         {
 
-            try
-            {
                 decimal GrandTotal = 0;
                 foreach (DataGridViewRow R in dg.Rows)
+                {
+                try
                 {
                     if (dg.Rows[R.Index].Cells[colIdentifier].Value != null)
                     {
@@ -84,14 +84,14 @@ namespace FenteVio.Functions
                         lblTotal.Text = GrandTotal.ToString("N2");
 
                 }
+                catch (Exception ex)
+                {
+
+                }
+                }
                 
 
 
-            }
-            catch (Exception ex)
-            {
-
-            }
          
         }
         /// <summary>
