@@ -40,21 +40,19 @@ Partial Public Class NETRC
 
                     While dblIndex < SQL_PARAMETER.Count
                         ' A Byte() value would print only its type name, so VarBinary values are
-                        ' written as Base64. Here Value must be a Byte array that is not Nothing,
-                        ' or the conversion throws.
+                        ' written as Base64. A DBNull or unset value prints as empty.
                         If SQL_PARAMETER.Item(dblIndex).MySqlDbType = MySqlDbType.VarBinary Then
                             eans = _ARRAY.VAR_PUSH(eans, SQL_PARAMETER.Item(dblIndex).ToString & Logger.LOG_DIVIDER_FLAG &
-                                                "Value : [ " & System.Convert.ToBase64String(DirectCast(SQL_PARAMETER.Item(dblIndex).Value, Byte())) & " ] " & vbCrLf &
+                                                "Value : [ " & System.Convert.ToBase64String(If(TryCast(SQL_PARAMETER.Item(dblIndex).Value, Byte()), New Byte() {})) & " ] " & vbCrLf &
                                                 "DbType : [" & REF_DB_TYPE_TO_STR(SQL_PARAMETER.Item(dblIndex).MySqlDbType) & "], " &
                                                 "Direction : [" & _SQLTOOLS.REF_DIRECTION_TO_STRING(SQL_PARAMETER.Item(dblIndex).Direction) & "]" & vbCrLf &
                                                 "Size : [" & CType(SQL_PARAMETER.Item(dblIndex).Size, String) & "], " &
                                                 "Precision: [" & CType(SQL_PARAMETER.Item(dblIndex).Precision, String) & "], " &
                                                 "Scale : [" & CType(SQL_PARAMETER.Item(dblIndex).Scale, String) & "]")
                         Else
-                            ' Value must not be Nothing here, because ToString is called on it
-                            ' directly.
+                            ' An unset value prints as empty.
                             eans = _ARRAY.VAR_PUSH(eans, SQL_PARAMETER.Item(dblIndex).ToString & Logger.LOG_DIVIDER_FLAG &
-                                                "Value : [ " & (SQL_PARAMETER.Item(dblIndex).Value).ToString & " ] " & vbCrLf &
+                                                "Value : [ " & Convert.ToString(SQL_PARAMETER.Item(dblIndex).Value) & " ] " & vbCrLf &
                                                 "DbType : [" & REF_DB_TYPE_TO_STR(SQL_PARAMETER.Item(dblIndex).MySqlDbType) & "], " &
                                                 "Direction : [" & _SQLTOOLS.REF_DIRECTION_TO_STRING(SQL_PARAMETER.Item(dblIndex).Direction) & "]" & vbCrLf &
                                                 "Size : [" & CType(SQL_PARAMETER.Item(dblIndex).Size, String) & "], " &

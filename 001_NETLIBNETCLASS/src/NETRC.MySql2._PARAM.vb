@@ -83,6 +83,7 @@ Partial Public Class NETRC
                         Or PARAM_TYPE = MySqlDbType.UInt64 _
                         Or PARAM_TYPE = MySqlDbType.Float _
                         Or PARAM_TYPE = MySqlDbType.Decimal _
+                        Or PARAM_TYPE = MySqlDbType.Double _
                         Then
                             ' VALIDATION
                             If Toolkit.NumberHelper.VAR_IS_NUMERIC(PARAM_VALUE) = False Then Throw VAR_RAISERROR(Of Exception)(New Exception(VAR_ARGUMENT_EXCEPTION_INVALID_ARGUMENT_TYPE("PARAM_VALUE : [" & PARAM_VALUE.ToString & "]", "Number", False)))
@@ -102,7 +103,7 @@ Partial Public Class NETRC
                             ElseIf PARAM_TYPE = MySqlDbType.Bit Then
                                 SQL_PARAMETER.Add(PARAM_NAME, PARAM_TYPE).Value = Toolkit.NumberHelper.VAR_TO_BOOLEAN(PARAM_VALUE)
                             Else
-                                ' INT16, INT24, UINT16, UINT24, FLOAT AND DECIMAL ALL END UP HERE.
+                                ' INT16, INT24, UINT16, UINT24, FLOAT, DECIMAL AND DOUBLE ALL END UP HERE.
                                 SQL_PARAMETER.Add(PARAM_NAME, PARAM_TYPE).Value = Toolkit.NumberHelper.VAR_NUMBER_VALUE(PARAM_VALUE, "")
                             End If
 
@@ -340,6 +341,7 @@ Partial Public Class NETRC
                      Or PARAM_TYPE = MySqlDbType.UInt64 _
                      Or PARAM_TYPE = MySqlDbType.Float _
                      Or PARAM_TYPE = MySqlDbType.Decimal _
+                     Or PARAM_TYPE = MySqlDbType.Double _
                      Then
 
                         ' ONLY INT64 AND UINT64 HAVE THEIR OWN CONVERTER. EVERY OTHER NUMERIC
@@ -428,11 +430,11 @@ Partial Public Class NETRC
                     If Not SQL_PARAMETER.Contains(PARAM_NAME) Then Return ""
                     If SQL_PARAMETER.Item(PARAM_NAME).MySqlDbType = MySqlDbType.VarBinary Then
                         ' BINARY VALUES ARE RETURNED AS BASE64, THE SAME FORM REF_ADD ACCEPTS FOR
-                        ' VARBINARY.
-                        Return Convert.ToBase64String(CType(SQL_PARAMETER.Item(PARAM_NAME).Value, Byte()))
+                        ' VARBINARY. A DBNULL VALUE READS AS AN EMPTY STRING.
+                        Return Convert.ToBase64String(If(TryCast(SQL_PARAMETER.Item(PARAM_NAME).Value, Byte()), New Byte() {}))
                     Else
-                        ' A DBNULL VALUE READS AS AN EMPTY STRING.
-                        Return SQL_PARAMETER.Item(PARAM_NAME).Value.ToString
+                        ' A DBNULL OR UNSET VALUE READS AS AN EMPTY STRING.
+                        Return Convert.ToString(SQL_PARAMETER.Item(PARAM_NAME).Value)
                     End If
                 Catch ex As Exception
                     VAR_REPORT_ERROR(ex, eLOG_LEVEL.LOW, False)

@@ -32,6 +32,8 @@ Public Class MySqlHelperTests
         NETRC.MySql2._PARAM.REF_ADD(params, "P_BYTES", MySqlDbType.VarBinary, Convert.ToBase64String({1, 2, 3}))
         NETRC.MySql2._PARAM.REF_ADD(params, "P_FLAG", MySqlDbType.Bit, "1")
         NETRC.MySql2._PARAM.REF_ADD(params, "P_NONE", MySqlDbType.Int32, Nothing)
+        NETRC.MySql2._PARAM.REF_ADD(params, "P_NO_BYTES", MySqlDbType.VarBinary, Nothing)
+        NETRC.MySql2._PARAM.REF_ADD(params, "P_RATE", MySqlDbType.Double, 1.5, ParameterDirection.Input, -1, 10, 2, False)
         NETRC.MySql2._PARAM.REF_ADD_NULL_FLAG(params, "P_NULL_INT", MySqlDbType.Int32)
         NETRC.MySql2._PARAM.REF_ADD_NULL_FLAG(params, "P_NULL_TEXT", MySqlDbType.VarChar, ParameterDirection.Input, 20)
         ' The type list may be longer than the names; SqlDbType names map to MySqlDbType.
@@ -44,6 +46,8 @@ Public Class MySqlHelperTests
         Assert.Equal("AQID", NETRC.MySql2._PARAM.REF_READ(params, "P_BYTES"))
         Assert.Equal(True, params("P_FLAG").Value)
         Assert.Equal(DBNull.Value, params("P_NONE").Value)
+        Assert.Equal("", NETRC.MySql2._PARAM.REF_READ(params, "P_NO_BYTES"))
+        Assert.Equal(1.5, params("P_RATE").Value)
         Assert.Equal(-2147483647, params("P_NULL_INT").Value)
         Assert.Equal("#RAISE_FLAG:NULL;", NETRC.MySql2._PARAM.REF_READ(params, "P_NULL_TEXT"))
         Assert.Equal(MySqlDbType.Int32, params("P_A").MySqlDbType)
@@ -51,6 +55,12 @@ Public Class MySqlHelperTests
 
         NETRC.MySql2._PARAM.REF_MODIFY(params, "P_ID", "40")
         Assert.Equal("40", NETRC.MySql2._PARAM.REF_READ(params, "P_ID"))
+        NETRC.MySql2._PARAM.REF_MODIFY(params, "P_RATE", 2.25)
+        Assert.Equal(2.25, params("P_RATE").Value)
+        NETRC.MySql2._PARAM.REF_MODIFY(params, "P_NAME", Nothing)
+        Assert.Equal("", NETRC.MySql2._PARAM.REF_READ(params, "P_NAME"))
+        ' Every parameter is described, the unset and the DBNull binary ones too.
+        Assert.Equal(params.Count, NETRC.MySql2._PARAM.REF_TO_STR_ARRAY(params).Length)
         Assert.Same(params("P_NAME"), NETRC.MySql2._PARAM.REF_GET(params, "P_NAME"))
         Assert.Null(NETRC.MySql2._PARAM.REF_GET(params, "P_MISSING"))
         Assert.Equal("", NETRC.MySql2._PARAM.REF_READ(params, "P_MISSING"))
