@@ -128,11 +128,11 @@ Partial Public Class NETOC
 
                     While _DGV_VAR.ColumnCount > LOOP_INDEX
                         ' Columns that are hidden, or read-only when asked, count as blank.
-                        ' The first column that passes these filters and holds non-blank text
-                        ' makes the row non-blank.
+                        ' The first column that passes these filters and holds non-blank text,
+                        ' or a value such as a picture, makes the row non-blank.
                         If (VISIBLE_COLUMN_ONLY AndAlso _DGV_VAR.Columns.Item(LOOP_INDEX).Visible = False) _
                             OrElse (NON_READONLY_COLUMNS_ONLY AndAlso _DGV_VAR.Columns.Item(LOOP_INDEX).ReadOnly) _
-                            OrElse Toolkit.StringHelper.VAR_IS_BLANK(CELL_TEXT(_DGV_VAR.Item(LOOP_INDEX, DGV_ROW.Index).Value), False) = True Then
+                            OrElse Toolkit.StringHelper.VAR_IS_BLANK(Convert.ToString(_DGV_VAR.Item(LOOP_INDEX, DGV_ROW.Index).Value), False) = True Then
                             LOOP_INDEX = LOOP_INDEX + 1
                             Continue While
                         End If

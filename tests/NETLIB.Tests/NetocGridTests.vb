@@ -188,6 +188,10 @@ Public Class NetocGridTests
         Assert.Equal(Color.White, g.Rows(0).DefaultCellStyle.BackColor)
         Assert.False(DGH._ROWS.CTL_IS_BLANK(g.Rows(1)))
         q.Visible = False : Assert.True(DGH._ROWS.CTL_IS_BLANK(g.Rows(1))) : q.Visible = True
+        ' A picture is an entry.
+        g.Columns.Add(New DataGridViewImageColumn With {.Name = "PIC"}) : g.Rows(1).Cells("PIC").Value = New Bitmap(1, 1)
+        q.Visible = False : Assert.False(DGH._ROWS.CTL_IS_BLANK(g.Rows(1))) : q.Visible = True
+        g.Columns.Remove("PIC")
         DGH._ROWS.CTL_SWAP(g.Rows(0), g.Rows(2))
         Assert.Equal({"15", "10", "5"}, Col(g, "QTY"))
         DGH._ROWS.CTL_REMOVE_WHERE(g, q, IS_GREATER_THAN:="7", EXCEPTED_ROW_INDEX:={0})
