@@ -123,16 +123,16 @@ Partial Public Class NETCUS
                                                          If Not MRC_CONNECTION Is Nothing AndAlso MRC_CONNECTION.State <> ConnectionState.Closed Then MRC_CONNECTION.Close()
                                                      Catch
                                                      End Try
-                                                     ' With no handler the error is rethrown instead.
-                                                     ' That rethrow comes from inside the Async Sub, so
-                                                     ' the outer Catch and the retry path never see it.
+                                                     ' With no handler the error is shown as progress
+                                                     ' instead, as a throw from inside the Async Sub would
+                                                     ' reach no caller.
                                                      If Not CALLBACK_HANDLER Is Nothing Then
                                                          ' The message is the title, then "(SQL)", then a new
                                                          ' line, for example "New Stock Line(SQL)" followed
                                                          ' by the database error text.
                                                          CALLBACK_HANDLER(New Exception(RC_TITLE & "(SQL)" & vbNewLine & GET_ERROR_MESSAGE(ex, EX_CONNECTION_TYPE)))
                                                      Else
-                                                         Throw New Exception(RC_TITLE & "(SQL)" & vbNewLine & GET_ERROR_MESSAGE(ex, EX_CONNECTION_TYPE))
+                                                         PROGRESS_HANDLER(RC_TITLE, RC_TITLE & "(SQL)" & vbNewLine & GET_ERROR_MESSAGE(ex, EX_CONNECTION_TYPE), Now)
                                                      End If
                                                  End Try
                                              End Using
@@ -219,13 +219,12 @@ Partial Public Class NETCUS
                                                          If Not MRC_CONNECTION Is Nothing AndAlso MRC_CONNECTION.State <> ConnectionState.Closed Then MRC_CONNECTION.Close()
                                                      Catch
                                                      End Try
-                                                     ' When the handler is Nothing, the exception is
-                                                     ' thrown from the Async Sub and does not reach the
-                                                     ' outer Catch.
+                                                     ' When the handler is Nothing, the error is shown
+                                                     ' as progress instead.
                                                      If Not CALLBACK_HANDLER Is Nothing Then
                                                          CALLBACK_HANDLER(New Exception(RC_TITLE & "(SQL)" & vbNewLine & GET_ERROR_MESSAGE(ex, EX_CONNECTION_TYPE)))
                                                      Else
-                                                         Throw New Exception(RC_TITLE & "(SQL)" & vbNewLine & GET_ERROR_MESSAGE(ex, EX_CONNECTION_TYPE))
+                                                         PROGRESS_HANDLER(RC_TITLE, RC_TITLE & "(SQL)" & vbNewLine & GET_ERROR_MESSAGE(ex, EX_CONNECTION_TYPE), Now)
                                                      End If
                                                  End Try
                                              End Using
@@ -314,11 +313,11 @@ Partial Public Class NETCUS
                                                      End Try
                                                      ' The error is wrapped with the "Product
                                                      ' Pricing(SQL)" prefix before it is passed to the
-                                                     ' handler or thrown.
+                                                     ' handler or, without one, shown as progress.
                                                      If Not CALLBACK_HANDLER Is Nothing Then
                                                          CALLBACK_HANDLER(New Exception(RC_TITLE & "(SQL)" & vbNewLine & GET_ERROR_MESSAGE(ex, EX_CONNECTION_TYPE)))
                                                      Else
-                                                         Throw New Exception(RC_TITLE & "(SQL)" & vbNewLine & GET_ERROR_MESSAGE(ex, EX_CONNECTION_TYPE))
+                                                         PROGRESS_HANDLER(RC_TITLE, RC_TITLE & "(SQL)" & vbNewLine & GET_ERROR_MESSAGE(ex, EX_CONNECTION_TYPE), Now)
                                                      End If
                                                  End Try
                                              End Using

@@ -247,6 +247,18 @@ Public Class ImportTests
         Finally
             SQL("ALTER TABLE IMP_CAT_UOMCONV DROP CONSTRAINT TEST_REFUSE_2")
         End Try
+        ' With no handler, a failed save of the new stock lines is shown as progress.
+        SQL("DELETE FROM IMP_REC_NEWSTOCKLN; ALTER TABLE IMP_REC_NEWSTOCKLN ADD CONSTRAINT TEST_REFUSE_ALL CHECK (REC_NEWSTOCKLN_ID < 0)")
+        Try
+            NETCUS.HttpSync.Import._INV_NEW_STOCK_LINE.CUS_IMPORT(Nothing, Sub(label, text, at) Note(text), Nothing, 0, 0)
+            WaitUntil(Function()
+                          SyncLock LINES
+                              Return LINES.Any(Function(l) l.StartsWith("New Stock Line(SQL)") AndAlso l.Contains("TEST_REFUSE_ALL"))
+                          End SyncLock
+                      End Function)
+        Finally
+            SQL("ALTER TABLE IMP_REC_NEWSTOCKLN DROP CONSTRAINT TEST_REFUSE_ALL")
+        End Try
     End Sub
 
 End Class
